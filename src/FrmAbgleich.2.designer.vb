@@ -1,0 +1,53 @@
+Partial Class FrmAbgleich
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents PanelOben As System.Windows.Forms.Panel
+    Friend WithEvents CmdDebug As System.Windows.Forms.Button
+    Friend WithEvents CmdDBSync As System.Windows.Forms.Button
+    Friend WithEvents GrpBoxUpload As System.Windows.Forms.GroupBox
+    Friend WithEvents ChkZeitautomatikUpload As System.Windows.Forms.CheckBox
+    Friend WithEvents CmdUpload As System.Windows.Forms.Button
+    Friend WithEvents LblFortschritt As System.Windows.Forms.Label
+    Friend WithEvents PBarFortschritt As System.Windows.Forms.ProgressBar
+    Friend WithEvents GrpBoxDownload As System.Windows.Forms.GroupBox
+    Friend WithEvents CmdDownloadAbbruch As System.Windows.Forms.Button
+    Friend WithEvents ChkZeitautomatikDownload As System.Windows.Forms.CheckBox
+    Friend WithEvents CmdDownload As System.Windows.Forms.Button
+    Friend WithEvents CmdUploadAbbruch As System.Windows.Forms.Button
+    Friend WithEvents ChkMediaabarbeiten As System.Windows.Forms.CheckBox
+    Friend WithEvents BGWUP_ArtikelKategorien As System.ComponentModel.BackgroundWorker
+    Friend WithEvents Menueleiste As System.Windows.Forms.MenuStrip
+    Friend WithEvents ToolStripMenuItemSchliessen As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItemFragezeichen As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItemHilfedateiAufrufen As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItemProtokollordnerÖffnen As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents PanelMenü As System.Windows.Forms.Panel
+    Friend WithEvents CmdAdressdublette As System.Windows.Forms.Button
+    Friend WithEvents PanelStatusleiste As System.Windows.Forms.Panel
+    Friend WithEvents StatusLeiste As System.Windows.Forms.StatusStrip
+    Friend WithEvents Statusleiste_Webshoplink As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents CmdMediaQueue As System.Windows.Forms.Button
+    Friend WithEvents BGWUP_Artikel As System.ComponentModel.BackgroundWorker
+    Friend WithEvents BGWDown_VPO As System.ComponentModel.BackgroundWorker
+    Friend WithEvents ToolStripMenuItemMaximaleProtokollierung As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents BGWDown_Adresse As System.ComponentModel.BackgroundWorker
+    Friend WithEvents SplitContainerDownUp As System.Windows.Forms.SplitContainer
+    Friend WithEvents DGVDownload As System.Windows.Forms.DataGridView
+    Friend WithEvents PanelDgvDownHeader As System.Windows.Forms.Panel
+    Friend WithEvents LblDGVDown_Header As System.Windows.Forms.Label
+    Friend WithEvents PanelDgvDownStatusbar As System.Windows.Forms.Panel
+    Friend WithEvents LblDGVDown_Statusbar As System.Windows.Forms.Label
+    Friend WithEvents ImageListDGVFarben As System.Windows.Forms.ImageList
+    Friend WithEvents DGVDownload_ID As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents DGVDownload_Uhrzeit As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents DGVDownload_Fehlerstatus As System.Windows.Forms.DataGridViewImageColumn
+    Friend WithEvents DGVDownload_Ereignis As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents DGVUpload As System.Windows.Forms.DataGridView
+    Friend WithEvents DataGridViewTextBoxColumn1 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn2 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewImageColumn1 As System.Windows.Forms.DataGridViewImageColumn
+    Friend WithEvents DataGridViewTextBoxColumn3 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents PanelDgvUpStatusbar As System.Windows.Forms.Panel
+    Friend WithEvents LblDGVUp_Statusbar As System.Windows.Forms.Label
+    Friend WithEvents PanelDgvUpHeader As System.Windows.Forms.Panel
+End Class
