@@ -5,7 +5,6 @@ Imports MySql.Data.MySqlClient
 Imports PureComponents.EntrySet
 Imports PureComponents.VatValidator
 Imports SautinSoft
-Imports wrdw = Interop.BpNT
 
 
 Partial Public Class FrmAbgleich

@@ -1,0 +1,37 @@
+#!/usr/bin/env bash
+# Installs and starts what the program and its tests need on a fresh Debian machine (root, no systemd):
+# Mono, Xvfb, Firebird 3 (server on 127.0.0.1:3050, SYSDBA/masterkey; embedded through libfbclient.so.2)
+# and MariaDB on 127.0.0.1:3306. Safe to run again.
+set -euo pipefail
+export DEBIAN_FRONTEND=noninteractive
+FB_PASSWORD="${FB_PASSWORD:-masterkey}"
+
+need=""
+command -v mono >/dev/null || need="$need mono-complete"
+command -v xvfb-run >/dev/null || need="$need xvfb xauth"
+[ -x /usr/sbin/fbguard ] || need="$need firebird3.0-server"
+command -v mariadbd >/dev/null || need="$need mariadb-server"
+if [ -n "$need" ]; then
+  echo "firebird3.0-server shared/firebird/sysdba_password/first_install password $FB_PASSWORD" | debconf-set-selections
+  apt-get update -qq
+  apt-get install -y -qq $need >/dev/null
+fi
+
+if ! (exec 3<>/dev/tcp/127.0.0.1/3050) 2>/dev/null; then
+  echo "create or alter user SYSDBA password '$FB_PASSWORD';" \
+    | isql-fb -q -user SYSDBA /var/lib/firebird/3.0/system/security3.fdb
+  install -d -o firebird -g firebird -m 0770 /run/firebird3.0 /tmp/firebird /var/log/firebird
+  chown -R firebird:firebird /var/lib/firebird/3.0 /tmp/firebird
+  runuser -u firebird -- /usr/sbin/fbguard -daemon -forever -pidfile /run/firebird3.0/fbguard.pid
+  for i in $(seq 1 50); do (exec 3<>/dev/tcp/127.0.0.1/3050) 2>/dev/null && break; sleep 0.2; done
+fi
+(exec 3<>/dev/tcp/127.0.0.1/3050) 2>/dev/null || { echo "firebird failed to start"; exit 1; }
+
+if ! mariadb-admin --socket=/run/mysqld/mysqld.sock ping >/dev/null 2>&1; then
+  install -d -o mysql -g root -m 0755 /run/mysqld
+  [ -d /var/lib/mysql/mysql ] || mariadb-install-db --user=mysql --datadir=/var/lib/mysql >/dev/null
+  nohup /usr/sbin/mariadbd --user=mysql --bind-address=127.0.0.1 --port=3306 \
+    --socket=/run/mysqld/mysqld.sock --pid-file=/run/mysqld/mysqld.pid >/tmp/mariadb.log 2>&1 &
+  for i in $(seq 1 100); do mariadb-admin --socket=/run/mysqld/mysqld.sock ping >/dev/null 2>&1 && break; sleep 0.2; done
+fi
+mariadb-admin --socket=/run/mysqld/mysqld.sock ping >/dev/null
