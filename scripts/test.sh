@@ -15,6 +15,7 @@ read -r total errors failed skipped < <(sed 's/\xEF\xBB\xBF//g' "$LOG" |
   awk 'match($0, /Total: *[0-9]+, Errors: *[0-9]+, Failed: *[0-9]+, Skipped: *[0-9]+/) {
          split(substr($0, RSTART, RLENGTH), a, /[^0-9]+/); t+=a[2]; e+=a[3]; f+=a[4]; s+=a[5]; n++ }
        END { if (n) print t, e, f, s; else print "x x x x" }')
+if [ "$total" = x ] && grep -q 'Total: 0$' "$LOG"; then total=0 errors=0 failed=0 skipped=0; fi
 rm -f "$LOG"
 if [ "$total" = x ]; then echo "0 passed, 1 failed"; exit $(( rc == 0 ? 1 : rc )); fi
 passed=$(( total - failed - skipped )); failed=$(( failed + errors ))
