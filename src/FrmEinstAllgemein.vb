@@ -340,7 +340,7 @@ Public Class FrmEinstAllgemein
                 End If
             Case Is = "SYNCARTIKEL_ALLGEMEIN"
                 If EinstFormName = EinstFormluarAufrufName.ARTIKELALLGEMEIN Then Exit Sub
-                Open_Form_by_Name_in_Splitcontainer("FrmEinstSyncArtikelAllgemein", "ARTIKELALLGEMEIN")
+                Open_Form_by_Name_in_Splitcontainer("FrmEinstSyncArtikAllgemein", "ARTIKELALLGEMEIN")
             Case Is = "SYNCARTIKEL_UPLOAD"
                 If EinstFormName = EinstFormluarAufrufName.ARTIKELUPLOAD Then Exit Sub
                 Open_Form_by_Name_in_Splitcontainer("FrmEinstSync", "ARTIKELUPLOAD")

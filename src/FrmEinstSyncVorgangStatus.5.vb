@@ -160,7 +160,7 @@ Partial Public Class FrmEinstSyncVorgangStatus
 
             ' Alle koventionelle Status Controls
 
-            For Each ctl In AlleControls
+            For Each ctl As System.Windows.Forms.Control In AlleControls
                 ' Only controls tagged "FORMEL" refresh the preview on text change, so a new
                 ' formula box needs this tag.
                 If Not IsNothing(ctl.Tag) AndAlso ctl.Tag.ToString = "FORMEL" Then

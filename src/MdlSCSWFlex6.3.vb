@@ -272,10 +272,7 @@ skipupdate:
         End If
 
         neueZuweisungen.Add("ANSPRECHPARTNER;VNA;VORNAME;customer.customeraddress_first_name;False")
-        ' The text goes in through a parameter, so '' '' is stored exactly as written, with the
-        ' doubled apostrophes. It is not turned back into one quote the way a SQL literal would
-        ' be.
-        neueZuweisungen.Add("ANSPRECHPARTNER;ANSP;ANSPRECHPARTNER;customer.customeraddress_first_name + '' '' + customer.customeraddress_last_name;False")
+        neueZuweisungen.Add("ANSPRECHPARTNER;ANSP;ANSPRECHPARTNER;customer.customeraddress_first_name + ' ' + customer.customeraddress_last_name;False")
 
         neueZuweisungen.Add("VORGANGPOSITION;LEISTDAT;LEISTUNGSDATUM;date(orderlineitem.order_order_date_time);False")
         ' The date part uses the raw order time, while the time part has two hours added.

@@ -1,0 +1,102 @@
+Imports System.Diagnostics
+Imports System.Windows.Forms
+Imports FirebirdSql.Data.FirebirdClient
+Imports ShopConnectFlex6
+Imports Xunit
+
+''' <summary>
+''' Dialoge und Fenster, die der Rest des Programms öffnet: Versionsprüfung (FrmCheckforUpdates wie
+''' FrmHauptForm sie aufruft), Kennwortabfrage (FrmPasswordInputBox wie der Abgleich sie benutzt) und
+''' Voraussetzungen prüfen (PRECHECKOK, ohne das Artikel- und Bestellabgleich verweigert werden).
+''' Braucht eine X-Anzeige (xvfb-run), Firebird embedded und MariaDB auf 127.0.0.1.
+''' </summary>
+Public Class WindowTests
+
+    Private Shared Sub NeueDatenbank()
+        If Protokoll Is Nothing Then Protokolldatei_erstellen()
+        If FB_Tabellen IsNot Nothing Then FB_Tabellen.Dispose()
+        FBHashProgrammParameter.Clear()
+        Dim Datei As String = Path.Combine(Path.GetTempPath(), "sc6_win_" & Guid.NewGuid.ToString("N"), "ShopConnectFlex6.FDB")
+        FBcsb = New FbConnectionStringBuilder("ServerType=1;User=SYSDBA;Password=masterkey;Charset=UTF8;ClientLibrary=libfbclient.so.2;Database=" & Datei)
+        Assert.True(FBConnectToDatabase(FBcsb.ToString))
+    End Sub
+
+    ''' <summary>Zeigt FrmCheckforUpdates still, wie FrmHauptForm_Load es tut, und gibt sein Ergebnis.</summary>
+    Private Shared Function StilleVersionspruefung(URL As String, EigeneVersion As Integer) As DialogResult
+        Updatecheck.CheckforFull = True
+        Updatecheck.CheckforBeta = False
+        Updatecheck.URL_PHP_FULL = URL
+        Updatecheck.ChangeURLPath = ""
+        Updatecheck.CurrentFullVersion = EigeneVersion
+        Updatecheck.Silent = True
+        Using Fenster As New FrmCheckforUpdates
+            Return Fenster.ShowDialog()
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub Versionspruefung_meldet_Yes_nur_bei_hoeherer_Version_des_Servers()
+        If Protokoll Is Nothing Then Protokolldatei_erstellen()
+        Dim Datei As String = Path.Combine(Path.GetTempPath(), "sc6_version_" & Guid.NewGuid.ToString("N") & ".txt")
+        File.WriteAllText(Datei, "6065" & vbLf)
+        Dim URL As String = New Uri(Datei).AbsoluteUri
+
+        Assert.Equal(DialogResult.Yes, StilleVersionspruefung(URL, 6064))
+        Assert.Equal(DialogResult.No, StilleVersionspruefung(URL, 6065))
+        ' ein fehlgeschlagener Abruf zählt als "keine neue Version"
+        Assert.Equal(DialogResult.No, StilleVersionspruefung(New Uri(Datei & ".fehlt").AbsoluteUri, 6064))
+    End Sub
+
+    <Fact>
+    Public Sub Kennwortabfrage_nimmt_das_Vorgabekennwort_an_und_weist_ein_anderes_ab()
+        ' Wie im Abgleich: Vorgabe ins Label, ShowDialog; dieselbe Instanz wird wieder benutzt.
+        Using Box As New FrmPasswordInputBox
+            Box.lblKennwortVorgabe.Text = "Geheim1"
+            Dim Eingabe As String = ""
+            AddHandler Box.VisibleChanged, Sub()
+                                               If Box.Visible Then Box.BeginInvoke(Sub()
+                                                                                       Box.TxtKennwort.Text = Eingabe
+                                                                                       Box.CmdOK.PerformClick()
+                                                                                   End Sub)
+                                           End Sub
+            Eingabe = "geheim1"
+            Assert.Equal(DialogResult.No, Box.ShowDialog())
+            Eingabe = "Geheim1"
+            Assert.Equal(DialogResult.OK, Box.ShowDialog())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Voraussetzungen_pruefen_setzt_PRECHECKOK_nur_wenn_alle_Pruefungen_bestehen()
+        NeueDatenbank()
+        Const Shopdatenbank As String = "prechecktest"
+        Dim Skript As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "..", "stubs", "shop", "setup.sh")
+        Dim P As Process = Process.Start(New ProcessStartInfo("bash", """" & Skript & """ " & Shopdatenbank) With {.UseShellExecute = False})
+        P.WaitForExit()
+        Assert.Equal(0, P.ExitCode)
+        MySQLVerbindung_Trennen()
+        FBSetProgrammParameter("MYSQLSERVERIP", FBProgramParameterType.STRING, "127.0.0.1")
+        FBSetProgrammParameter("MYSQLPORT", FBProgramParameterType.STRING, "3306")
+        FBSetProgrammParameter("MYSQLUSERID", FBProgramParameterType.STRING, "shop")
+        FBSetProgrammParameter("MYSQLPASSWORD", FBProgramParameterType.STRING, "shop")
+        FBSetProgrammParameter("MYSQLDATABASE", FBProgramParameterType.STRING, Shopdatenbank)
+        FBSetProgrammParameter("PRECHECKOK", FBProgramParameterType.BOOLEAN, True)
+        Dim AlteVersion As Integer = SWVersioninteger
+        Try
+            Using Pruefung As New FrmVoraussetzungenPrüfen
+                ' alles erreichbar, aber der Shop ist älter als 6320
+                SWVersioninteger = 6310
+                Assert.False(Pruefung.Voraussetzungen_Pruefen())
+                Assert.False(CBool(FBGetProgrammParameter("PRECHECKOK", FBProgramParameterType.BOOLEAN, "APPPARAMETER", Nothing)))
+
+                SWVersioninteger = 6500
+                Assert.True(Pruefung.Voraussetzungen_Pruefen())
+                Assert.True(CBool(FBGetProgrammParameter("PRECHECKOK", FBProgramParameterType.BOOLEAN, "APPPARAMETER", Nothing)))
+            End Using
+        Finally
+            SWVersioninteger = AlteVersion
+            MySQLVerbindung_Trennen()
+        End Try
+    End Sub
+
+End Class
