@@ -1,14 +1,19 @@
 ''' <summary>
-''' Lädt das Fernwartungsprogramm vom Downloadserver des Herstellers in den Temp-Ordner, zeigt dabei
-''' den Fortschritt und startet es danach.
+''' Lädt das Fernwartungsprogramm in den Temp-Ordner, zeigt dabei den Fortschritt und startet es danach.
+''' Nothing in the code names the download address, so it is the setting FERNWARTUNGURL; while that is
+''' empty, the window says so.
 ''' </summary>
 Public Class FrmDownload
 
-    Private Const FernwartungURL As String = "https://downloads.example/Dateien/V5/Fernwartung.exe"
     Private WithEvents Client As System.Net.WebClient
     Private Zieldatei As String
 
     Public Sub Fernwartung_starten()
+        Dim FernwartungURL As String = FBGetProgrammParameter("FERNWARTUNGURL", FBProgramParameterType.STRING).ToString
+        If FernwartungURL = "" Then
+            MessageBox.Show("Für die Fernwartung ist keine Downloadadresse hinterlegt (Einstellung FERNWARTUNGURL).", "Fernwartung", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Exit Sub
+        End If
         Zieldatei = IO.Path.Combine(IO.Path.GetTempPath, "Fernwartung.exe")
         LblDatei.Text = "Fernwartung wird geladen: " & FernwartungURL
         PBFortschritt.Value = 0
