@@ -368,8 +368,15 @@ Namespace PureComponents.EntrySet.Controls
 
     Public Class TabControl
         Inherits System.Windows.Forms.TabControl
+        Implements ISupportInitialize
 
         Public Property Style As New TabControlStyle
+
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+        End Sub
+
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
+        End Sub
         Public ReadOnly Property Pages As PageCollection
 
         Public Sub New()
