@@ -223,19 +223,19 @@ Public Module mdlFBDatenbank
     Public Sub FBSetProgrammParameter(Parametername As String, Typ As FBProgramParameterType, Wert As Object, Optional Tabellenname As String = "APPPARAMETER", Optional FBTrans As FbTransaction = Nothing)
         Dim Text As Object = DBNull.Value
         Dim Datum As Object = DBNull.Value
-        Select Case Typ
-            Case FBProgramParameterType.DATE
-                Datum = CDate(Wert)
-            Case FBProgramParameterType.INTEGER
-                Text = CLng(Wert).ToString(CultureInfo.InvariantCulture)
-            Case FBProgramParameterType.DOUBLE
-                Text = CDbl(Wert).ToString(CultureInfo.InvariantCulture)
-            Case FBProgramParameterType.BOOLEAN
-                Text = CBool(Wert).ToString
-            Case Else
-                Text = If(IsNothing(Wert), "", Wert.ToString)
-        End Select
         Try
+            Select Case Typ
+                Case FBProgramParameterType.DATE
+                    Datum = CDate(Wert)
+                Case FBProgramParameterType.INTEGER
+                    Text = CLng(Wert).ToString(CultureInfo.InvariantCulture)
+                Case FBProgramParameterType.DOUBLE
+                    Text = CDbl(Wert).ToString(CultureInfo.InvariantCulture)
+                Case FBProgramParameterType.BOOLEAN
+                    Text = CBool(Wert).ToString
+                Case Else
+                    Text = If(IsNothing(Wert), "", Wert.ToString)
+            End Select
             Using cmd As New FbCommand("UPDATE OR INSERT INTO " & Tabellenname & " (PARANAME, STRINGVALUE, DATEVALUE) VALUES (@PARANAME, @STRINGVALUE, @DATEVALUE) MATCHING (PARANAME)", FB_Tabellen, FBTrans)
                 cmd.Parameters.AddWithValue("@PARANAME", Parametername.ToUpper)
                 cmd.Parameters.AddWithValue("@STRINGVALUE", Text)
