@@ -7,7 +7,7 @@ export MONO_IOMAP=all
 dotnet build tests/ShopConnectFlex6.Tests/ShopConnectFlex6.Tests.vbproj -nologo -v:q || { echo "0 passed, 1 failed"; exit 1; }
 XUNIT="${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
 LOG="$(mktemp)"
-xvfb-run -a mono --debug "$XUNIT" tests/ShopConnectFlex6.Tests/bin/Debug/net48/ShopConnectFlex6.Tests.dll \
+timeout -k 10 2400 xvfb-run -a mono --debug "$XUNIT" tests/ShopConnectFlex6.Tests/bin/Debug/net48/ShopConnectFlex6.Tests.dll \
   -nologo -nocolor -parallel none >"$LOG" 2>&1
 rc=$?
 sed 's/\xEF\xBB\xBF//g' "$LOG"
