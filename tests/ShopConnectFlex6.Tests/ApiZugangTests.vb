@@ -1,4 +1,3 @@
-Imports System.Diagnostics
 Imports System.Reflection
 Imports System.Windows.Forms
 Imports ShopConnectFlex6
@@ -14,16 +13,8 @@ Public Class ApiZugangTests
     Private Const Datenbank As String = "sc6_apitest"
 
     Public Sub New()
-        Dim Skript As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "..", "stubs", "shop", "setup.sh")
-        Dim P As Process = Process.Start(New ProcessStartInfo("bash", """" & Skript & """ " & Datenbank) With {.UseShellExecute = False})
-        P.WaitForExit()
-        Assert.Equal(0, P.ExitCode)
-        Dim Datei As String = IO.Path.Combine(IO.Path.GetTempPath(), "sc6_api_" & Guid.NewGuid.ToString("N") & ".fdb")
-        Assert.True(FBConnectToDatabase("ServerType=1;User=SYSDBA;Password=masterkey;ClientLibrary=libfbclient.so.2;Database=" & Datei))
-        FBSetProgrammParameter("MYSQLSERVERIP", FBProgramParameterType.STRING, "127.0.0.1")
-        FBSetProgrammParameter("MYSQLUSERID", FBProgramParameterType.STRING, "shop")
-        FBSetProgrammParameter("MYSQLPASSWORD", FBProgramParameterType.STRING, "shop")
-        FBSetProgrammParameter("MYSQLDATABASE", FBProgramParameterType.STRING, Datenbank)
+        NeueDatenbank()
+        ShopDatenbank(Datenbank)
         Assert.Equal("", MySQLConnectToDatabase(GetMySQLZugangsdaten(True), False))
     End Sub
 

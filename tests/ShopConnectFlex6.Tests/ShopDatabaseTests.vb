@@ -1,28 +1,17 @@
-Imports System.Diagnostics
-Imports MySql.Data.MySqlClient
 Imports ShopConnectFlex6
 Imports Xunit
 
 ''' <summary>
 ''' Shop database layer (mdlMySQLDatenbank) against the real MariaDB on 127.0.0.1:3306. Each run loads
-''' a fresh stand-in shop database "shoptest" with stubs/shop/setup.sh (root through the socket).
-''' The settings are stored in the program's own Firebird database through FBSetProgrammParameter.
+''' a fresh stand-in shop database "shoptest" (Testumgebung.ShopDatenbank).
 ''' </summary>
 Public Class ShopDatabaseTests
 
     Private Const Datenbank As String = "shoptest"
 
     Public Sub New()
-        Dim Skript As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "..", "stubs", "shop", "setup.sh")
-        Dim P As Process = Process.Start(New ProcessStartInfo("bash", """" & Skript & """ " & Datenbank) With {.UseShellExecute = False})
-        P.WaitForExit()
-        Assert.Equal(0, P.ExitCode)
-        MySQLVerbindung_Trennen()
-        FBSetProgrammParameter("MYSQLSERVERIP", FBProgramParameterType.STRING, "127.0.0.1")
-        FBSetProgrammParameter("MYSQLPORT", FBProgramParameterType.STRING, "3306")
-        FBSetProgrammParameter("MYSQLUSERID", FBProgramParameterType.STRING, "shop")
-        FBSetProgrammParameter("MYSQLPASSWORD", FBProgramParameterType.STRING, "shop")
-        FBSetProgrammParameter("MYSQLDATABASE", FBProgramParameterType.STRING, Datenbank)
+        NeueDatenbank()
+        ShopDatenbank(Datenbank)
     End Sub
 
     <Fact>

@@ -19,8 +19,9 @@ Public Module Testumgebung
         If Protokoll Is Nothing Then Protokolldatei_erstellen()
         If FB_Tabellen IsNot Nothing Then FB_Tabellen.Dispose()
         FBHashProgrammParameter.Clear()
+        ' without the pool: its clean-up of embedded connections at the end of the run hangs at times under Mono
         Dim Datei As String = Path.Combine(Path.GetTempPath(), "sc6_" & Guid.NewGuid.ToString("N"), "ShopConnectFlex6.FDB")
-        FBcsb = New FbConnectionStringBuilder("ServerType=1;User=SYSDBA;Password=masterkey;Charset=UTF8;ClientLibrary=libfbclient.so.2;Database=" & Datei)
+        FBcsb = New FbConnectionStringBuilder("ServerType=1;User=SYSDBA;Password=masterkey;Charset=UTF8;ClientLibrary=libfbclient.so.2;Pooling=false;Database=" & Datei)
         Assert.True(FBConnectToDatabase(FBcsb.ToString))
     End Sub
 

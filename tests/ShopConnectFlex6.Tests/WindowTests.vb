@@ -1,6 +1,4 @@
-Imports System.Diagnostics
 Imports System.Windows.Forms
-Imports FirebirdSql.Data.FirebirdClient
 Imports ShopConnectFlex6
 Imports Xunit
 
@@ -12,13 +10,8 @@ Imports Xunit
 ''' </summary>
 Public Class WindowTests
 
-    Private Shared Sub NeueDatenbank()
-        If Protokoll Is Nothing Then Protokolldatei_erstellen()
-        If FB_Tabellen IsNot Nothing Then FB_Tabellen.Dispose()
-        FBHashProgrammParameter.Clear()
-        Dim Datei As String = Path.Combine(Path.GetTempPath(), "sc6_win_" & Guid.NewGuid.ToString("N"), "ShopConnectFlex6.FDB")
-        FBcsb = New FbConnectionStringBuilder("ServerType=1;User=SYSDBA;Password=masterkey;Charset=UTF8;ClientLibrary=libfbclient.so.2;Database=" & Datei)
-        Assert.True(FBConnectToDatabase(FBcsb.ToString))
+    Public Sub New()
+        NeueDatenbank()
     End Sub
 
     ''' <summary>Zeigt FrmCheckforUpdates still, wie FrmHauptForm_Load es tut, und gibt sein Ergebnis.</summary>
@@ -36,7 +29,6 @@ Public Class WindowTests
 
     <Fact>
     Public Sub Versionspruefung_meldet_Yes_nur_bei_hoeherer_Version_des_Servers()
-        If Protokoll Is Nothing Then Protokolldatei_erstellen()
         Dim Datei As String = Path.Combine(Path.GetTempPath(), "sc6_version_" & Guid.NewGuid.ToString("N") & ".txt")
         File.WriteAllText(Datei, "6065" & vbLf)
         Dim URL As String = New Uri(Datei).AbsoluteUri
@@ -68,18 +60,7 @@ Public Class WindowTests
 
     <Fact>
     Public Sub Voraussetzungen_pruefen_setzt_PRECHECKOK_nur_wenn_alle_Pruefungen_bestehen()
-        NeueDatenbank()
-        Const Shopdatenbank As String = "prechecktest"
-        Dim Skript As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "..", "stubs", "shop", "setup.sh")
-        Dim P As Process = Process.Start(New ProcessStartInfo("bash", """" & Skript & """ " & Shopdatenbank) With {.UseShellExecute = False})
-        P.WaitForExit()
-        Assert.Equal(0, P.ExitCode)
-        MySQLVerbindung_Trennen()
-        FBSetProgrammParameter("MYSQLSERVERIP", FBProgramParameterType.STRING, "127.0.0.1")
-        FBSetProgrammParameter("MYSQLPORT", FBProgramParameterType.STRING, "3306")
-        FBSetProgrammParameter("MYSQLUSERID", FBProgramParameterType.STRING, "shop")
-        FBSetProgrammParameter("MYSQLPASSWORD", FBProgramParameterType.STRING, "shop")
-        FBSetProgrammParameter("MYSQLDATABASE", FBProgramParameterType.STRING, Shopdatenbank)
+        ShopDatenbank("prechecktest")
         FBSetProgrammParameter("PRECHECKOK", FBProgramParameterType.BOOLEAN, True)
         Dim AlteVersion As Integer = SWVersioninteger
         Try
