@@ -8,15 +8,6 @@ Imports Xunit
 ''' </summary>
 Public Class FirebirdTests
 
-    Private Shared Sub NeueDatenbank()
-        If Protokoll Is Nothing Then Protokolldatei_erstellen()
-        If FB_Tabellen IsNot Nothing Then FB_Tabellen.Dispose()
-        FBHashProgrammParameter.Clear()
-        Dim Datei As String = Path.Combine(Path.GetTempPath(), "sc6_fb_" & Guid.NewGuid.ToString("N"), "ShopConnectFlex6.FDB")
-        FBcsb = New FbConnectionStringBuilder("ServerType=1;User=SYSDBA;Password=masterkey;Charset=UTF8;ClientLibrary=libfbclient.so.2;Database=" & Datei)
-        Assert.True(FBConnectToDatabase(FBcsb.ToString))
-    End Sub
-
     <Fact>
     Public Sub Einstellungen_jedes_Typs_werden_zurueckgelesen()
         NeueDatenbank()
