@@ -28,15 +28,15 @@ Public Module mdlAllgemein
     End Enum
 
     ''' <summary>Die UserState-Rückmeldung eines BackgroundWorkers.</summary>
-    Public Class BGWProgress
+    Public Structure BGWProgress
         Public Art As BGWProgressArt
         Public Counter As Integer
         Public Rekordanzahl As Integer
-        Public Labeltext As String = ""
-        Public Meldung As String = ""
-        Public DGVStatusmeldung As String = ""
-        Public Fehlernummer As String = ""
-    End Class
+        Public Labeltext As String
+        Public Meldung As String
+        Public DGVStatusmeldung As String
+        Public Fehlernummer As String
+    End Structure
 
     ' ---------------------------------------------------------------------------------------------
     ' Protokollstufen. Ein Eintrag mit einer Stufe bis 10 ist ein Detaileintrag: er wird nur

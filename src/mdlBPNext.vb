@@ -326,19 +326,15 @@ Public Module mdlBPNext
 
     Public Function BPAdressen_Initialisieren(Optional MitInit As Boolean = True, Optional Neu As Boolean = False) As Boolean
         If Not BPTabelle_Oeffnen(BPAdressen, "Adressen", "ADRESSEN", Neu) Then Return False
-        If MitInit Then
-            BPAdressen_AdrNr = BPAdressen.Fields("AdrNr")
-            BPAdressen_Suchbeg = BPAdressen.Fields("Suchbeg")
-        End If
+        BPAdressen_AdrNr = BPAdressen.Fields("AdrNr")
+        BPAdressen_Suchbeg = BPAdressen.Fields("Suchbeg")
         Return True
     End Function
 
     Public Function BPVorgang_Initialisieren(Optional MitInit As Boolean = True) As Boolean
         If Not BPTabelle_Oeffnen(BPVorgang, "Vorgang", "VORGANG", False) Then Return False
-        If MitInit Then
-            BPVorgang_BelegNr = BPVorgang.Fields("BelegNr")
-            BPSelFeldVorgang = BPSelFelder(BPVorgang)
-        End If
+        BPVorgang_BelegNr = BPVorgang.Fields("BelegNr")
+        If MitInit Then BPSelFeldVorgang = BPSelFelder(BPVorgang)
         Return True
     End Function
 
@@ -371,10 +367,8 @@ Public Module mdlBPNext
 
     Public Function BPAnschriften_Initialisieren(Optional MitInit As Boolean = True, Optional Neu As Boolean = False) As Boolean
         If Not BPTabelle_Oeffnen(BPAnschriften, "Anschriften", "ANSCHRIFTEN", Neu) Then Return False
-        If MitInit Then
-            BPAnschriften_AdrNr = BPAnschriften.Fields("AdrNr")
-            BPAnschriften_AnsNr = BPAnschriften.Fields("AnsNr")
-        End If
+        BPAnschriften_AdrNr = BPAnschriften.Fields("AdrNr")
+        BPAnschriften_AnsNr = BPAnschriften.Fields("AnsNr")
         Return True
     End Function
 
@@ -385,11 +379,9 @@ Public Module mdlBPNext
 
     Public Function BPAnsprechpartner_Initialisieren(Optional MitInit As Boolean = True, Optional Neu As Boolean = False) As Boolean
         If Not BPTabelle_Oeffnen(BPAnsprechpartner, "Ansprechpartner", "ANSPRECHPARTNER", Neu) Then Return False
-        If MitInit Then
-            BPAnsprechpartner_AdrNr = BPAnsprechpartner.Fields("AdrNr")
-            BPAnsprechpartner_AnsNr = BPAnsprechpartner.Fields("AnsNr")
-            BPAnsprechpartner_AspNr = BPAnsprechpartner.Fields("AspNr")
-        End If
+        BPAnsprechpartner_AdrNr = BPAnsprechpartner.Fields("AdrNr")
+        BPAnsprechpartner_AnsNr = BPAnsprechpartner.Fields("AnsNr")
+        BPAnsprechpartner_AspNr = BPAnsprechpartner.Fields("AspNr")
         Return True
     End Function
 
@@ -435,9 +427,7 @@ Public Module mdlBPNext
 
     Public Function BPDokumente_Initialisieren(Optional MitInit As Boolean = True) As Boolean
         If Not BPTabelle_Oeffnen(BPDokumente, "Dokumente", "DOKUMENTE", False) Then Return False
-        If MitInit Then
-            BPDokumente_Nr = BPDokumente.Fields("Nr")
-        End If
+        BPDokumente_Nr = BPDokumente.Fields("Nr")
         Return True
     End Function
 
@@ -473,10 +463,8 @@ Public Module mdlBPNext
 
     Public Function BPLager_Initialisieren(Optional MitInit As Boolean = True) As Boolean
         If Not BPTabelle_Oeffnen(BPLager, "Lager", "LAGER", False) Then Return False
-        If MitInit Then
-            BPLager_LagNR = BPLager.Fields("LagNr")
-            BPLager_ArtNR = BPLager.Fields("ArtNr")
-        End If
+        BPLager_LagNR = BPLager.Fields("LagNr")
+        BPLager_ArtNR = BPLager.Fields("ArtNr")
         Return True
     End Function
 
@@ -557,9 +545,7 @@ Public Module mdlBPNext
 
     Public Function BPVersandArchiv_Initialisieren(Optional MitInit As Boolean = True) As Boolean
         If Not BPTabelle_Oeffnen(BPVersandArchiv, "VersandArchiv", "VERSANDARCHIV", False) Then Return False
-        If MitInit Then
-            BPVersandarchiv_BelegNr = BPVersandArchiv.Fields("BelegNr")
-        End If
+        BPVersandarchiv_BelegNr = BPVersandArchiv.Fields("BelegNr")
         Return True
     End Function
 
@@ -570,10 +556,8 @@ Public Module mdlBPNext
 
     Public Function BPVorgangArchiv_Initialisieren(Optional MitInit As Boolean = True) As Boolean
         If Not BPTabelle_Oeffnen(BPVorgangArchiv, "VorgangArchiv", "VORGANGARCHIV", False) Then Return False
-        If MitInit Then
-            BPVorgangarchiv_Art = BPVorgangArchiv.Fields("Art")
-            BPVorgangarchiv_Belegnr = BPVorgangArchiv.Fields("BelegNr")
-        End If
+        BPVorgangarchiv_Art = BPVorgangArchiv.Fields("Art")
+        BPVorgangarchiv_Belegnr = BPVorgangArchiv.Fields("BelegNr")
         Return True
     End Function
 
@@ -584,17 +568,13 @@ Public Module mdlBPNext
 
     Public Function BPVorgangPosition_Initialisieren(Optional MitInit As Boolean = True) As Boolean
         If Not BPTabelle_Oeffnen(BPVorgangPosition, "VorgangPosition", "VORGANGPOSITION", False) Then Return False
-        If MitInit Then
-            BPVorgangposition_Belegnr = BPVorgangPosition.Fields("BelegNr")
-        End If
+        BPVorgangposition_Belegnr = BPVorgangPosition.Fields("BelegNr")
         Return True
     End Function
 
     Public Function BPVorgangpositionArchiv_Initialisieren(Optional MitInit As Boolean = True) As Boolean
         If Not BPTabelle_Oeffnen(BPVorgangPositionArchiv, "VorgangPositionArchiv", "VORGANGPOSITIONARCHIV", False) Then Return False
-        If MitInit Then
-            BPVorgangPositionArchiv_Belegnr = BPVorgangPositionArchiv.Fields("BelegNr")
-        End If
+        BPVorgangPositionArchiv_Belegnr = BPVorgangPositionArchiv.Fields("BelegNr")
         Return True
     End Function
 
