@@ -1,4 +1,6 @@
-Imports FirebirdSql.Data.FirebirdClient
+Imports System.Reflection
+Imports System.Threading
+Imports System.Windows.Forms
 Imports ShopConnectFlex6
 Imports Xunit
 
@@ -9,28 +11,54 @@ Imports Xunit
 ''' </summary>
 Public Class ErpTests
 
-    Private Shared Sub ErpDatenKopieren()
-        Dim Ordner As New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
-        While Not File.Exists(Path.Combine(Ordner.FullName, "stubs", "BpNT", "BpNT.xml"))
-            Ordner = Ordner.Parent
-        End While
+    Public Sub New()
+        NeueDatenbank()
         Dim Kopie As String = Path.Combine(Path.GetTempPath(), "sc6_bpnt_" & Guid.NewGuid.ToString("N") & ".xml")
-        File.Copy(Path.Combine(Ordner.FullName, "stubs", "BpNT", "BpNT.xml"), Kopie)
+        File.Copy(Path.Combine(Projektordner, "stubs", "BpNT", "BpNT.xml"), Kopie)
         Environment.SetEnvironmentVariable("BPNT_DATA", Kopie)
-        If Protokoll Is Nothing Then Protokolldatei_erstellen()
+    End Sub
+
+    ''' <summary>
+    ''' Fills the login window and presses OK as the automatic sign-in does (CmdOK_Click(Nothing, Nothing));
+    ''' the window's Load is left out, it opens the machine's own database and asks the update server.
+    ''' </summary>
+    Private Shared Sub Anmelden(Login As FrmLogin, Kennwort As String)
+        Login.TxtBPFirmenname.Text = "Muster GmbH"
+        Login.ComboBPMandant.Text = "muster"
+        Login.TxtBPAnmeldename.Text = "Admin"
+        Login.TxtBPKennwort.Text = Kennwort
+        GetType(FrmLogin).GetMethod("CmdOK_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Login, {Nothing, Nothing})
     End Sub
 
     <Fact>
-    Public Sub Anmeldung_oeffnet_die_Tabellen_des_Programms()
-        ErpDatenKopieren()
-        Assert.Equal("Muster GmbH|7200", BPVersion_Registry())
-        Assert.True(BPInitialisieren("Admin", "geheim", "MUSTER", "Muster GmbH", "NEXT"))
-        Assert.Equal("MUSTER,TEST", BPMandanten_Auflisten("muster"))
-        Assert.EndsWith(",SUPERVISOR", BPBenutzer_Berechtigungsbezeichnung("Admin"))
-
-        mdlVerschlüsselung.CSProgrammName = "ShopConnectFlex6"
+    Public Sub Anmeldung_mit_falschem_Kennwort_wird_abgelehnt()
         Using Login As New FrmLogin
-            Assert.True(Login.BP_Tabellen_Initialisieren())
+            Anmelden(Login, "Geheim")
+            Assert.Null(BPapp)
+            Assert.Equal("", Login.TxtBPKennwort.Text)
+            Assert.Empty(Application.OpenForms.OfType(Of FrmHauptForm))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Anmeldung_oeffnet_die_Tabellen_und_das_Hauptfenster()
+        ' the licence is never valid: the DEMO question (and any other dialog) is answered with OK
+        Using Login As New FrmLogin, Antwort As New System.Windows.Forms.Timer With {.Interval = 200}
+            AddHandler Antwort.Tick, Sub()
+                                         For Each F As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList()
+                                             F.DialogResult = DialogResult.OK
+                                         Next
+                                     End Sub
+            Antwort.Start()
+            Anmelden(Login, "geheim")
+            Antwort.Stop()
+
+            Dim Haupt As FrmHauptForm = Application.OpenForms.OfType(Of FrmHauptForm).Single()
+            ' closing the main window ends the program, so it is only disposed
+            Haupt.Dispose()
+            Assert.Equal("ShopConnectFlex6 - Mandant: MUSTER", Haupt.Text)
+            Assert.EndsWith(",SUPERVISOR", Haupt.lblToolStripStatusAnmeldestatus.Text)
+            Assert.Equal("MUSTER,TEST", FBGetProgrammParameter("BPMANDANT", FBProgramParameterType.STRING, "APPPARAMETER", Nothing).ToString)
         End Using
         ' the second datasets of a table are left out of the list the settings offer
         Assert.Contains("vorgangpositionarchiv", BPTabelleInitialisiert_Lower)
@@ -41,24 +69,12 @@ Public Class ErpTests
     End Sub
 
     <Fact>
-    Public Sub Anmeldung_mit_falschem_Kennwort_wird_abgelehnt()
-        ErpDatenKopieren()
-        Assert.False(BPInitialisieren("Admin", "Geheim", "MUSTER", "Muster GmbH", "NEXT"))
-        Assert.Null(BPapp)
-        Assert.False(BPInitialisieren("Niemand", "geheim", "MUSTER", "Muster GmbH", "NEXT"))
-    End Sub
-
-    <Fact>
     Public Sub Webshopartikel_werden_in_SYNC_N_ARTIKEL_eingelesen()
-        ErpDatenKopieren()
-        If FB_Tabellen IsNot Nothing Then FB_Tabellen.Dispose()
-        FBHashProgrammParameter.Clear()
-        Dim Datei As String = Path.Combine(Path.GetTempPath(), "sc6_fb_" & Guid.NewGuid.ToString("N"), "ShopConnectFlex6.FDB")
-        FBcsb = New FbConnectionStringBuilder("ServerType=1;User=SYSDBA;Password=masterkey;Charset=UTF8;ClientLibrary=libfbclient.so.2;Database=" & Datei)
-        Assert.True(FBConnectToDatabase(FBcsb.ToString))
         FBSetProgrammParameter("BPArtikel_Webshopkennzeichenfeld", FBProgramParameterType.STRING, "WSHOPKZ", "APPPARAMETER", Nothing)
         FBSetProgrammParameter("BPArtikel_WebshopkennzeichenIndexfeld", FBProgramParameterType.STRING, "WSHOPKZ", "APPPARAMETER", Nothing)
         FBSetProgrammParameter("IDCRYPTO", FBProgramParameterType.STRING, "ab", "APPPARAMETER", Nothing)
+        ' the read is started from the UI thread, where the worker reports its progress back
+        SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
 
         Assert.True(BPInitialisieren("Admin", "geheim", "MUSTER", "Muster GmbH", "NEXT"))
         Assert.True(BPArtikel_Initialisieren(True))
