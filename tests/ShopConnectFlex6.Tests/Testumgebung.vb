@@ -19,9 +19,11 @@ Public Module Testumgebung
         If Protokoll Is Nothing Then Protokolldatei_erstellen()
         If FB_Tabellen IsNot Nothing Then FB_Tabellen.Dispose()
         FBHashProgrammParameter.Clear()
-        ' without the pool: its clean-up of embedded connections at the end of the run hangs at times under Mono
-        Dim Datei As String = Path.Combine(Path.GetTempPath(), "sc6_" & Guid.NewGuid.ToString("N"), "ShopConnectFlex6.FDB")
-        FBcsb = New FbConnectionStringBuilder("ServerType=1;User=SYSDBA;Password=masterkey;Charset=UTF8;ClientLibrary=libfbclient.so.2;Pooling=false;Database=" & Datei)
+        ' the Firebird server on 127.0.0.1, not the embedded engine: the embedded engine's detach at the end
+        ' of a run hangs at times under Mono
+        Dim Datei As String = Path.Combine(Path.GetTempPath(), "sc6_" & Guid.NewGuid.ToString("N") & ".FDB")
+        FBcsb = New FbConnectionStringBuilder("DataSource=127.0.0.1;User=SYSDBA;Password=masterkey;Charset=UTF8;Pooling=false;Database=" & Datei)
+        FbConnection.CreateDatabase(FBcsb.ToString, 16384)
         Assert.True(FBConnectToDatabase(FBcsb.ToString))
     End Sub
 
