@@ -87,25 +87,20 @@ Public Class ChilkatRestTests
         Return New KeyValuePair(Of Integer, String)(200, "{""token_type"":""Bearer"",""expires_in"":600,""access_token"":""tok1""}")
     End Function
 
-    ' settings as the program keeps them: Firebird APPPARAMETER (embedded database in the temp folder)
-    Private Shared Sub Einstellungen()
-        If FB_Tabellen Is Nothing Then
-            Dim Datei = Path.Combine(Path.GetTempPath(), "chilkatresttests_" & Guid.NewGuid.ToString("N") & ".fdb")
-            Assert.True(FBConnectToDatabase("ServerType=1;User=SYSDBA;Password=masterkey;Charset=UTF8;ClientLibrary=libfbclient.so.2;Database=" & Datei))
-        End If
-        mdlVerschlüsselung.CSProgrammName = "ShopConnectFlex6"
+    ' settings as the program keeps them (APPPARAMETER); the token expiry as the program's start sets it
+    Public Sub New()
+        NeueDatenbank()
         FBSetProgrammParameter("SHOPADRESSE", FBProgramParameterType.STRING, "https://127.0.0.1")
         FBSetProgrammParameter("APIUsername", FBProgramParameterType.STRING, "admin")
         FBSetProgrammParameter("APIPassword", FBProgramParameterType.PASSWORD, "geheim")
         FBSetProgrammParameter("HTAccessUse", FBProgramParameterType.BOOLEAN, False)
         FBHashProgrammParameter.Clear()
-        Shopware6_ExpireToken = Date.MinValue
+        Shopware6_ExpireToken = DateAdd(DateInterval.Hour, -2, Now)
         SWApiVersion = ""
     End Sub
 
     <Fact>
     Public Sub Token_und_Hersteller_anlegen_gehen_mit_Bearer_ueber_TLS()
-        Einstellungen()
         Using shop As New TestShop(Function(zeile, body) If(zeile.Contains("/api/oauth/token"), Token(zeile, body), New KeyValuePair(Of Integer, String)(204, "")))
             Assert.True(Shopware6_APIGetAccessToken(0))
             Assert.Equal("tok1", Shopware6_AccessToken)
@@ -125,7 +120,6 @@ Public Class ChilkatRestTests
 
     <Fact>
     Public Sub Hersteller_anlegen_mit_403_wird_dreimal_versucht_und_meldet_Fehler()
-        Einstellungen()
         Using shop As New TestShop(Function(zeile, body) If(zeile.Contains("/api/oauth/token"), Token(zeile, body),
                                        New KeyValuePair(Of Integer, String)(403, "{""errors"":[{""status"":""403"",""title"":""Forbidden""}]}")))
             Dim Feldliste As New SortedDictionary(Of String, Object) From {{"s_link", "https://hersteller.example"}}
@@ -136,7 +130,6 @@ Public Class ChilkatRestTests
 
     <Fact>
     Public Sub Token_mit_falschen_Zugangsdaten_gibt_False()
-        Einstellungen()
         Using shop As New TestShop(Function(zeile, body) New KeyValuePair(Of Integer, String)(401,
                                        "{""errors"":[{""code"":""6"",""status"":""401"",""title"":""Unauthorized"",""detail"":""The user credentials were incorrect.""}]}"))
             Assert.False(Shopware6_APIGetAccessToken(0))

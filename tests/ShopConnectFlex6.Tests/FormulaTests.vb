@@ -12,6 +12,7 @@ Imports Xunit
 Public Class FormulaTests
 
     Public Sub New()
+        NeueDatenbank()
         LL19.LL_Initialisieren()
     End Sub
 
@@ -65,8 +66,6 @@ Public Class FormulaTests
 
     <Fact>
     Public Sub Bezeichnerpruefung_ergaenzt_leere_Listen_und_meldet_veraltete()
-        Dim Datei As String = IO.Path.Combine(IO.Path.GetTempPath(), "sc6_formeln_" & Guid.NewGuid.ToString("N") & ".fdb")
-        Assert.True(FBConnectToDatabase("ServerType=1;User=SYSDBA;Password=masterkey;ClientLibrary=libfbclient.so.2;Database=" & Datei))
         Assert.True(FBExecuteSQLNonQuery("insert into Feldzuweisungen (Feldname, Zieltabelle, Feldzuweisung, UsedIdentifiers, UpOrDown, Inaktiv) " &
             "values ('ART', 'VORGANG', 'if(order.order_amount_total>100 and order.order_order_number<>''X'',2,1)', '', 'DOWN', 'False');"))
 

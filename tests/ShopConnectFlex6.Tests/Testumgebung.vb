@@ -20,7 +20,7 @@ Public Module Testumgebung
         If FB_Tabellen IsNot Nothing Then FB_Tabellen.Dispose()
         FBHashProgrammParameter.Clear()
         Dim Datei As String = Path.Combine(Path.GetTempPath(), "sc6_" & Guid.NewGuid.ToString("N"), "ShopConnectFlex6.FDB")
-        FBcsb = New FbConnectionStringBuilder("ServerType=1;User=SYSDBA;Password=masterkey;Charset=UTF8;ClientLibrary=libfbclient.so.2;Database=" & Datei)
+        FBcsb = New FbConnectionStringBuilder("ServerType=1;User=SYSDBA;Password=masterkey;Charset=UTF8;Pooling=false;ClientLibrary=libfbclient.so.2;Database=" & Datei)
         Assert.True(FBConnectToDatabase(FBcsb.ToString))
     End Sub
 
