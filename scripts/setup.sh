@@ -1,7 +1,8 @@
 #!/usr/bin/env bash
 # Installs and starts what the program and its tests need on a fresh Debian machine (root, no systemd):
-# Mono, Xvfb, Firebird 3 (server on 127.0.0.1:3050, SYSDBA/masterkey; embedded through libfbclient.so.2)
-# and MariaDB on 127.0.0.1:3306. Safe to run again.
+# Mono, Xvfb, Firebird 3 (server on 127.0.0.1:3050, SYSDBA/masterkey; embedded through libfbclient.so.2),
+# MariaDB on 127.0.0.1:3306, and socat with a self-signed certificate (stubs/shop/tls.pem) for the TLS front
+# of the shop replacement's API. Safe to run again.
 set -euo pipefail
 export DEBIAN_FRONTEND=noninteractive
 FB_PASSWORD="${FB_PASSWORD:-masterkey}"
@@ -11,6 +12,8 @@ command -v mono >/dev/null || need="$need mono-complete"
 command -v xvfb-run >/dev/null || need="$need xvfb xauth"
 [ -x /usr/sbin/fbguard ] || need="$need firebird3.0-server"
 command -v mariadbd >/dev/null || need="$need mariadb-server"
+command -v socat >/dev/null || need="$need socat"
+command -v openssl >/dev/null || need="$need openssl"
 if [ -n "$need" ]; then
   echo "firebird3.0-server shared/firebird/sysdba_password/first_install password $FB_PASSWORD" | debconf-set-selections
   apt-get update -qq
@@ -35,3 +38,6 @@ if ! mariadb-admin --socket=/run/mysqld/mysqld.sock ping >/dev/null 2>&1; then
   for i in $(seq 1 100); do mariadb-admin --socket=/run/mysqld/mysqld.sock ping >/dev/null 2>&1 && break; sleep 0.2; done
 fi
 mariadb-admin --socket=/run/mysqld/mysqld.sock ping >/dev/null
+
+TLS="$(cd "$(dirname "$0")/.." && pwd)/stubs/shop/tls.pem"
+[ -f "$TLS" ] || { openssl req -x509 -newkey rsa:2048 -nodes -keyout "$TLS.key" -out "$TLS.crt" -days 3650 -subj /CN=127.0.0.1 2>/dev/null; cat "$TLS.key" "$TLS.crt" > "$TLS"; rm -f "$TLS.key" "$TLS.crt"; }

@@ -42,3 +42,88 @@ Public Module Testumgebung
     End Sub
 
 End Module
+
+''' <summary>
+''' The shop replacement's API (stubs/shop/ShopServer) on 127.0.0.1:80 over the shop database Name, behind the
+''' TLS front on 127.0.0.1:443 (socat, as scripts/start.sh starts it), and the program's shop address and API
+''' user pointed at it. Dispose stops both.
+''' </summary>
+Public Class ShopApi
+    Implements IDisposable
+    Private ReadOnly Prozesse As New List(Of Process)
+
+    Public Sub New(Name As String)
+        Dim Ordner As String = Path.Combine(Projektordner, "stubs", "shop")
+        Starten("mono", """" & Path.Combine(Ordner, "ShopServer", "bin", "Debug", "net48", "ShopServer.exe") & """ 80 ""Server=127.0.0.1;Port=3306;Database=" & Name &
+                ";Uid=shop;Pwd=shop;"" """ & Path.Combine(Path.GetTempPath(), "sc6_files_" & Name) & """", 80)
+        Starten("socat", "OPENSSL-LISTEN:443,bind=127.0.0.1,reuseaddr,fork,verify=0,cert=" & Path.Combine(Ordner, "tls.pem") & " TCP:127.0.0.1:80", 443)
+        FBSetProgrammParameter("SHOPADRESSE", FBProgramParameterType.STRING, "http://127.0.0.1")
+        FBSetProgrammParameter("APIUSERNAME", FBProgramParameterType.STRING, "admin")
+        FBSetProgrammParameter("APIPASSWORD", FBProgramParameterType.PASSWORD, "shopware")
+        FBHashProgrammParameter.Clear()
+        Shopware6_ExpireToken = DateAdd(DateInterval.Hour, -2, Now)
+    End Sub
+
+    Private Sub Starten(Programm As String, Argumente As String, Port As Integer)
+        Dim P As Process = Process.Start(New ProcessStartInfo(Programm, Argumente) With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
+        P.BeginOutputReadLine()
+        P.BeginErrorReadLine()
+        Prozesse.Add(P)
+        For i As Integer = 1 To 100
+            Try
+                Using c As New Net.Sockets.TcpClient("127.0.0.1", Port)
+                    Return
+                End Using
+            Catch
+                Threading.Thread.Sleep(100)
+            End Try
+        Next
+        Throw New TimeoutException(Programm & " answers not on port " & Port)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        For Each P As Process In Prozesse
+            Try
+                P.Kill()
+                P.WaitForExit(5000)
+            Catch
+            End Try
+        Next
+    End Sub
+
+End Class
+
+''' <summary>
+''' Answers the program's message boxes during a test as a user would: a timer on the test's UI thread, which
+''' also ticks inside a box's modal loop, clicks the button whose text starts with the next answer (the last
+''' one is kept; Mono's boxes say OK, Cancel, Yes, No) and keeps each box's text in Texte.
+''' </summary>
+Public Class Meldungen
+    Implements IDisposable
+    Public ReadOnly Texte As New List(Of String)
+    Private ReadOnly Antworten As Queue(Of String)
+    Private Antwort As String
+    Private WithEvents Uhr As New System.Windows.Forms.Timer With {.Interval = 100}
+
+    Public Sub New(ParamArray Antworten As String())
+        Me.Antworten = New Queue(Of String)(Antworten)
+        Antwort = If(Antworten.Length > 0, Antworten(0), "OK")
+        Uhr.Start()
+    End Sub
+
+    Private Sub Uhr_Tick(sender As Object, e As EventArgs) Handles Uhr.Tick
+        For Each Box As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form).ToList
+            If Not Box.GetType.Name.Contains("MessageBox") OrElse Not Box.Visible Then Continue For
+            Dim Feld = Box.GetType.GetField("msgbox_text", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+            Texte.Add(Box.Text & ": " & If(Feld Is Nothing, "", CStr(Feld.GetValue(Box))))
+            If Antworten.Count > 0 Then Antwort = Antworten.Dequeue
+            Dim Knopf = Box.Controls.OfType(Of System.Windows.Forms.Button).FirstOrDefault(Function(b) b.Text.Replace("&", "").StartsWith(Antwort, StringComparison.OrdinalIgnoreCase))
+            If Knopf Is Nothing Then Box.Close() Else Knopf.PerformClick()
+        Next
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Uhr.Dispose()
+    End Sub
+
+End Class
