@@ -32,14 +32,15 @@ Public Module MdlLoginAllgemein
     ''' <summary>
     ''' Baut FBcsb: die eingebettete Datenbank CommonAppDataFolder\Datenbank\&lt;CSProgrammName&gt;.FDB,
     ''' oder eine Verbindung zum Firebird Server, wenn im selben Ordner die Datei shopconnectflex.ini
-    ''' liegt (Zeilen Server=, Port=, Database= (Alias), User=, Password=).
+    ''' liegt (Zeilen Server=, Port=, Database= (Alias), User=, Password=). Ohne Verbindungspool: dessen
+    ''' Aufräumen beim Programmende kehrt unter Mono nicht zurück.
     ''' </summary>
     Public Sub FB_Database_Connectionstring()
         Dim Ordner As String = Path.Combine(CommonAppDataFolder, "Datenbank")
         Dim IniDatei As String = Path.Combine(Ordner, "shopconnectflex.ini")
         Directory.CreateDirectory(Ordner)
 
-        FBcsb = New FbConnectionStringBuilder With {.UserID = "SYSDBA", .Password = "masterkey", .Charset = "UTF8", .Dialect = 3}
+        FBcsb = New FbConnectionStringBuilder With {.UserID = "SYSDBA", .Password = "masterkey", .Charset = "UTF8", .Dialect = 3, .Pooling = False}
 
         If File.Exists(IniDatei) Then
             Dim Werte As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
