@@ -22,6 +22,7 @@ Partial Class FrmVoraussetzungenPrüfen
         Me.PanelOben = New System.Windows.Forms.Panel()
         Me.LblUeberschrift = New System.Windows.Forms.Label()
         Me.CmdPruefen = New System.Windows.Forms.Button()
+        Me.CmdSchliessen = New System.Windows.Forms.Button()
         Me.LblGesamt = New System.Windows.Forms.Label()
         Me.LstErgebnis = New System.Windows.Forms.ListBox()
         Me.PanelOben.SuspendLayout()
@@ -32,6 +33,7 @@ Partial Class FrmVoraussetzungenPrüfen
         Me.PanelOben.BackColor = System.Drawing.Color.SteelBlue
         Me.PanelOben.Controls.Add(Me.LblUeberschrift)
         Me.PanelOben.Controls.Add(Me.CmdPruefen)
+        Me.PanelOben.Controls.Add(Me.CmdSchliessen)
         Me.PanelOben.Dock = System.Windows.Forms.DockStyle.Top
         Me.PanelOben.Name = "PanelOben"
         Me.PanelOben.Size = New System.Drawing.Size(800, 42)
@@ -52,6 +54,14 @@ Partial Class FrmVoraussetzungenPrüfen
         Me.CmdPruefen.Size = New System.Drawing.Size(120, 25)
         Me.CmdPruefen.TabIndex = 0
         Me.CmdPruefen.Text = "Erneut prüfen"
+        '
+        'CmdSchliessen
+        '
+        Me.CmdSchliessen.Location = New System.Drawing.Point(530, 9)
+        Me.CmdSchliessen.Name = "CmdSchliessen"
+        Me.CmdSchliessen.Size = New System.Drawing.Size(120, 25)
+        Me.CmdSchliessen.TabIndex = 2
+        Me.CmdSchliessen.Text = "Schliessen"
         '
         'LblGesamt
         '
@@ -86,6 +96,7 @@ Partial Class FrmVoraussetzungenPrüfen
     Friend WithEvents PanelOben As System.Windows.Forms.Panel
     Friend WithEvents LblUeberschrift As System.Windows.Forms.Label
     Friend WithEvents CmdPruefen As System.Windows.Forms.Button
+    Friend WithEvents CmdSchliessen As System.Windows.Forms.Button
     Friend WithEvents LblGesamt As System.Windows.Forms.Label
     Friend WithEvents LstErgebnis As System.Windows.Forms.ListBox
 End Class

@@ -14,6 +14,15 @@ Public Class FrmVoraussetzungenPrüfen
         Voraussetzungen_Pruefen()
     End Sub
 
+    Private Sub CmdSchliessen_Click(sender As Object, e As EventArgs) Handles CmdSchliessen.Click
+        Close()
+    End Sub
+
+    ''' <summary>Wie beim Abgleich: nach dem Schließen ist das Menü des Hauptfensters wieder bedienbar.</summary>
+    Private Sub FrmVoraussetzungenPrüfen_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
+        FrmHauptForm.MenueDarstellung(True)
+    End Sub
+
     ''' <summary>
     ''' Führt alle Prüfungen aus, listet ihr Ergebnis und speichert in PRECHECKOK, ob alle bestanden sind.
     ''' </summary>
