@@ -506,32 +506,32 @@ Public Class FrmEinstAllgemein
         ' The Tests entry is kept only when running in the IDE.
         If IsIde() = False Then
             ANodesOL = TVWartung.Nodes.Find("TVReorg_Tests", True)
-            If ANodesOL.Length > 0 Then TVWartung.Nodes.Remove(ANodesOL(0))
+            If ANodesOL.Length > 0 Then ANodesOL(0).Remove()
         End If
         TV = TVDatenbankzugriff
-        ' Find also searches nested nodes. Removing through the root collection detaches a found
-        ' node from its own parent, so child entries such as the upload nodes are removed too. The
+        ' Find also searches nested nodes. Each found node is removed from its own parent, so child
+        ' entries such as the upload nodes are removed too. The
         ' name strings must match the node names set in the designer; a mismatch simply leaves the
         ' entry visible.
         ANodesOL = TV.Nodes.Find("TVDatenbankzugriff_Kategorien", True)
-        If ANodesOL.Length > 0 Then TV.Nodes.Remove(ANodesOL(0))
+        If ANodesOL.Length > 0 Then ANodesOL(0).Remove()
         ' Address upload stays visible with the Enterprise edition or with the address-upload
         ' module. Document upload below follows the same rule.
         If CSProgrammLizenz.EnterpriseEdition = False And CSProgrammLizenz.ModulAdressupload = False Then
             TV = TVSync
             ANodesOL = TV.Nodes.Find("TVSync_Adresse_UPLOAD", True)
-            If ANodesOL.Length > 0 Then TV.Nodes.Remove(ANodesOL(0))
+            If ANodesOL.Length > 0 Then ANodesOL(0).Remove()
         End If
         If CSProgrammLizenz.EnterpriseEdition = False And CSProgrammLizenz.ModulVorgangPDFupload = False Then
             TV = TVSync
             ANodesOL = TV.Nodes.Find("TVSync_VORGANG_DOKUPLOAD2", True)
-            If ANodesOL.Length > 0 Then TV.Nodes.Remove(ANodesOL(0))
+            If ANodesOL.Length > 0 Then ANodesOL(0).Remove()
         End If
 
         If CSProgrammLizenz.EnterpriseEdition = False Then
             TV = TVSync
             ANodesOL = TV.Nodes.Find("TVSync_Enterprise2", True)
-            If ANodesOL.Length > 0 Then TV.Nodes.Remove(ANodesOL(0))
+            If ANodesOL.Length > 0 Then ANodesOL(0).Remove()
         End If
 
         Me.Text = "Konfigurationseinstellungen - ShopConnectFlex für Shopware 6 - Mandant: " & BPAktuellerMandant
