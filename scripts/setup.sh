@@ -2,7 +2,7 @@
 # Installs and starts what the program and its tests need on a fresh Debian machine (root, no systemd):
 # Mono, Xvfb, Firebird 3 (server on 127.0.0.1:3050, SYSDBA/masterkey; embedded through libfbclient.so.2),
 # MariaDB on 127.0.0.1:3306, and socat with a self-signed certificate (stubs/shop/tls.pem) for the TLS front
-# of the shop replacement's API. Safe to run again.
+# of the shop replacement's API; python3-aiosmtpd, the local SMTP server the mail tests start. Safe to run again.
 set -euo pipefail
 export DEBIAN_FRONTEND=noninteractive
 FB_PASSWORD="${FB_PASSWORD:-masterkey}"
@@ -14,6 +14,7 @@ command -v xvfb-run >/dev/null || need="$need xvfb xauth"
 command -v mariadbd >/dev/null || need="$need mariadb-server"
 command -v socat >/dev/null || need="$need socat"
 command -v openssl >/dev/null || need="$need openssl"
+/usr/bin/python3 -c "import aiosmtpd" 2>/dev/null || need="$need python3-aiosmtpd"
 if [ -n "$need" ]; then
   echo "firebird3.0-server shared/firebird/sysdba_password/first_install password $FB_PASSWORD" | debconf-set-selections
   apt-get update -qq
