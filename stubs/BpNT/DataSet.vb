@@ -50,6 +50,7 @@ Namespace BpNT
         Private _Pos As Integer
         Private _Zustand As Zustand = Zustand.Lesen
         Private _Puffer As Dictionary(Of String, Object)
+        Private _PufferVon As Dictionary(Of String, Object)
         Private _Schluessel As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
         Private _BereichAnfang As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
         Private _BereichEnde As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
@@ -202,9 +203,12 @@ Namespace BpNT
             Aufbauen(Satz())
         End Sub
 
+        ''' <summary>Puts the current record into edit mode; the record already being edited keeps its buffer.</summary>
         Public Sub Edit()
+            If _Zustand = Zustand.Bearbeiten AndAlso _PufferVon Is Satz() Then Return
             If Eof AndAlso _Sicht.Count = 0 Then Throw New InvalidOperationException("Tabelle " & Tabelle.Name & ": kein Datensatz zum Bearbeiten.")
-            _Puffer = New Dictionary(Of String, Object)(Satz(), StringComparer.OrdinalIgnoreCase)
+            _PufferVon = Satz()
+            _Puffer = New Dictionary(Of String, Object)(_PufferVon, StringComparer.OrdinalIgnoreCase)
             _Zustand = Zustand.Bearbeiten
         End Sub
 
