@@ -1,0 +1,95 @@
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports FirebirdSql.Data.FirebirdClient
+Imports ShopConnectFlex6
+Imports Xunit
+
+''' <summary>
+''' Order download (sync view, Down → jetzt abgleichen): the shop replacement's orders become ERP
+''' documents with their positions in a copy of the ERP stand-in's data, and the lines get their CS_SC6
+''' markers, as the program runs it after sign-in on its own migrated database.
+''' </summary>
+Public Class BestellungTests
+
+    Private Const Shop As String = "shop_bestellungtests"
+    Private ReadOnly Erp As String = Path.Combine(Path.GetTempPath(), "sc6_bpnt_" & Guid.NewGuid.ToString("N") & ".xml")
+
+    Public Sub New()
+        NeueDatenbank()
+        File.Copy(Path.Combine(Projektordner, "stubs", "BpNT", "BpNT.xml"), Erp)
+        Environment.SetEnvironmentVariable("BPNT_DATA", Erp)
+        ShopDatenbank(Shop)
+    End Sub
+
+    ''' <summary>A mapping as the Vorgang pages store it: formula and the identifiers it uses.</summary>
+    Private Shared Sub Zuweisung(SQL As String, Zieltabelle As String, Feldname As String, Feldtyp As String, Formel As String)
+        Using Befehl As New FbCommand(SQL, FB_Tabellen)
+            Befehl.Parameters.AddWithValue("@Zieltabelle", Zieltabelle)
+            Befehl.Parameters.AddWithValue("@Feldname", Feldname)
+            Befehl.Parameters.AddWithValue("@Feldtyp", Feldtyp)
+            Befehl.Parameters.AddWithValue("@Formel", Formel)
+            Befehl.Parameters.AddWithValue("@Bezeichner", LL19.LL_Get_UsedIdentifierslist(Formel))
+            Befehl.ExecuteNonQuery()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Down_legt_die_bezahlten_Bestellungen_als_Vorgang_an_und_merkt_jede_Position()
+        ' every box on the way (migration notice, DEMO question, errors) is answered with OK
+        Using Api As New ShopApi(Shop), Antwort As New Meldungen("OK"), Login As New FrmLogin
+            Datenbank_auf_Updates_Pruefen()
+            Login.TxtBPFirmenname.Text = "Muster GmbH"
+            Login.ComboBPMandant.Text = "MUSTER"
+            Login.TxtBPAnmeldename.Text = "Admin"
+            Login.TxtBPKennwort.Text = "geheim"
+            GetType(FrmLogin).GetMethod("CmdOK_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Login, {Nothing, Nothing})
+            Dim Haupt As FrmHauptForm = Application.OpenForms.OfType(Of FrmHauptForm).Single()
+            Try
+                CSProgrammLizenz.LizenzIstGueltig = True
+                Using Pruefung As New FrmVoraussetzungenPrüfen
+                    Assert.True(Pruefung.Voraussetzungen_Pruefen())
+                End Using
+                FBSetProgrammParameter("HauptspracheID", FBProgramParameterType.STRING, "2fbb5fe2e29a4d70aa5854ce7ce3e20b")
+                Const Neu As String = "insert into FELDZUWEISUNGEN (ZIELTABELLE, FELDNAME, FELDTYP, FELDZUWEISUNG, USEDIDENTIFIERS, UPORDOWN, INAKTIV, INVISIBLE) " &
+                    "values (@Zieltabelle, @Feldname, @Feldtyp, @Formel, @Bezeichner, 'DOWN', 'False', 0)"
+                Zuweisung(Neu, "VORGANG", "ART", "INTEGER", "21")
+                Zuweisung(Neu, "VORGANG", "WSHOPID", "STRING", "order.order_id")
+                Zuweisung(Neu, "VORGANGPOSITION", "ARTNR", "STRING", "CS_JSON_GetStringValue (""productNumber"", orderlineitem.orderlineitem_payload)")
+                Zuweisung(Neu, "VORGANGPOSITION", "MGE", "DOUBLE", "orderlineitem.orderlineitem_quantity")
+                Zuweisung(Neu, "VORGANGPOSITION", "EPRST", "DOUBLE", "orderlineitem.orderlineitem_unit_price")
+                Zuweisung(Neu, "VORGANGPOSITION", "IKLSTKZ", "BOOLEAN", "true")
+                ' the row the database set-up gives every new database: lines on invoice or paid only
+                Zuweisung("update FELDZUWEISUNGEN set FELDZUWEISUNG=@Formel, USEDIDENTIFIERS=@Bezeichner where ZIELTABELLE=@Zieltabelle and FELDNAME=@Feldname and FELDTYP=@Feldtyp",
+                          "VORGANGPOSITION", "sc6_abholung", "BOOLEAN",
+                          "If(orderlineitem.ordertransaction_payment_method_id=SWZahlart:Rechnung,true,orderlineitem.ordertransaction_state_id=SWBezahlstatus:Bezahlt)")
+                ' older than the days a line that is not taken over is checked again
+                MySQLExecuteSQLNonQuery("update `order` set order_date_time = now() - interval 10 day;", False)
+
+                Haupt.ToolStripMenuItemAbgleichen.PerformClick()
+                Dim Abgleich As FrmAbgleich = CType(AnzeigeFormular, FrmAbgleich)
+                Dim Ende As Date = Now.AddSeconds(60)
+                Do Until Abgleich.CmdDownload.Enabled OrElse Now > Ende
+                    Application.DoEvents()
+                Loop
+                Abgleich.CmdDownload.PerformClick()
+            Finally
+                ' closing the main window ends the program, so it is only disposed
+                Haupt.Dispose()
+            End Try
+        End Using
+
+        ' order 10001 (invoice, paid) is the new document; order 10000 (paid in advance, open) is not taken over
+        Dim Daten As XElement = XDocument.Load(Erp).Root
+        Dim Saetze = Function(Tabelle As String) Daten.Elements("Tabelle").Single(Function(t) t.@Name = Tabelle).Elements("Satz")
+        Dim Vorgang As XElement = Saetze("Vorgang").Single(Function(s) s.@WSHOPID = "e0000000000000000000000000000002")
+        Assert.Equal("21", Vorgang.@Art)
+        Assert.Equal({"A-100 1 20 True", "A-200 1 10 True"},
+                     Saetze("VorgangPosition").Where(Function(s) s.@BelegNr = Vorgang.@BelegNr).Select(Function(s) s.@ArtNr & " " & s.@Mge & " " & s.@EPr & " " & s.@IklStKz).ToArray())
+        Assert.Empty(Saetze("Vorgang").Where(Function(s) s.@WSHOPID = "e0000000000000000000000000000001"))
+        Assert.Equal("BPBELEGNR:" & Vorgang.@BelegNr, MySQLGetStringVALUE("select reference from CS_SC6 where swtable='order' and swid='e0000000000000000000000000000002';"))
+        Assert.Equal("e5000000000000000000000000000001=BELEGNR:OHNE,e5000000000000000000000000000002=BELEGNR:" & Vorgang.@BelegNr & ",e5000000000000000000000000000003=BELEGNR:" & Vorgang.@BelegNr,
+                     MySQLGetStringVALUE("select group_concat(concat(swid,'=',reference) order by swid) from CS_SC6 where swtable='orderlineitem';"))
+        MySQLVerbindung_Trennen()
+    End Sub
+
+End Class
