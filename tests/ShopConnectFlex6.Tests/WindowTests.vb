@@ -62,21 +62,57 @@ Public Class WindowTests
     Public Sub Voraussetzungen_pruefen_setzt_PRECHECKOK_nur_wenn_alle_Pruefungen_bestehen()
         ShopDatenbank("prechecktest")
         FBSetProgrammParameter("PRECHECKOK", FBProgramParameterType.BOOLEAN, True)
+        ' die zuletzt gesehene Version: sonst meldet Shopware6_GetSWVersion den Versionswechsel
+        FBSetProgrammParameter("SWVERSION", FBProgramParameterType.STRING, "6.5.8.0")
         Dim AlteVersion As Integer = SWVersioninteger
         Try
-            Using Pruefung As New FrmVoraussetzungenPrüfen
+            Using Shop As New ShopApi("prechecktest"), Pruefung As New FrmVoraussetzungenPrüfen
                 ' alles erreichbar, aber der Shop ist älter als 6320
                 SWVersioninteger = 6310
                 Assert.False(Pruefung.Voraussetzungen_Pruefen())
                 Assert.False(CBool(FBGetProgrammParameter("PRECHECKOK", FBProgramParameterType.BOOLEAN, "APPPARAMETER", Nothing)))
 
-                SWVersioninteger = 6500
+                ' noch keine Version bekannt: sie kommt über die API des Shops (TLS auf 127.0.0.1:443)
+                SWVersioninteger = 0
                 Assert.True(Pruefung.Voraussetzungen_Pruefen())
+                Assert.Equal(6580, SWVersioninteger)
                 Assert.True(CBool(FBGetProgrammParameter("PRECHECKOK", FBProgramParameterType.BOOLEAN, "APPPARAMETER", Nothing)))
             End Using
         Finally
             SWVersioninteger = AlteVersion
             MySQLVerbindung_Trennen()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Voraussetzungen_pruefen_gibt_das_Menue_des_Hauptfensters_beim_Schliessen_wieder_frei()
+        Dim Haupt As FrmHauptForm = Global.ShopConnectFlex6.My.MyProject.Forms.FrmHauptForm
+        Try
+            Haupt.Show()
+            Haupt.ToolStripMenuItemVoraussetzungenPrüfen.PerformClick()
+            Dim Pruefung As FrmVoraussetzungenPrüfen = Assert.IsType(Of FrmVoraussetzungenPrüfen)(AnzeigeFormular)
+            Assert.False(Haupt.ToolStripMenuItemAbgleichen.Enabled)
+            Pruefung.CmdSchliessen.PerformClick()
+            Assert.True(Haupt.ToolStripMenuItemAbgleichen.Enabled)
+            Assert.True(Haupt.ToolStripMenuItemKonfiguration.Enabled)
+        Finally
+            Haupt.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Einstellungen_zeigen_ohne_Lizenz_weder_Adressupload_noch_Dokumentupload()
+        Dim Haupt As FrmHauptForm = Global.ShopConnectFlex6.My.MyProject.Forms.FrmHauptForm
+        Try
+            Haupt.ToolStripMenuItemKonfigurationEinstellungen.PerformClick()
+            Dim Einstellungen As FrmEinstAllgemein = Assert.IsType(Of FrmEinstAllgemein)(AnzeigeFormular)
+            Application.DoEvents()
+            Assert.Empty(Einstellungen.TVSync.Nodes.Find("TVSync_Adresse_UPLOAD", True))
+            Assert.Empty(Einstellungen.TVSync.Nodes.Find("TVSync_VORGANG_DOKUPLOAD2", True))
+            Assert.NotEmpty(Einstellungen.TVSync.Nodes.Find("TVSync_Adresse_DOWNLOAD2", True))
+            Einstellungen.Close()
+        Finally
+            Haupt.Dispose()
         End Try
     End Sub
 
