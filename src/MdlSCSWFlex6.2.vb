@@ -1685,7 +1685,7 @@ Variantenkennzeichen:
 
             myFeldzuweisungsStrukt.Feldbeschreibung = "Land"
             myFeldzuweisungsStrukt.Vorgabebezeichnung = "das Land des Kunden - über FX Formel auswählbar"
-            myFeldzuweisungsStrukt.Vorgabe = "<MAGIC BUTTON>"
+            myFeldzuweisungsStrukt.Vorgabe = "<MAGICBUTTON>"
             myHashtable.Add("country_id", myFeldzuweisungsStrukt)
 
             myFeldzuweisungsStrukt.Feldbeschreibung = "Bundesland"

@@ -27,12 +27,15 @@ Public Module mdlFeldzuweisungen
 
     ''' <summary>
     ''' Der Parametername eines Formularfeldes: der Name ohne Vorsilbe Txt/Chk/Combo/Nud/Dtp/Rad in
-    ''' Großbuchstaben (TxtMySQLPassword gibt MYSQLPASSWORD); "" für andere Controls.
+    ''' Großbuchstaben (TxtMySQLPassword gibt MYSQLPASSWORD); "" für andere Controls. Eine ComboX,
+    ''' die nur für die TxtX des Formulars auswählt, hat keinen eigenen Parameter: den Wert hält TxtX.
     ''' </summary>
-    Private Function Parametername(ByVal Ctl As Control) As String
+    Private Function Parametername(ByVal Ctl As Control, ByVal Formular As Control) As String
         For Each Vorsilbe As String In {"Combo", "Txt", "Chk", "Nud", "Dtp", "Rad"}
             If Ctl.Name.StartsWith(Vorsilbe, StringComparison.OrdinalIgnoreCase) AndAlso Ctl.Name.Length > Vorsilbe.Length Then
-                Return Ctl.Name.Substring(Vorsilbe.Length).ToUpper
+                Dim Name As String = Ctl.Name.Substring(Vorsilbe.Length)
+                If TypeOf Ctl Is ComboBox AndAlso Formular.Controls.Find("Txt" & Name, True).Length > 0 Then Return ""
+                Return Name.ToUpper
             End If
         Next
         Return ""
@@ -47,7 +50,7 @@ Public Module mdlFeldzuweisungen
     Public Sub Pure_Formularfelder_Schreiben(ByVal Formular As Control, ByVal Tabellenname As String, ByVal FBTrans As FbTransaction, ByVal Controls As ArrayList)
         If Controls Is Nothing Then Controls = AllControls(Formular)
         For Each Ctl As Control In Controls
-            Dim Name As String = Parametername(Ctl)
+            Dim Name As String = Parametername(Ctl, Formular)
             If Name = "" Then Continue For
             If TypeOf Ctl Is CheckBox Then
                 FBSetProgrammParameter(Name, FBProgramParameterType.BOOLEAN, CType(Ctl, CheckBox).Checked, Tabellenname, FBTrans)
@@ -68,7 +71,7 @@ Public Module mdlFeldzuweisungen
     Public Sub Pure_Formularfelder_Laden(ByVal Formular As Control, ByVal Tabellenname As String, ByVal FBTrans As FbTransaction, ByVal Controls As ArrayList)
         If Controls Is Nothing Then Controls = AllControls(Formular)
         For Each Ctl As Control In Controls
-            Dim Name As String = Parametername(Ctl)
+            Dim Name As String = Parametername(Ctl, Formular)
             If Name = "" Then Continue For
             Try
                 If TypeOf Ctl Is CheckBox Then
@@ -80,8 +83,7 @@ Public Module mdlFeldzuweisungen
                         .Value = Math.Min(.Maximum, Math.Max(.Minimum, CDec(FBGetProgrammParameter(Name, FBProgramParameterType.DOUBLE, Tabellenname, FBTrans))))
                     End With
                 ElseIf TypeOf Ctl Is DateTimePicker Then
-                    Dim Datum As Date = CDate(FBGetProgrammParameter(Name, FBProgramParameterType.DATE, Tabellenname, FBTrans))
-                    If Datum > #1/1/1900# Then CType(Ctl, DateTimePicker).Value = Datum
+                    CType(Ctl, DateTimePicker).Value = CDate(FBGetProgrammParameter(Name, FBProgramParameterType.DATE, Tabellenname, FBTrans))
                 ElseIf TypeOf Ctl Is TextBox OrElse TypeOf Ctl Is ComboBox Then
                     Dim Text As String = CStr(FBGetProgrammParameter(Name, If(IstKennwortfeld(Ctl), FBProgramParameterType.PASSWORD, FBProgramParameterType.STRING), Tabellenname, FBTrans))
                     If Text <> "" Then Ctl.Text = Text
@@ -160,13 +162,15 @@ Public Module mdlFeldzuweisungen
 
     ''' <summary>
     ''' Spaltenname (groß) → Spaltenindex der Tabelle, an die das Raster gebunden wird; ohne Tabelle
-    ''' die Tabelle Tabellenname (leer: FELDZUWEISUNGEN) aus FBDataset.
+    ''' die Tabelle Tabellenname (leer: FELDZUWEISUNGEN) aus FBDataset. Das Raster zeigt die Spalten mit
+    ''' ihrer Überschrift (VORGABE als "Vorgabe"), nach der Strg+C, Strg+S die Vorgabespalte sucht.
     ''' </summary>
     Public Function Formular_DGVFuellen(ByVal Tabelle As DataTable, ByVal Tabellenname As String) As Hashtable
         Dim Spaltenindex As New Hashtable
         If Tabelle Is Nothing Then Tabelle = FBDataset.Tables(If(Tabellenname = "", "FELDZUWEISUNGEN", Tabellenname))
         For Each Spalte As DataColumn In Tabelle.Columns
             Spaltenindex(Spalte.ColumnName.ToUpper) = Spalte.Ordinal
+            Spalte.Caption = StrConv(Spalte.ColumnName, VbStrConv.ProperCase)
         Next
         Return Spaltenindex
     End Function

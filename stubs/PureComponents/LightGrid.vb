@@ -117,7 +117,7 @@ Namespace PureComponents.EntrySet.Lists
             End Set
         End Property
 
-        ''' <summary>Legt für jede Spalte der Tabelle eine Gridspalte an (ColumnBound), bindet die Tabelle und meldet jede Zeile (RowBound).</summary>
+        ''' <summary>Legt für jede Spalte der Tabelle eine Gridspalte mit ihrer Caption als Überschrift an (ColumnBound), bindet die Tabelle und meldet jede Zeile (RowBound).</summary>
         Public Sub DataBind()
             Bindet = True
             Try
@@ -126,7 +126,7 @@ Namespace PureComponents.EntrySet.Lists
                 Dim Daten As DataTable = TryCast(_DataSource, DataTable)
                 If Daten Is Nothing Then Return
                 For Each Feld As DataColumn In Daten.Columns
-                    Dim Spalte As New DataGridViewTextBoxColumn With {.Name = Feld.ColumnName, .HeaderText = Feld.ColumnName, .DataPropertyName = Feld.ColumnName, .ValueType = Feld.DataType,
+                    Dim Spalte As New DataGridViewTextBoxColumn With {.Name = Feld.ColumnName, .HeaderText = Feld.Caption, .DataPropertyName = Feld.ColumnName, .ValueType = Feld.DataType,
                         .SortMode = If(AllowSorting, DataGridViewColumnSortMode.Automatic, DataGridViewColumnSortMode.NotSortable)}
                     Spalte.Tag = New LightGridColumn(Spalte)
                     Tabelle.Columns.Add(Spalte)

@@ -178,3 +178,8 @@ INSERT INTO order_line_item (id, version_id, order_id, order_version_id, product
   (unhex('e5000000000000000000000000000003'), @v, unhex('e0000000000000000000000000000002'), @v, unhex('c0000000000000000000000000000002'), @v,
    'c0000000000000000000000000000002', 'c0000000000000000000000000000002', 'Teebeutel', 1, 10.0, 10.0, 'product',
    '{"productNumber": "SW10002", "taxId": "a2000000000000000000000000000007"}', '{"unitPrice": 10.0, "totalPrice": 10.0, "quantity": 1}', 1, 1, 1, 2, '2026-12-04 15:30:00');
+
+-- B2B contacts of Muster GmbH (the B2B plugin's debtor contacts; auth_id is what the default auth id lookup offers)
+INSERT INTO b2b_debtor_contact (auth_id, email, salutation, firstname, lastname, department) VALUES
+  (1, 'erika@example.test', 'ms', 'Erika', 'Musterfrau', 'Einkauf'),
+  (2, 'lager@example.test', 'mr', 'Lars', 'Lager', 'Lager');

@@ -180,4 +180,5 @@ CREATE TABLE custom_field_set_relation (id BINARY(16) PRIMARY KEY, set_id BINARY
 -- plugin tables the program reads and writes (customer-specific prices, B2B contacts)
 CREATE TABLE vio_customer_price (id BINARY(16) PRIMARY KEY, customer_id BINARY(16), product_id BINARY(16), product_version_id BINARY(16),
   quantity_start INT, quantity_end INT, price JSON, discount DOUBLE, created_at DATETIME(3), updated_at DATETIME(3));
-CREATE TABLE b2b_debtor_contact (id INT PRIMARY KEY AUTO_INCREMENT, auth_id INT, email VARCHAR(255), firstname VARCHAR(255), lastname VARCHAR(255));
+CREATE TABLE b2b_debtor_contact (id INT PRIMARY KEY AUTO_INCREMENT, auth_id INT, email VARCHAR(255), salutation VARCHAR(255), firstname VARCHAR(255), lastname VARCHAR(255),
+  department VARCHAR(255));
