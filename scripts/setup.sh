@@ -2,7 +2,8 @@
 # Installs and starts what the program and its tests need on a fresh Debian machine (root, no systemd):
 # Mono, Xvfb, Firebird 3 (server on 127.0.0.1:3050, SYSDBA/masterkey; embedded through libfbclient.so.2),
 # MariaDB on 127.0.0.1:3306, and socat with a self-signed certificate (stubs/shop/tls.pem) for the TLS front
-# of the shop replacement's API. Safe to run again.
+# of the shop replacement's API, and an sshd on 127.0.0.1:2222 (user sc6tunnel, password sc6tunnel) that
+# carries the SSH tunnel to the shop database. Safe to run again.
 set -euo pipefail
 export DEBIAN_FRONTEND=noninteractive
 FB_PASSWORD="${FB_PASSWORD:-masterkey}"
@@ -14,6 +15,7 @@ command -v xvfb-run >/dev/null || need="$need xvfb xauth"
 command -v mariadbd >/dev/null || need="$need mariadb-server"
 command -v socat >/dev/null || need="$need socat"
 command -v openssl >/dev/null || need="$need openssl"
+[ -x /usr/sbin/sshd ] || need="$need openssh-server"
 if [ -n "$need" ]; then
   echo "firebird3.0-server shared/firebird/sysdba_password/first_install password $FB_PASSWORD" | debconf-set-selections
   apt-get update -qq
@@ -41,3 +43,14 @@ mariadb-admin --socket=/run/mysqld/mysqld.sock ping >/dev/null
 
 TLS="$(cd "$(dirname "$0")/.." && pwd)/stubs/shop/tls.pem"
 [ -f "$TLS" ] || { openssl req -x509 -newkey rsa:2048 -nodes -keyout "$TLS.key" -out "$TLS.crt" -days 3650 -subj /CN=127.0.0.1 2>/dev/null; cat "$TLS.key" "$TLS.crt" > "$TLS"; rm -f "$TLS.key" "$TLS.crt"; }
+
+id sc6tunnel >/dev/null 2>&1 || useradd -M -s /usr/sbin/nologin sc6tunnel
+echo 'sc6tunnel:sc6tunnel' | chpasswd
+if ! (exec 3<>/dev/tcp/127.0.0.1/2222) 2>/dev/null; then
+  ssh-keygen -A >/dev/null
+  install -d -m 0755 /run/sshd
+  /usr/sbin/sshd -p 2222 -o ListenAddress=127.0.0.1 -o PasswordAuthentication=yes -o AllowTcpForwarding=yes \
+    -o PidFile=/run/sshd-sc6tunnel.pid
+  for i in $(seq 1 50); do (exec 3<>/dev/tcp/127.0.0.1/2222) 2>/dev/null && break; sleep 0.2; done
+fi
+(exec 3<>/dev/tcp/127.0.0.1/2222) 2>/dev/null || { echo "sshd failed to start"; exit 1; }

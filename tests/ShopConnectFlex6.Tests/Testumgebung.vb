@@ -127,3 +127,48 @@ Public Class Meldungen
     End Sub
 
 End Class
+
+''' <summary>
+''' The settings window as the main window's menu Konfiguration → Einstellungen opens it (AnzeigeFormular, Show:
+''' Load embeds the Shopware MySQL page), a click on one of its tree nodes by tag (Knotenmausklick2 opens the page
+''' into Einstform and closes the page before, whose FormClosing stores its fields) and the double click on the
+''' logo that asks for the SQL unlock password. Dispose the window at the end; closing it would show the main window.
+''' </summary>
+Public Module Einstellungsfenster
+
+    Public Function Einstellungen_oeffnen() As FrmEinstAllgemein
+        Dim Fenster As New FrmEinstAllgemein
+        AnzeigeFormular = Fenster
+        Fenster.Show()
+        System.Windows.Forms.Application.DoEvents()
+        Return Fenster
+    End Function
+
+    Public Sub Knoten_klicken(Fenster As FrmEinstAllgemein, Tag As String)
+        For Each Baum As System.Windows.Forms.TreeView In {Fenster.TVDatenbankzugriff, Fenster.TVWartung}
+            For Each Knoten As System.Windows.Forms.TreeNode In Baum.Nodes
+                If CStr(Knoten.Tag) <> Tag Then Continue For
+                GetType(System.Windows.Forms.TreeView).GetMethod("OnNodeMouseClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Baum,
+                    {New System.Windows.Forms.TreeNodeMouseClickEventArgs(Knoten, System.Windows.Forms.MouseButtons.Left, 1, 0, 0)})
+                System.Windows.Forms.Application.DoEvents()
+                Return
+            Next
+        Next
+        Throw New ArgumentException("kein Knoten " & Tag)
+    End Sub
+
+    ''' <summary>Doppelklick auf das Logo; die Kennwortabfrage bekommt Kennwort und OK.</summary>
+    Public Sub Logo_doppelklicken(Fenster As FrmEinstAllgemein, Kennwort As String)
+        Using Uhr As New System.Windows.Forms.Timer With {.Interval = 100}
+            AddHandler Uhr.Tick, Sub()
+                                     For Each Abfrage As FrmPasswordInputBox In System.Windows.Forms.Application.OpenForms.OfType(Of FrmPasswordInputBox).Where(Function(f) f.Visible).ToList
+                                         Abfrage.TxtKennwort.Text = Kennwort
+                                         Abfrage.CmdOK.PerformClick()
+                                     Next
+                                 End Sub
+            Uhr.Start()
+            GetType(System.Windows.Forms.Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Fenster.PBoxCS, {EventArgs.Empty})
+        End Using
+    End Sub
+
+End Module
