@@ -124,15 +124,16 @@ Public Module mdlFBDatenbank
     End Function
 
     ''' <summary>
-    ''' Komprimiert die Datenbank durch Sicherung und Rücksicherung (gbak) über die Firebird Services.
+    ''' Komprimiert die Datenbank durch Sicherung und Rücksicherung (gbak) über die Firebird Services;
+    ''' Verbose lässt Execute warten, bis der Dienst fertig ist.
     ''' </summary>
     Public Function FBCompactDatabase(Connectionstring As String) As Boolean
         Dim Sicherungsdatei As String = Path.Combine(Path.GetTempPath(), Path.GetFileNameWithoutExtension(New FbConnectionStringBuilder(Connectionstring).Database) & ".fbk")
         Try
-            Dim Sicherung As New FbBackup(Connectionstring)
+            Dim Sicherung As New FbBackup(Connectionstring) With {.Verbose = True}
             Sicherung.BackupFiles.Add(New FbBackupFile(Sicherungsdatei))
             Sicherung.Execute()
-            Dim Ruecksicherung As New FbRestore(Connectionstring)
+            Dim Ruecksicherung As New FbRestore(Connectionstring) With {.Verbose = True}
             Ruecksicherung.BackupFiles.Add(New FbBackupFile(Sicherungsdatei))
             Ruecksicherung.Options = FbRestoreFlags.Replace
             Ruecksicherung.Execute()

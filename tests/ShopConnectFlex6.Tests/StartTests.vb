@@ -143,7 +143,7 @@ Public Class StartTests
         End Try
     End Sub
 
-    <Fact(Skip:="FBCompactDatabase (src/mdlFBDatenbank.vb) lässt FbBackup/FbRestore ohne Verbose laufen: Execute kehrt zurück, bevor gesichert ist, und die Datei bleibt so groß (gemeldet)")>
+    <Fact>
     Public Sub Start_mit_dbcompact_verkleinert_die_eingebettete_Datenbank()
         ' ein eigener Programmname gibt einen eigenen Datenordner: die Datenbank des Rechners bleibt unberührt
         CSProgrammName = "sc6tstKompakt" & Guid.NewGuid.ToString("N")
