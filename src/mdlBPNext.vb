@@ -334,7 +334,7 @@ Public Module mdlBPNext
     Public Function BPVorgang_Initialisieren(Optional MitInit As Boolean = True) As Boolean
         If Not BPTabelle_Oeffnen(BPVorgang, "Vorgang", "VORGANG", False) Then Return False
         BPVorgang_BelegNr = BPVorgang.Fields("BelegNr")
-        If MitInit Then BPSelFeldVorgang = BPSelFelder(BPVorgang)
+        BPSelFeldVorgang = BPSelFelder(BPVorgang)
         Return True
     End Function
 

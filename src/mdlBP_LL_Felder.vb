@@ -61,7 +61,7 @@ Public Module mdlBP_LL_Felder
             Case "ARTIKELZUSAETZE" : Return BPArtikelZusaetze
             Case "WARENGRUPPEN" : Return BPWarengruppen
             Case "DOKUMENTE" : Return BPDokumente
-            Case "ARTIKEL_STSCHL_MANDANT_UST" : Return BPMandant_UST
+            Case "ARTIKEL_STSCHL_MANDANT_UST", "MANDANT_UST" : Return BPMandant_UST
             Case "VORGANG" : Return BPVorgang
             Case "VORGANGPOSITION" : Return BPVorgangPosition
         End Select
@@ -69,9 +69,10 @@ Public Module mdlBP_LL_Felder
     End Function
 
     ''' <summary>
-    ''' Offers every field of the table's current record as variable Präfix.Feld (Leeren empties
-    ''' the variables first). With Benoetigt only those names are added; LeereWerte adds the names
-    ''' with empty values; AlsVariablen False adds them as fields instead.
+    ''' Offers every field of the table's current record as variable Präfix.Feld, the ERP's dotted
+    ''' sub-fields with "__" (Vk0.PreisNt as ARTIKEL.Vk0__PreisNt; Leeren empties the variables
+    ''' first). With Benoetigt only those names are added; LeereWerte adds the names with empty
+    ''' values; AlsVariablen False adds them as fields instead.
     ''' </summary>
     Public Sub LL_GetVariables_From_BP(Tabelle As String, Präfix As String, Leeren As Boolean, Benoetigt As IEnumerable(Of String), LeereWerte As Boolean, AlsVariablen As Boolean)
         If Leeren Then
@@ -83,7 +84,7 @@ Public Module mdlBP_LL_Felder
         Dim Liste As HashSet(Of String) = Nothing
         If Benoetigt IsNot Nothing Then Liste = New HashSet(Of String)(Benoetigt, StringComparer.OrdinalIgnoreCase)
         For Each Feld As BpNT.AutoField In DS.Fields
-            Dim Name = Präfix.ToUpper & "." & Feld.Name
+            Dim Name = Präfix.ToUpper & "." & Feld.Name.Replace(".", "__")
             If Liste IsNot Nothing AndAlso Not Liste.Contains(Name) Then Continue For
             Dim Wert As Object = ""
             If Not LeereWerte AndAlso Feld.CanAccess AndAlso Not DS.Eof Then Wert = Feld.Value
@@ -98,7 +99,7 @@ Public Module mdlBP_LL_Felder
         Dim DS = LL_BPDataset(Teile(0))
         If DS Is Nothing Then Exit Sub
         Try
-            e.HelpText = DS.Fields(Teile(1)).Info
+            e.HelpText = DS.Fields(Teile(1).Replace("__", ".")).Info
         Catch ex As Exception
         End Try
     End Sub

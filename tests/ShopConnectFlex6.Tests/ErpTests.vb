@@ -1,3 +1,4 @@
+Imports System.Drawing
 Imports System.Reflection
 Imports System.Threading
 Imports System.Windows.Forms
@@ -87,6 +88,57 @@ Public Class ErpTests
         Assert.Equal(0, FBGetRecordcount("SYNC_N_ARTIKEL", "select count(*) from sync_n_artikel where artnr='A-300';", Nothing))
         ' the range is taken away again after the read
         Assert.False(BPArtikel.IsRanged)
+    End Sub
+
+    <Fact>
+    Public Sub Staffelpreise_rechnen_ihre_Vorgabeformeln_aus_den_Preisfeldern_des_Artikels()
+        Assert.True(BPInitialisieren("Admin", "geheim", "MUSTER", "Muster GmbH", "NEXT"))
+        Assert.True(BPArtikel_Initialisieren(True) And BPMandant_UST_Initialisieren(True) And BPWarengruppen_Initialisieren(False) And BPMandant_AVkBez_Initialisieren(False))
+        LL19.LL_Initialisieren()
+        Using Seite As New FrmEinstSyncArtikPreise, Antwort As New System.Windows.Forms.Timer With {.Interval = 200}
+            ' the page's Shown (left out: it reads the shop's currencies and rules) ends by collecting its fields
+            GetType(FrmEinstSyncArtikPreise).GetField("AlleControls", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(Seite, AllControls(Seite))
+            ' demo article A-200, price group 0 filled for price discounts; the question before it is answered Yes
+            Seite.ComboBPVorschauDemoArtikelNr.Text = "A-200"
+            Seite.ComboBPVorschauDemoNr_Textchange()
+            Seite.ComboVerkaufspreisgruppe.Text = "0 - Endkunde"
+            Seite.RadPreisrabatt.Checked = True
+            AddHandler Antwort.Tick, Sub()
+                                         For Each F As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList()
+                                             F.DialogResult = DialogResult.Yes
+                                         Next
+                                     End Sub
+            Antwort.Start()
+            GetType(FrmEinstSyncArtikPreise).GetMethod("CmdVerkaufspreisgruppeAutofill_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Seite, {Nothing, Nothing})
+            Antwort.Stop()
+
+            ' every formula the page wrote previews; gross tier 0 is the tier-0 price 18.53 plus 19 % of tax key 1
+            Dim Aktuell As FieldInfo = GetType(FrmEinstSyncArtikPreise).GetField("AktuellesControl", BindingFlags.NonPublic Or BindingFlags.Instance)
+            Dim Felder = Enumerable.Range(0, 10).SelectMany(Function(i) {"TxtStaffelpreisbrutto" & i, "TxtStaffelpreisnetto" & i}).
+                Select(Function(n) Seite.Controls.Find(n, True)(0)).Where(Function(f) f.Text <> "").ToList()
+            Assert.Equal(8, Felder.Count)
+            For Each Feld In Felder
+                Aktuell.SetValue(Seite, Feld)
+                Seite.TxtVorschau.BackColor = Color.White
+                Seite.SetVorschau()
+                Assert.Equal(Feld.Name & ": " & Color.LightGreen.ToString, Feld.Name & ": " & Seite.TxtVorschau.BackColor.ToString)
+            Next
+            Aktuell.SetValue(Seite, Seite.TxtStaffelpreisbrutto0)
+            Seite.SetVorschau()
+            Assert.Equal(22.0507, CDbl(Seite.TxtVorschau.Text), 4)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Vorgang_Allgemein_bietet_die_Selektionsfelder_des_Vorgangs_an()
+        Assert.True(BPInitialisieren("Admin", "geheim", "MUSTER", "Muster GmbH", "NEXT"))
+        ' as the sign-in opens the table
+        Assert.True(BPVorgang_Initialisieren(False))
+        Using Seite As New FrmEinstSyncVorgangAllgemein
+            Seite.Show()
+            Application.DoEvents()
+            Assert.Contains(Seite.ComboBPVorgang_WSHOPIDFeld.Items.Cast(Of String), Function(Eintrag) Eintrag.StartsWith("SEL1 - "))
+        End Using
     End Sub
 
 End Class
