@@ -82,7 +82,7 @@ Public Module mdlFBDatenbank
 
     ''' <summary>
     ''' Öffnet FB_Tabellen. Eine Embedded-Datenbankdatei, die es noch nicht gibt, wird angelegt; einer
-    ''' Datenbank ohne APPPARAMETER wird die Grundstruktur gegeben.
+    ''' Datenbank ohne APPPARAMETER wird die Grundstruktur mit ihren Vorgabewerten gegeben.
     ''' </summary>
     Public Function FBConnectToDatabase(Connectionstring As String) As Boolean
         Try
@@ -99,6 +99,8 @@ Public Module mdlFBDatenbank
                         cmd.ExecuteNonQuery()
                     End Using
                 Next
+                ' Vorgabe, von der der übrige Code ausgeht, wenn nichts eingestellt ist: der Index auf dem Webshopkennzeichen
+                FBSetProgrammParameter("BPArtikel_WebshopkennzeichenIndexfeld", FBProgramParameterType.STRING, "WSHOPKZ")
             End If
             Return True
         Catch ex As Exception

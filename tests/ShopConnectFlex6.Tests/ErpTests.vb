@@ -70,9 +70,8 @@ Public Class ErpTests
     End Sub
 
     <Fact>
-    Public Sub Webshopartikel_werden_in_SYNC_N_ARTIKEL_eingelesen()
-        FBSetProgrammParameter("BPArtikel_Webshopkennzeichenfeld", FBProgramParameterType.STRING, "WSHOPKZ", "APPPARAMETER", Nothing)
-        FBSetProgrammParameter("BPArtikel_WebshopkennzeichenIndexfeld", FBProgramParameterType.STRING, "WSHOPKZ", "APPPARAMETER", Nothing)
+    Public Sub Webshopartikel_werden_auf_einer_neuen_Datenbank_in_SYNC_N_ARTIKEL_eingelesen()
+        ' flag field and index as a new database has them: nothing set on a settings page
         FBSetProgrammParameter("IDCRYPTO", FBProgramParameterType.STRING, "ab", "APPPARAMETER", Nothing)
         ' the read is started from the UI thread, where the worker reports its progress back
         SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
