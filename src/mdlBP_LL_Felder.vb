@@ -23,7 +23,7 @@ Public Module mdlBP_LL_Felder
 
     Public LL_FXWert As LL_FXWertStruct
 
-    ''' <summary>Evaluates FXFormel and turns the result into FeldTyp (cut to Feldlänge for text); an error sets Fehler_erhalten and Meldung.</summary>
+    ''' <summary>Evaluates FXFormel and turns the result into FeldTyp (cut to Feldlänge for text); AddFeldTyp2Feldname puts the type prefix before Feldname; an error sets Fehler_erhalten and Meldung.</summary>
     Public Function LL_GetFXValue(Wert As LL_FXWertStruct) As LL_FXWertStruct
         Try
             Dim Ergebnis As Object = LL.EvaluateExpression(Wert.FXFormel, True)
@@ -37,12 +37,23 @@ Public Module mdlBP_LL_Felder
                     If Wert.Feldlänge > 0 AndAlso CStr(Ergebnis).Length > Wert.Feldlänge Then Ergebnis = CStr(Ergebnis).Substring(0, Wert.Feldlänge)
             End Select
             Wert.FXWert = Ergebnis
-            If Wert.AddFeldTyp2Feldname Then Wert.Feldname = Wert.Feldname & ":" & Wert.FeldTyp
+            If Wert.AddFeldTyp2Feldname Then Wert.Feldname = LL_FeldTypPräfix(Wert.FeldTyp) & Wert.Feldname
         Catch ex As Exception
             Wert.Fehler_erhalten = True
             Wert.Meldung = "Feld " & Wert.Feldname & " (" & Wert.Zieltabelle & "): Formel " & Wert.FXFormel & " - " & ex.Message
         End Try
         Return Wert
+    End Function
+
+    ''' <summary>The type prefix the shop fields' readers dispatch on (b_, i_, z_, d_, s_; see Shopware6_JsonObjectZusammenstellen).</summary>
+    Private Function LL_FeldTypPräfix(FeldTyp As String) As String
+        Select Case StringNOTDBNull(FeldTyp, "").ToUpper
+            Case "BOOLEAN" : Return "b_"
+            Case "INTEGER" : Return "i_"
+            Case "DOUBLE" : Return "z_"
+            Case "DATE", "DATETIME", "TIMESTAMP" : Return "d_"
+        End Select
+        Return "s_"
     End Function
 
     ''' <summary>The dataset behind a table name of the field assignments (LAGER1, MANDANT_ARTAP2, … share one dataset).</summary>
@@ -71,8 +82,9 @@ Public Module mdlBP_LL_Felder
     ''' <summary>
     ''' Offers every field of the table's current record as variable Präfix.Feld, the ERP's dotted
     ''' sub-fields with "__" (Vk0.PreisNt as ARTIKEL.Vk0__PreisNt; Leeren empties the variables
-    ''' first). With Benoetigt only those names are added; LeereWerte adds the names with empty
-    ''' values; AlsVariablen False adds them as fields instead.
+    ''' first). With Benoetigt only those names are added (entries may be comma-joined lists of
+    ''' TABELLE.FELD:Typ); LeereWerte adds the names with empty values; AlsVariablen False adds
+    ''' them as fields instead.
     ''' </summary>
     Public Sub LL_GetVariables_From_BP(Tabelle As String, Präfix As String, Leeren As Boolean, Benoetigt As IEnumerable(Of String), LeereWerte As Boolean, AlsVariablen As Boolean)
         If Leeren Then
@@ -82,7 +94,7 @@ Public Module mdlBP_LL_Felder
         Dim DS = LL_BPDataset(Tabelle)
         If DS Is Nothing Then Exit Sub
         Dim Liste As HashSet(Of String) = Nothing
-        If Benoetigt IsNot Nothing Then Liste = New HashSet(Of String)(Benoetigt, StringComparer.OrdinalIgnoreCase)
+        If Benoetigt IsNot Nothing Then Liste = New HashSet(Of String)(Benoetigt.SelectMany(Function(b) b.Split(","c)).Select(Function(b) b.Split(":"c)(0).Trim), StringComparer.OrdinalIgnoreCase)
         For Each Feld As BpNT.AutoField In DS.Fields
             Dim Name = Präfix.ToUpper & "." & Feld.Name.Replace(".", "__")
             If Liste IsNot Nothing AndAlso Not Liste.Contains(Name) Then Continue For
