@@ -103,10 +103,10 @@ INSERT INTO state_machine_state_translation (state_machine_state_id, language_id
 -- products
 INSERT INTO product (id, version_id, tax_id, tax, product_number, stock, available_stock, available, active, min_purchase, purchase_steps,
   price, delivery_time_id, deliveryTime, unit_id, unit, created_at, updated_at) VALUES
-  (unhex('c0000000000000000000000000000001'), @v, unhex('a2000000000000000000000000000019'), unhex('a2000000000000000000000000000019'), 'A-100', 50, 50, 1, 1, 1, 1,
+  (unhex('c0000000000000000000000000000001'), @v, unhex('a2000000000000000000000000000019'), unhex('a2000000000000000000000000000019'), 'SW10001', 50, 50, 1, 1, 1, 1,
    '{"cb7d2554b0ce847cd82f3ac9bd1c0dfca": {"net": 16.8067, "gross": 20, "linked": true, "currencyId": "b7d2554b0ce847cd82f3ac9bd1c0dfca"}}',
    unhex('a8100000000000000000000000000001'), unhex('a8100000000000000000000000000001'), unhex('a9000000000000000000000000000001'), unhex('a9000000000000000000000000000001'), @now, @now),
-  (unhex('c0000000000000000000000000000002'), @v, unhex('a2000000000000000000000000000007'), unhex('a2000000000000000000000000000007'), 'A-200', 10, 10, 1, 1, 1, 1,
+  (unhex('c0000000000000000000000000000002'), @v, unhex('a2000000000000000000000000000007'), unhex('a2000000000000000000000000000007'), 'SW10002', 10, 10, 1, 1, 1, 1,
    '{"cb7d2554b0ce847cd82f3ac9bd1c0dfca": {"net": 9.3458, "gross": 10, "linked": true, "currencyId": "b7d2554b0ce847cd82f3ac9bd1c0dfca"}}',
    unhex('a8100000000000000000000000000001'), unhex('a8100000000000000000000000000001'), unhex('a9000000000000000000000000000001'), unhex('a9000000000000000000000000000001'), @now, @now);
 INSERT INTO product_translation (product_id, product_version_id, language_id, name, created_at) VALUES
@@ -171,13 +171,13 @@ INSERT INTO order_line_item (id, version_id, order_id, order_version_id, product
   quantity, unit_price, total_price, type, payload, price, removable, stackable, good, position, created_at) VALUES
   (unhex('e5000000000000000000000000000001'), @v, unhex('e0000000000000000000000000000001'), @v, unhex('c0000000000000000000000000000001'), @v,
    'c0000000000000000000000000000001', 'c0000000000000000000000000000001', 'Kaffeetasse', 2, 20.0, 40.0, 'product',
-   '{"productNumber": "A-100", "taxId": "a2000000000000000000000000000019"}', '{"unitPrice": 20.0, "totalPrice": 40.0, "quantity": 2}', 1, 1, 1, 1, '2026-12-03 12:00:00'),
+   '{"productNumber": "SW10001", "taxId": "a2000000000000000000000000000019"}', '{"unitPrice": 20.0, "totalPrice": 40.0, "quantity": 2}', 1, 1, 1, 1, '2026-12-03 12:00:00'),
   (unhex('e5000000000000000000000000000002'), @v, unhex('e0000000000000000000000000000002'), @v, unhex('c0000000000000000000000000000001'), @v,
    'c0000000000000000000000000000001', 'c0000000000000000000000000000001', 'Kaffeetasse', 1, 20.0, 20.0, 'product',
-   '{"productNumber": "A-100", "taxId": "a2000000000000000000000000000019"}', '{"unitPrice": 20.0, "totalPrice": 20.0, "quantity": 1}', 1, 1, 1, 1, '2026-12-04 15:30:00'),
+   '{"productNumber": "SW10001", "taxId": "a2000000000000000000000000000019"}', '{"unitPrice": 20.0, "totalPrice": 20.0, "quantity": 1}', 1, 1, 1, 1, '2026-12-04 15:30:00'),
   (unhex('e5000000000000000000000000000003'), @v, unhex('e0000000000000000000000000000002'), @v, unhex('c0000000000000000000000000000002'), @v,
    'c0000000000000000000000000000002', 'c0000000000000000000000000000002', 'Teebeutel', 1, 10.0, 10.0, 'product',
-   '{"productNumber": "A-200", "taxId": "a2000000000000000000000000000007"}', '{"unitPrice": 10.0, "totalPrice": 10.0, "quantity": 1}', 1, 1, 1, 2, '2026-12-04 15:30:00');
+   '{"productNumber": "SW10002", "taxId": "a2000000000000000000000000000007"}', '{"unitPrice": 10.0, "totalPrice": 10.0, "quantity": 1}', 1, 1, 1, 2, '2026-12-04 15:30:00');
 
 -- B2B contacts of Muster GmbH (the B2B plugin's debtor contacts; auth_id is what the default auth id lookup offers)
 INSERT INTO b2b_debtor_contact (auth_id, email, salutation, firstname, lastname, department) VALUES

@@ -83,7 +83,7 @@ Public Class BestellungTests
         Dim Saetze = Function(Tabelle As String) Daten.Elements("Tabelle").Single(Function(t) t.@Name = Tabelle).Elements("Satz")
         Dim Vorgang As XElement = Saetze("Vorgang").Single(Function(s) s.@WSHOPID = "e0000000000000000000000000000002")
         Assert.Equal("21", Vorgang.@Art)
-        Assert.Equal({"A-100 1 20 True", "A-200 1 10 True"},
+        Assert.Equal({"SW10001 1 20 True", "SW10002 1 10 True"},
                      Saetze("VorgangPosition").Where(Function(s) s.@BelegNr = Vorgang.@BelegNr).Select(Function(s) s.@ArtNr & " " & s.@Mge & " " & s.@EPr & " " & s.@IklStKz).ToArray())
         Assert.Empty(Saetze("Vorgang").Where(Function(s) s.@WSHOPID = "e0000000000000000000000000000001"))
         Assert.Equal("BPBELEGNR:" & Vorgang.@BelegNr, MySQLGetStringVALUE("select reference from CS_SC6 where swtable='order' and swid='e0000000000000000000000000000002';"))

@@ -65,7 +65,7 @@ Public Class ErpTests
         Assert.Contains("vorgangpositionarchiv", BPTabelleInitialisiert_Lower)
         Assert.DoesNotContain("artikel2", BPTabelleInitialisiert_Lower)
         Assert.Equal({"1"}, BPLager_Stammlagerliste.ToArray)
-        Assert.Equal(4, BPArtikel.RecordCount)
+        Assert.Equal(6, BPArtikel.RecordCount)
         Assert.Equal("1001", BPVorgang_BelegNr.Text)
     End Sub
 

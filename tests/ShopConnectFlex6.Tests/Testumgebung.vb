@@ -19,6 +19,9 @@ Public Module Testumgebung
         If Protokoll Is Nothing Then Protokolldatei_erstellen()
         If FB_Tabellen IsNot Nothing Then FB_Tabellen.Dispose()
         FBHashProgrammParameter.Clear()
+        ' a new program database knows no shop yet: no connection, no token (as at the program's start)
+        MySQLVerbindung_Trennen()
+        Shopware6_ExpireToken = DateAdd(DateInterval.Hour, -2, Now)
         ' the Firebird server on 127.0.0.1, not the embedded engine: the embedded engine's detach at the end
         ' of a run hangs at times under Mono
         Dim Datei As String = Path.Combine(Path.GetTempPath(), "sc6_" & Guid.NewGuid.ToString("N") & ".FDB")
