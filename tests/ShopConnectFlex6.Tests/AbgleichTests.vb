@@ -316,7 +316,7 @@ Public Class AbgleichTests
         Try
             Warten(Function() Zeilen(Fenster.DGVSHOP).Count = 2)
             Assert.Contains("d0000000000000000000000000000002|Muster GmbH|Erika Musterfrau|Industrieweg 5|50667 Köln|erika@example.test", Zeilen(Fenster.DGVSHOP))
-            ' Erika: ihre Shopadresse wird eine neue Anschrift der ERP-Adresse 10001
+            ' Erika: ihre Shopadressen werden neue Anschriften der ERP-Adresse 10001
             Anklicken(Fenster.DGVSHOP, "d0000000000000000000000000000002")
             Assert.Equal("10001/1|Erika|Muster||Hauptstr. 1|12345 Musterstadt|erika@example.com|Preisgruppe:0|Status:0", Zeilen(Fenster.DGVBP).Single())
             Anklicken(Fenster.DGVBP, "10001/1")
@@ -324,7 +324,7 @@ Public Class AbgleichTests
                 Fenster.CmdNeuerAsp.PerformClick()
             End Using
             Assert.Equal("Dublette: Neue Anschrift der Adresse: 10001 wurde angelegt.", Fenster.LblHinweis.Text)
-            Assert.Equal("50667 Köln", Saetze("Anschriften").Where(Function(s) s.@AdrNr = "10001" AndAlso s.@AnsNr = "2").Select(Function(s) s.@PLZ & " " & s.@Ort).Single())
+            Assert.Equal({"1010 Wien", "50667 Köln"}, Saetze("Anschriften").Where(Function(s) s.@AdrNr = "10001" AndAlso s.@AnsNr <> "1").Select(Function(s) s.@PLZ & " " & s.@Ort).OrderBy(Function(a) a))
             ' Max: eine ganz neue Adresse
             Anklicken(Fenster.DGVSHOP, "d0000000000000000000000000000001")
             Using M As New Meldungen("Yes")

@@ -19,6 +19,8 @@ Public Module Testumgebung
         If Protokoll Is Nothing Then Protokolldatei_erstellen()
         If FB_Tabellen IsNot Nothing Then FB_Tabellen.Dispose()
         FBHashProgrammParameter.Clear()
+        ' no shop token from an earlier test: the expiry as the program's start sets it
+        Shopware6_ExpireToken = DateAdd(DateInterval.Hour, -2, Now)
         ' the Firebird server on 127.0.0.1, not the embedded engine: the embedded engine's detach at the end
         ' of a run hangs at times under Mono
         Dim Datei As String = Path.Combine(Path.GetTempPath(), "sc6_" & Guid.NewGuid.ToString("N") & ".FDB")
