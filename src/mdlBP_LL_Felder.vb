@@ -87,10 +87,8 @@ Public Module mdlBP_LL_Felder
     ''' them as fields instead.
     ''' </summary>
     Public Sub LL_GetVariables_From_BP(Tabelle As String, Präfix As String, Leeren As Boolean, Benoetigt As IEnumerable(Of String), LeereWerte As Boolean, AlsVariablen As Boolean)
-        If Leeren Then
-            LL.Variables.Clear()
-            LL.Fields.Clear()
-        End If
+        ' the fields that LL_Define_Fields set up once for the run (shop lookups such as Währung:EUR) stay
+        If Leeren Then LL.Variables.Clear()
         Dim DS = LL_BPDataset(Tabelle)
         If DS Is Nothing Then Exit Sub
         Dim Liste As HashSet(Of String) = Nothing

@@ -54,7 +54,9 @@ Public Module mdlFBDatenbank
     ''' <summary>
     ''' Grundstruktur einer neuen Datenbank (Stand DBVERSION 0) mit der Zeile der Feldzuweisung
     ''' sc6_abholung (Bedingung, ob eine Bestellposition übernommen wird: zunächst jede; die Vorgabe
-    ''' nach Zahlart setzt Datenbank_auf_Updates_Pruefen). Alles Weitere legt Datenbank_auf_Updates_Pruefen an.
+    ''' nach Zahlart setzt Datenbank_auf_Updates_Pruefen) und den Zeilen des Standardpreises der Artikel
+    ''' (SC6_PREISBRUTTO, SC6_PREISNETTO, SC6_WÄHRUNG; ihre Vorgaben setzt ebenfalls Datenbank_auf_Updates_Pruefen).
+    ''' Alles Weitere legt Datenbank_auf_Updates_Pruefen an.
     ''' </summary>
     Private ReadOnly FBGrundstruktur As String() = {
         "CREATE TABLE APPPARAMETER (PARANAME VARCHAR(255) NOT NULL PRIMARY KEY, STRINGVALUE BLOB SUB_TYPE TEXT, DATEVALUE TIMESTAMP)",
@@ -79,7 +81,16 @@ Public Module mdlFBDatenbank
             "NR VARCHAR(100), PRIO INTEGER, CHECKSIZE VARCHAR(10), DELETESOURCE VARCHAR(10), CHANGETIME TIMESTAMP DEFAULT CURRENT_TIMESTAMP, UPLOADTIME TIMESTAMP)",
         "INSERT INTO FELDZUWEISUNGEN (FELDNAME, FELDTYP, FELDBESCHREIBUNG, ZIELTABELLE, QUELLTABELLE, FELDLAENGE, FELDZUWEISUNG, VORGABE, FELDNOUPDATE, HTML, " &
             "HTML_SCHRIFTART, PFLICHT, UPORDOWN, INAKTIV, INVISIBLE) VALUES ('sc6_abholung', 'BOOLEAN', 'POSITION ÜBERNEHMEN', 'VORGANGPOSITION', '', 0, 'True', '', " &
-            "'False', 'False', 'False', 'True', 'DOWN', 'False', 0)"
+            "'False', 'False', 'False', 'True', 'DOWN', 'False', 0)",
+        "INSERT INTO FELDZUWEISUNGEN (FELDNAME, FELDTYP, FELDBESCHREIBUNG, ZIELTABELLE, QUELLTABELLE, FELDLAENGE, FELDZUWEISUNG, VORGABE, FELDNOUPDATE, HTML, " &
+            "HTML_SCHRIFTART, PFLICHT, UPORDOWN, INAKTIV, INVISIBLE) VALUES ('SC6_PREISBRUTTO', 'DOUBLE', 'Preis (brutto)', 'product', 'ARTIKEL', 255, '', '', " &
+            "'False', 'False', 'False', 'True', 'UP', 'False', 0)",
+        "INSERT INTO FELDZUWEISUNGEN (FELDNAME, FELDTYP, FELDBESCHREIBUNG, ZIELTABELLE, QUELLTABELLE, FELDLAENGE, FELDZUWEISUNG, VORGABE, FELDNOUPDATE, HTML, " &
+            "HTML_SCHRIFTART, PFLICHT, UPORDOWN, INAKTIV, INVISIBLE) VALUES ('SC6_PREISNETTO', 'DOUBLE', 'Preis (netto)', 'product', 'ARTIKEL', 255, '', '', " &
+            "'False', 'False', 'False', 'True', 'UP', 'False', 0)",
+        "INSERT INTO FELDZUWEISUNGEN (FELDNAME, FELDTYP, FELDBESCHREIBUNG, ZIELTABELLE, QUELLTABELLE, FELDLAENGE, FELDZUWEISUNG, VORGABE, FELDNOUPDATE, HTML, " &
+            "HTML_SCHRIFTART, PFLICHT, UPORDOWN, INAKTIV, INVISIBLE) VALUES ('SC6_WÄHRUNG', 'STRING', 'Währung des Preises', 'product', 'ARTIKEL', 255, '', '', " &
+            "'False', 'False', 'False', 'False', 'UP', 'False', 0)"
     }
 
 #Region "Verbindung"

@@ -145,7 +145,7 @@ Public Class AbgleichTests
         Dim Abgleich As FrmAbgleich = Oeffnen()
 
         Assert.Equal("2 Bestellungen - 1 abgebrochen - 2 Bst.Positionen nicht abgeholt", Abgleich.LblDGVDown_Statusbar.Text)
-        Assert.Equal("2 von 4 Artikel im Shop, 1 von 2 Artikelkategorien im Shop ", Abgleich.LblDGVUp_Statusbar.Text)
+        Assert.Equal("2 von 6 Artikel im Shop, 1 von 2 Artikelkategorien im Shop ", Abgleich.LblDGVUp_Statusbar.Text)
         Assert.True(Abgleich.CmdDownload.Enabled)
     End Sub
 

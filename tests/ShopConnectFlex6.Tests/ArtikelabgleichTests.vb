@@ -43,7 +43,6 @@ Public Class ArtikelabgleichTests
         Using Login As New FrmLogin
             Assert.True(Login.BP_Tabellen_Initialisieren())
         End Using
-        LL19.LL_Initialisieren()
         CSProgrammLizenz.LizenzIstGueltig = True
     End Sub
 
@@ -107,15 +106,20 @@ Public Class ArtikelabgleichTests
     Public Sub Artikel_kommen_mit_Nummer_Name_Steuer_Bestand_und_Hersteller_in_den_Shop()
         Zuweisungen("ARTIKEL", "product", Nothing,
                     "product_number", "ARTIKEL.ARTNR", "stock", "ARTIKEL_LAGER_1.Bstd", "active", "true", "product_manufacturer_id", "ARTIKEL.HstAdrNr",
-                    "tax_id", "if(ARTIKEL.StSchl=2,'a2000000000000000000000000000007','a2000000000000000000000000000019')")
+                    "tax_id", "if(ARTIKEL.StSchl=2,'a2000000000000000000000000000007','a2000000000000000000000000000019')",
+                    "SC6_PREISBRUTTO", "ARTIKEL.Vk0__PreisBt", "SC6_PREISNETTO", "ARTIKEL.Vk0__PreisNt", "SC6_WÄHRUNG", "Währung:EUR")
         Zuweisungen("ARTIKEL", "product_translation", New List(Of String) From {Deutsch}, "name", "ARTIKEL.KuBez1")
         Zuweisungen("HERSTELLER", "product_manufacturer_translation", New List(Of String) From {Deutsch}, "name", "ADRESSEN.SuchBeg")
 
         Assert.Equal(BGW_Status.FERTIG, Phase(Kategorien:=False))
 
-        ' the three flagged articles; the stock from the ERP's warehouse 1, the manufacturer from the article's manufacturer address
-        Assert.Equal("A-100|Kaffeebecher weiß|120|A2000000000000000000000000000019|LIEFERANT,A-200|Teekanne 1l|8|A2000000000000000000000000000019|LIEFERANT,B'400|Geschenkset|5|A2000000000000000000000000000019|",
-                     MySQLGetStringVALUE("select group_concat(concat(p.product_number,'|',t.name,'|',p.stock,'|',hex(p.tax_id),'|',coalesce(m.name,'')) order by p.product_number) " &
+        ' the three flagged articles; the stock from the ERP's warehouse 1, the manufacturer from the article's manufacturer address,
+        ' the standard price in the shop's euro
+        Assert.Equal("A-100|Kaffeebecher weiß|120|A2000000000000000000000000000019|LIEFERANT|4.9|4.12," &
+                     "A-200|Teekanne 1l|8|A2000000000000000000000000000019|LIEFERANT|24.5|20.59," &
+                     "B'400|Geschenkset|5|A2000000000000000000000000000019||39|32.77",
+                     MySQLGetStringVALUE("select group_concat(concat(p.product_number,'|',t.name,'|',p.stock,'|',hex(p.tax_id),'|',coalesce(m.name,''),'|'," &
+                                         "json_extract(p.price,'$.cb7d2554b0ce847cd82f3ac9bd1c0dfca.gross'),'|',json_extract(p.price,'$.cb7d2554b0ce847cd82f3ac9bd1c0dfca.net')) order by p.product_number) " &
                                          "from product p join product_translation t on t.product_id=p.id left join product_manufacturer_translation m on m.product_manufacturer_id=p.product_manufacturer_id " &
                                          "where p.product_number not like 'SW%';"))
     End Sub

@@ -93,7 +93,6 @@ Public Class ErpTests
     Public Sub Staffelpreise_rechnen_ihre_Vorgabeformeln_aus_den_Preisfeldern_des_Artikels()
         Assert.True(BPInitialisieren("Admin", "geheim", "MUSTER", "Muster GmbH", "NEXT"))
         Assert.True(BPArtikel_Initialisieren(True) And BPMandant_UST_Initialisieren(True) And BPWarengruppen_Initialisieren(False) And BPMandant_AVkBez_Initialisieren(False))
-        LL19.LL_Initialisieren()
         Using Seite As New FrmEinstSyncArtikPreise, Antwort As New System.Windows.Forms.Timer With {.Interval = 200}
             ' the page's Shown (left out: it reads the shop's currencies and rules) ends by collecting its fields
             GetType(FrmEinstSyncArtikPreise).GetField("AlleControls", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(Seite, AllControls(Seite))

@@ -13,7 +13,6 @@ Public Class FormulaTests
 
     Public Sub New()
         NeueDatenbank()
-        LL19.LL_Initialisieren()
     End Sub
 
     ' The order columns come in as the program reads them from the shop: table "order".

@@ -19,9 +19,19 @@ Public Module Testumgebung
         If Protokoll Is Nothing Then Protokolldatei_erstellen()
         If FB_Tabellen IsNot Nothing Then FB_Tabellen.Dispose()
         FBHashProgrammParameter.Clear()
-        ' a new program database knows no shop yet: no connection, no token (as at the program's start)
+        ' as at the program's start: no window of an earlier test open, no shop connection, token or version
+        For Each Fenster As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form).ToList
+            Fenster.Dispose()
+        Next
+        AnzeigeFormular = Nothing
         MySQLVerbindung_Trennen()
         Shopware6_ExpireToken = DateAdd(DateInterval.Hour, -2, Now)
+        SWVersioninteger = 0
+        ' the formula engine as the splash screen sets it up: no fields yet, the program's own functions
+        LL_Initialisieren()
+        LL_CS_JSON_Funktionen_Hinzufügen()
+        LL_CS_Vorgangart_vorhanden_Funktionen_Hinzufügen()
+        LL_Define_Fields_LastField = ""
         ' the Firebird server on 127.0.0.1, not the embedded engine: the embedded engine's detach at the end
         ' of a run hangs at times under Mono
         Dim Datei As String = Path.Combine(Path.GetTempPath(), "sc6_" & Guid.NewGuid.ToString("N") & ".FDB")
