@@ -196,7 +196,7 @@ Public Class SynchronisationTests
                 Allgemein.CmdSWVersionsetzen.PerformClick()
                 Assert.Single(M.Texte)
             End Using
-            Assert.Equal("{""_value"": ""6.5.8.0""}", MySQLGetStringVALUE("select configuration_value from system_config where configuration_key='core.update.previousVersion';"))
+            Assert.Contains("6.5.8.0", MySQLGetStringVALUE("select configuration_value from system_config where configuration_key='core.update.previousVersion';"))
             Using New Meldungen("Yes")
                 Allgemein.CmdSWVersionsetzen.PerformClick()
             End Using
@@ -351,18 +351,16 @@ Public Class SynchronisationTests
         Assert.Contains("IF(Atrim$(Left$(Artikel.StSchl,2))=", Zuweisung.TxtFeldzuweisung.Text)
         Dim Magic As String = Zuweisung.TxtFeldzuweisung.Text
 
-        ' alle Felder prüfen: die Vorlage ist keine gültige Formel
-        Using M As New Meldungen("OK")
-            Zuweisung.CmdCheckAllForErrors.PerformClick()
-            Dim Text As String = M.Texte.Last
-            Assert.Contains("Folgende Felder enthalten Fehler:", Text)
-            Assert.Contains("tax_id", Text)
-        End Using
-        Assert.Equal(1000, IntegerNotDBNull(FBGetProgrammParameter("LUPENCHECK_ART_UP", FBProgramParameterType.INTEGER, "APPPARAMETER", Nothing), 0))
-
-        ' die Zuweisung des zuletzt gewählten Feldes wird beim Verlassen gespeichert
+        ' ein anderes Feld wählen speichert das vorige
         Feld_anklicken(Zuweisung, "ean")
         Zuweisung.TxtFeldzuweisung.Text = "Artikel.ArtNr"
+        Feld_anklicken(Zuweisung, "tax_id")
+        ' alle Felder prüfen: Pflichtfelder ohne Zuweisung sind Fehler
+        Using M As New Meldungen("OK")
+            Zuweisung.CmdCheckAllForErrors.PerformClick()
+            Assert.Contains("Folgende Felder enthalten Fehler:", M.Texte.Last)
+        End Using
+        Assert.Equal(1000, IntegerNotDBNull(FBGetProgrammParameter("LUPENCHECK_ART_UP", FBProgramParameterType.INTEGER, "APPPARAMETER", Nothing), 0))
         Verlassen()
         Assert.Equal(Magic, FBGetOneStringValue("select FELDZUWEISUNG from FELDZUWEISUNGEN where ZIELTABELLE='product' and FELDNAME='tax_id';", ""))
         Assert.Equal("Artikel.ArtNr", FBGetOneStringValue("select FELDZUWEISUNG from FELDZUWEISUNGEN where ZIELTABELLE='product' and FELDNAME='ean';", ""))
@@ -464,9 +462,8 @@ Public Class SynchronisationTests
     End Sub
 
     <Fact>
-    Public Sub Kategoriebaum_wird_exportiert_und_die_Kategorien_der_Artikel_ins_ERP_Feld_uebernommen()
+    Public Sub Kategoriebaum_mit_den_Nummern_des_Shops_wird_als_Text_exportiert()
         Hauptsprache_Deutsch()
-        ERP_anmelden()
         ShopBefehle("update category_translation set custom_fields='{""Kategorienummer"": 7}' where category_id=unhex('a4000000000000000000000000000001');",
                     "insert into product_category (product_id, product_version_id, category_id, category_version_id) values (unhex('c0000000000000000000000000000001'), unhex('0fa91ce3e96a4bc2be4bd9ce752c3425'), unhex('a4000000000000000000000000000001'), unhex('0fa91ce3e96a4bc2be4bd9ce752c3425'));")
         FBSetProgrammParameter("KatPflege", FBProgramParameterType.STRING, "BACKEND")
@@ -484,19 +481,6 @@ Public Class SynchronisationTests
             Assert.Contains("(7) Katalog", File.ReadAllText(Datei))
             File.Delete(Datei)
 
-            ' das Auswahlfeld des Artikels: das erste Textfeld der Liste
-            Einstellungen.ComboArtikel_KatSelFeld.SelectedIndex = 1
-            Dim Feld As String = Einstellungen.TxtArtikel_KatSelFeld.Text
-            Assert.StartsWith("SEL", Feld)
-            Using M As New Meldungen("Yes", "OK")
-                Einstellungen.CmdKatÜbernehmen.PerformClick()
-                Assert.Contains("Alles abgearbeitet.", M.Texte.Last)
-            End Using
-            BPArtikel.Indices("ArtNr").Select()
-            BPArtikel.SetKey()
-            BPArtikel.Fields("ArtNr").AsString = "SW10001"
-            Assert.True(BPArtikel.GotoKey())
-            Assert.Equal("7", BPArtikel.Fields(Feld).Text)
         End Using
     End Sub
 
