@@ -13,6 +13,7 @@ Public Class ArtikelabgleichTests
 
     Private Const Datenbank As String = "shop_artikelabgleich"
     Private Const Deutsch As String = "2fbb5fe2e29a4d70aa5854ce7ce3e20b"
+    Private Const Englisch As String = "a0000000000000000000000000000002"
     Private ReadOnly Shop As ShopApi
 
     Public Sub New()
@@ -22,8 +23,6 @@ Public Class ArtikelabgleichTests
         Environment.SetEnvironmentVariable("BPNT_DATA", Kopie)
         ShopDatenbank(Datenbank)
         Shop = New ShopApi(Datenbank)
-        ' a shop with its main language only (the program leaves out languages whose name holds "!")
-        Assert.True(MySQLExecuteSQLNonQuery("update language set name='English!' where name='English';", False))
 
         ' what the settings pages store besides the shop access: crypto ID, main language and currency; no price rules
         FBSetProgrammParameter("IDCRYPTO", FBProgramParameterType.STRING, "ab12cd34ef56ab78cd9")
@@ -50,6 +49,7 @@ Public Class ArtikelabgleichTests
         Shop.Dispose()
         MySQLVerbindung_Trennen()
         CSProgrammLizenz.LizenzIstGueltig = False
+        CSProgrammLizenz.ModulKundenspezifischePreise = False
     End Sub
 
     ''' <summary>The field lists of the mapping editors for these shop tables, then the formulas typed into them.</summary>
@@ -61,8 +61,8 @@ Public Class ArtikelabgleichTests
         Next
     End Sub
 
-    ''' <summary>Opens the sync view, then runs the category or the article phase's worker as CmdUpload_Click does (status LAEUFT, wait); gives the phase's end state.</summary>
-    Private Shared Function Phase(Kategorien As Boolean) As BGW_Status
+    ''' <summary>Opens the sync view, then runs the category, the article or the customer price phase's worker as CmdUpload_Click does (status LAEUFT, wait); gives the phase's end state.</summary>
+    Private Shared Function Phase(Kategorien As Boolean, Optional Preise As Boolean = False) As BGW_Status
         Using Ansicht As New FrmAbgleich, Boxen As New Meldungen("OK")
             Dim Bereit As Boolean
             AddHandler Ansicht.Shown, Sub() Bereit = True
@@ -70,8 +70,15 @@ Public Class ArtikelabgleichTests
             Do Until Bereit
                 Application.DoEvents()
             Loop
-            If Kategorien Then BGWUP_ArtikelKategorien_Status = BGW_Status.LAEUFT Else BGWUP_Artikel_Status = BGW_Status.LAEUFT
-            Dim Worker = If(Kategorien, Ansicht.BGWUP_ArtikelKategorien, Ansicht.BGWUP_Artikel)
+            If Preise Then
+                BGWUP_IndivPreise_Status = BGW_Status.LAEUFT
+            ElseIf Kategorien Then
+                BGWUP_ArtikelKategorien_Status = BGW_Status.LAEUFT
+            Else
+                BGWUP_Artikel_Status = BGW_Status.LAEUFT
+            End If
+            Dim Zustand = Function() If(Preise, BGWUP_IndivPreise_Status, If(Kategorien, BGWUP_ArtikelKategorien_Status, BGWUP_Artikel_Status))
+            Dim Worker = If(Preise, Ansicht.BGWUP_IndivPreise, If(Kategorien, Ansicht.BGWUP_ArtikelKategorien, Ansicht.BGWUP_Artikel))
             ' the view's progress handlers read the program's database too; over the Firebird server's one
             ' connection they run after the worker's own work (the embedded engine takes both at once)
             Dim Gearbeitet As Boolean
@@ -81,11 +88,11 @@ Public Class ArtikelabgleichTests
             Do Until Gearbeitet Or Now > Ende
                 Threading.Thread.Sleep(50)
             Loop
-            Do While If(Kategorien, BGWUP_ArtikelKategorien_Status, BGWUP_Artikel_Status) = BGW_Status.LAEUFT And Now < Ende
+            Do While Zustand() = BGW_Status.LAEUFT And Now < Ende
                 Application.DoEvents()
             Loop
+            Return Zustand()
         End Using
-        Return If(Kategorien, BGWUP_ArtikelKategorien_Status, BGWUP_Artikel_Status)
     End Function
 
     <Fact>
@@ -108,7 +115,7 @@ Public Class ArtikelabgleichTests
                     "product_number", "ARTIKEL.ARTNR", "stock", "ARTIKEL_LAGER_1.Bstd", "active", "true", "product_manufacturer_id", "ARTIKEL.HstAdrNr",
                     "tax_id", "if(ARTIKEL.StSchl=2,'a2000000000000000000000000000007','a2000000000000000000000000000019')",
                     "SC6_PREISBRUTTO", "ARTIKEL.Vk0__PreisBt", "SC6_PREISNETTO", "ARTIKEL.Vk0__PreisNt", "SC6_WÄHRUNG", "Währung:EUR")
-        Zuweisungen("ARTIKEL", "product_translation", New List(Of String) From {Deutsch}, "name", "ARTIKEL.KuBez1")
+        Zuweisungen("ARTIKEL", "product_translation", New List(Of String) From {Deutsch, Englisch}, "name", "ARTIKEL.KuBez1")
         Zuweisungen("HERSTELLER", "product_manufacturer_translation", New List(Of String) From {Deutsch}, "name", "ADRESSEN.SuchBeg")
 
         Assert.Equal(BGW_Status.FERTIG, Phase(Kategorien:=False))
@@ -120,8 +127,31 @@ Public Class ArtikelabgleichTests
                      "B'400|Geschenkset|5|A2000000000000000000000000000019||39|32.77",
                      MySQLGetStringVALUE("select group_concat(concat(p.product_number,'|',t.name,'|',p.stock,'|',hex(p.tax_id),'|',coalesce(m.name,''),'|'," &
                                          "json_extract(p.price,'$.cb7d2554b0ce847cd82f3ac9bd1c0dfca.gross'),'|',json_extract(p.price,'$.cb7d2554b0ce847cd82f3ac9bd1c0dfca.net')) order by p.product_number) " &
-                                         "from product p join product_translation t on t.product_id=p.id left join product_manufacturer_translation m on m.product_manufacturer_id=p.product_manufacturer_id " &
+                                         "from product p join product_translation t on t.product_id=p.id and t.language_id=unhex('" & Deutsch & "') " &
+                                         "left join product_manufacturer_translation m on m.product_manufacturer_id=p.product_manufacturer_id and m.language_id=t.language_id " &
                                          "where p.product_number not like 'SW%';"))
+    End Sub
+
+    <Fact>
+    Public Sub Kundenspezifische_Preise_kommen_netto_in_vio_customer_price()
+        Zuweisungen("ARTIKEL", "product", Nothing,
+                    "product_number", "ARTIKEL.ARTNR", "stock", "ARTIKEL_LAGER_1.Bstd", "active", "true", "tax_id", "'a2000000000000000000000000000019'",
+                    "SC6_PREISBRUTTO", "ARTIKEL.Vk0__PreisBt", "SC6_PREISNETTO", "ARTIKEL.Vk0__PreisNt", "SC6_WÄHRUNG", "Währung:EUR")
+        Zuweisungen("ARTIKEL", "product_translation", New List(Of String) From {Deutsch, Englisch}, "name", "ARTIKEL.KuBez1")
+        Assert.Equal(BGW_Status.FERTIG, Phase(Kategorien:=False))
+        ' the shop customer Erika Musterfrau linked to the contact of ERP address 10001 as the order download links them;
+        ' the licence module as the licence check sets it after sign-in
+        Assert.True(MySQLExecuteSQLNonQuery("insert into CS_SC6 (csid,swtable,swid,bpid,bptable,reference,swversionid,created_at) " &
+                                            "values ('c1','customer','d0000000000000000000000000000002',1,'ANSPRECHPARTNER','BPADRNR:10001','',now());", False))
+        CSProgrammLizenz.ModulKundenspezifischePreise = True
+
+        Assert.Equal(BGW_Status.FERTIG, Phase(Kategorien:=False, Preise:=True))
+
+        ' the view keeps the module (the shop has vio_customer_price); 10001's gross 22 for A-200 from 1 piece, net at the article's 19 %
+        Assert.True(CSProgrammLizenz.ModulKundenspezifischePreise)
+        Assert.Equal("D0000000000000000000000000000002|A-200|1||18.49",
+                     MySQLGetStringVALUE("select group_concat(concat(hex(v.customer_id),'|',p.product_number,'|',v.quantity_start,'|',coalesce(v.quantity_end,''),'|'," &
+                                         "round(json_extract(v.price,'$'),2))) from vio_customer_price v join product p on p.id=v.product_id;"))
     End Sub
 
 End Class

@@ -312,6 +312,11 @@ Namespace ShopServer
                 Next
                 Ausfuehren("insert into `" & Tabelle & "` (`" & String.Join("`,`", Werte.Keys) & "`) values (" &
                            String.Join(",", Werte.Keys.Select(Function(s, i) "@p" & i.ToString)) & ")", Werte.Values.ToArray)
+                ' a new category gets a translation row in every shop language (the program waits for them)
+                If Tabelle = "category" Then
+                    Ausfuehren("insert into category_translation (category_id, category_version_id, language_id, created_at) " &
+                               "select unhex(@p0), unhex(@p1), id, now(3) from language", Id, LiveVersion)
+                End If
             End If
 
             If UeWerte.Count > 0 Then
