@@ -484,6 +484,234 @@ Public Class SynchronisationTests
         End Using
     End Sub
 
+    Private Const Krypto As String = "0123456789abcdef012"
+    Private Const Live As String = "0fa91ce3e96a4bc2be4bd9ce752c3425"
+    Private Const Katalog As String = "a4000000000000000000000000000001"
+    Private Const Tischkultur As String = "a4000000000000000000000000000002"
+    Private Const Kaffeetasse As String = "c0000000000000000000000000000001"
+    Private Const Teebeutel As String = "c0000000000000000000000000000002"
+
+    ''' <summary>
+    ''' Klickt auf der Seite Allgemein "Crypto IDs ändern", bestätigt den Hinweis und gibt in der Kennwortabfrage Kennwort mit
+    ''' OK ein; gibt das Fenster zum Tausch der IDs zurück, wenn es danach offen ist.
+    ''' </summary>
+    Private Shared Function Kryptowechsel_oeffnen(Allgemein As FrmEinstSyncAllgemein, Kennwort As String) As FrmEinstSyncAllgemeinChangeCrypto
+        Using M As New Meldungen("OK"), Uhr As New Timer With {.Interval = 100}
+            AddHandler Uhr.Tick, Sub()
+                                     For Each Abfrage As FrmPasswordInputBox In Application.OpenForms.OfType(Of FrmPasswordInputBox).Where(Function(f) f.Visible).ToList
+                                         Abfrage.TxtKennwort.Text = Kennwort
+                                         Abfrage.CmdOK.PerformClick()
+                                     Next
+                                 End Sub
+            Uhr.Start()
+            Allgemein.CmdChangeCrypto.PerformClick()
+            Assert.Contains("Zugang nur mit Kennwort möglich!", Assert.Single(M.Texte))
+        End Using
+        Application.DoEvents()
+        Return Application.OpenForms.OfType(Of FrmEinstSyncAllgemeinChangeCrypto).SingleOrDefault(Function(f) f.Visible)
+    End Function
+
+    ''' <summary>Der Inhalt der einen Datei im Ordner, deren Name mit Anfang beginnt (dahinter der Zeitstempel).</summary>
+    Private Shared Function Inhalt(Ordner As String, Anfang As String) As String
+        Return File.ReadAllText(Assert.Single(Directory.GetFiles(Ordner, Anfang & "*.csv")))
+    End Function
+
+    ''' <summary>Ein Befehl an die Shopdatenbank; die Werte gehen als Parameter @p0, @p1, … mit.</summary>
+    Private Shared Sub ShopBefehl(Sql As String, ParamArray Werte As Object())
+        Assert.Equal("", MySQLConnectToDatabase(GetMySQLZugangsdaten(True), False))
+        Using Befehl As New MySql.Data.MySqlClient.MySqlCommand(Sql)
+            For i As Integer = 0 To Werte.Length - 1
+                Befehl.Parameters.AddWithValue("@p" & i.ToString, Werte(i))
+            Next
+            Assert.True(MySQLExecuteQueryWithParameter(Befehl, False), Sql)
+        End Using
+    End Sub
+
+    ''' <summary>Ein Wert aus der Shopdatenbank; die Werte gehen als Parameter @p0, @p1, … mit.</summary>
+    Private Shared Function ShopWert(Sql As String, ParamArray Werte As Object()) As String
+        Dim Parameter As New Hashtable
+        For i As Integer = 0 To Werte.Length - 1
+            Parameter("@p" & i.ToString) = Werte(i)
+        Next
+        Return MySQLGetStringValue_With_Parameter(Sql, Parameter)
+    End Function
+
+    <Fact>
+    Public Sub Crypto_IDs_aendern_nach_dem_Kennwort_sichert_Kategorien_und_Produkte_legt_die_Prozeduren_an_und_schreibt_die_Tauschbefehle()
+        Hauptsprache_Deutsch()
+        FBSetProgrammParameter("IDCRYPTO", FBProgramParameterType.STRING, Krypto)
+        ERP_anmelden()
+        ' der Kategoriebaum des Shops wie der des ERP (Küche/Tischkultur), die Produkte mit den Artikelnummern des ERP
+        ShopBefehl("update category_translation set name=@p0 where category_id=unhex(@p1) and language_id=unhex(@p2);", "Küche", Katalog, Deutsch)
+        ShopBefehl("insert into category (id, version_id, parent_id, active, created_at) values (unhex(@p0), unhex(@p1), unhex(@p2), 1, now());", Tischkultur, Live, Katalog)
+        ShopBefehl("insert into category_translation (category_id, category_version_id, language_id, name, created_at) values (unhex(@p0), unhex(@p1), unhex(@p2), @p3, now());",
+                   Tischkultur, Live, Deutsch, "Tischkultur")
+        ShopBefehl("update product set product_number=@p0 where id=unhex(@p1);", "A-100", Kaffeetasse)
+        ShopBefehl("update product set product_number=@p0 where id=unhex(@p1);", "A-200", Teebeutel)
+
+        Dim Allgemein As FrmEinstSyncAllgemein = Seite(Of FrmEinstSyncAllgemein)("SYNCALLGEMEIN")
+        Assert.Null(Kryptowechsel_oeffnen(Allgemein, "falsch"))
+        Dim Wechsel As FrmEinstSyncAllgemeinChangeCrypto = Kryptowechsel_oeffnen(Allgemein, "****")
+        Assert.NotNull(Wechsel)
+        Dim Ordner As String = Path.Combine(Path.GetTempPath(), "sc6_crypto_" & Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(Ordner)
+        Try
+            Wechsel.TxtZielordner.Text = Ordner
+
+            ' Schritt 1: category und category_translation gesichert, je Kategorie der Tausch auf die ID aus der ERP-Kategorie
+            Wechsel.CmdSchritt1.PerformClick()
+            Assert.Contains("2 Datensätze wurden exportiert", Wechsel.TxtAblauf.Text)
+            Assert.Contains("3 Datensätze wurden exportiert", Wechsel.TxtAblauf.Text)
+            Assert.Contains("""" & Tischkultur.ToUpper & """", Inhalt(Ordner, "Kategorien_Schritt1_category_Originaltabelle_"))
+            Assert.Contains("""Catalogue""", Inhalt(Ordner, "Kategorien_Schritt1_category_Translation_Originaltabelle_"))
+            Dim Befehle As String = Inhalt(Ordner, "Kategorien_Schritt4_category_SQLBefehle_")
+            Assert.Contains("CALL changecategoryid('" & Katalog & "', '" & Krypto & "0020000000001');", Befehle)
+            Assert.Contains("CALL changecategoryid('" & Tischkultur & "', '" & Krypto & "0020000000002');", Befehle)
+            Assert.Contains("where TABELLE.FELD = unhex('" & Tischkultur & "')", Inhalt(Ordner, "Kategorien_Schritt2_category_Blankotabelle_"))
+            Assert.Contains("LEFT(hex(category.id),19)<>'" & Krypto & "'", Inhalt(Ordner, "Kategorien_Schritt5_category_Gegenprobe_"))
+
+            ' Schritt 2 braucht die Produktprozedur
+            Using M As New Meldungen("OK")
+                Wechsel.CmdSchritt2.PerformClick()
+                Assert.Contains("Erst Prozedur anklicken!", Assert.Single(M.Texte))
+            End Using
+            Assert.Empty(Directory.GetFiles(Ordner, "Artikel_*"))
+            Wechsel.cmdProductStoredProcedure.PerformClick()
+            Wechsel.CmdCategoryStoredProcedure.PerformClick()
+            Assert.Equal(Color.LightGreen, Wechsel.cmdProductStoredProcedure.BackColor)
+            Assert.Equal(Color.LightGreen, Wechsel.CmdCategoryStoredProcedure.BackColor)
+            Assert.Equal("2", ShopWert("select count(*) from information_schema.ROUTINES where ROUTINE_SCHEMA=@p0 and ROUTINE_TYPE='PROCEDURE' and ROUTINE_NAME in (@p1, @p2);",
+                                       Datenbank, "changeproductid", "changecategoryid"))
+            Assert.Contains("update product set product.id=unhex(p_neueid) where product.id=unhex(p_alteid);", Wechsel.Txt_MysqlProzedur.Text)
+
+            ' Schritt 2: product und product_translation gesichert, je Produkt der Tausch auf die ID aus dem ERP-Artikel gleicher Nummer
+            Wechsel.CmdSchritt2.PerformClick()
+            Assert.Contains("Artikel Gegenprobebefehle wurden erzeugt", Wechsel.TxtAblauf.Text)
+            Assert.Contains("""A-200""", Inhalt(Ordner, "Artikel_Schritt2_product_Originaltabelle_"))
+            Assert.Contains("""Kaffeetasse""", Inhalt(Ordner, "Artikel_Schritt2_product_Translation_Originaltabelle_"))
+            Befehle = Inhalt(Ordner, "Artikel_Schritt4_product_SQLBefehle_")
+            Assert.Contains("CALL changeproductid('" & Kaffeetasse & "', '" & Krypto & "0010000000001');", Befehle)
+            Assert.Contains("CALL changeproductid('" & Teebeutel & "', '" & Krypto & "0010000000002');", Befehle)
+            Assert.Contains("update product set product.id=unhex('" & Krypto & "0010000000002') where product.id=unhex('" & Teebeutel & "');",
+                            Inhalt(Ordner, "Artikel_Schritt4a_EINZELBEFEHLE_product_SQLBefehle_"), StringComparison.OrdinalIgnoreCase)
+            ' nur Dateien geschrieben: die IDs im Shop sind noch die alten
+            Assert.Equal("1", ShopWert("select count(*) from product where id=unhex(@p0) and product_number=@p1;", Kaffeetasse, "A-100"))
+        Finally
+            Directory.Delete(Ordner, True)
+        End Try
+    End Sub
+
+    ''' <summary>Ein Hersteller im Shop mit seinem Namen in der Hauptsprache.</summary>
+    Private Shared Sub Hersteller_anlegen(Id As String, Name As String)
+        ShopBefehl("insert into product_manufacturer (id, version_id, created_at) values (unhex(@p0), unhex(@p1), now());", Id, Live)
+        ShopBefehl("insert into product_manufacturer_translation (product_manufacturer_id, product_manufacturer_version_id, language_id, name, created_at) " &
+                   "values (unhex(@p0), unhex(@p1), unhex(@p2), @p3, now());", Id, Live, Deutsch, Name)
+    End Sub
+
+    <Fact>
+    Public Sub Crypto_IDs_aendern_Hersteller_per_Adressnummer_Hersteller_ohne_Artikel_fremde_Bilder_loeschen_und_fremde_Tabellen_pruefen()
+        Const Lieferant As String = "f1000000000000000000000000000001"
+        Const Altlast As String = "f1000000000000000000000000000002"
+        Const EigenesBild As String = Krypto & "1010000000001"
+        Const FremdesBild As String = "f2000000000000000000000000000001"
+        Hauptsprache_Deutsch()
+        FBSetProgrammParameter("IDCRYPTO", FBProgramParameterType.STRING, Krypto)
+        ERP_anmelden()
+        Hersteller_anlegen(Lieferant, "Lieferant GmbH")
+        ShopBefehl("update product set product_manufacturer_id=unhex(@p0) where id=unhex(@p1);", Lieferant, Kaffeetasse)
+        For Each Bild As String In {EigenesBild, FremdesBild}
+            ShopBefehl("insert into media (id, file_name, created_at) values (unhex(@p0), @p0, now());", Bild)
+            ShopBefehl("insert into product_media (id, version_id, product_id, product_version_id, media_id, position, created_at) values (unhex(@p0), unhex(@p1), unhex(@p2), unhex(@p1), unhex(@p0), 1, now());",
+                       Bild, Live, Kaffeetasse)
+        Next
+
+        Using New ShopApi(Datenbank)
+            Dim Allgemein As FrmEinstSyncAllgemein = Seite(Of FrmEinstSyncAllgemein)("SYNCALLGEMEIN")
+            Dim Wechsel As FrmEinstSyncAllgemeinChangeCrypto = Kryptowechsel_oeffnen(Allgemein, "****")
+            Assert.NotNull(Wechsel)
+            Dim Ordner As String = Path.Combine(Path.GetTempPath(), "sc6_crypto_" & Guid.NewGuid.ToString("N"))
+            Directory.CreateDirectory(Ordner)
+            Try
+                Wechsel.TxtZielordner.Text = Ordner
+
+                ' Schritt 4: je Hersteller die Adressnummer im ERP (70001, Suchbegriff LIEFERANT), bestätigt mit Ja
+                Using M As New Meldungen("Yes")
+                    Eingeben("70001", Sub() Wechsel.CmdSchritt4.PerformClick())
+                    Assert.Contains("Lieferant GmbH" & vbNewLine & "wurde die Adresse: LIEFERANT hinterlegt", Assert.Single(M.Texte))
+                End Using
+                Assert.Contains("Hersteller Gegenprobebefehle wurden erzeugt", Wechsel.TxtAblauf.Text)
+                Assert.Contains("""" & Lieferant.ToUpper & """", Inhalt(Ordner, "Hersteller_Schritt3_product_manufacturer_Originaltabelle_"))
+                Assert.Contains("""Lieferant GmbH""", Inhalt(Ordner, "Hersteller_Schritt3_product_manufacturer_Translation_Originaltabelle_"))
+                Dim Befehle As String = Inhalt(Ordner, "Hersteller_Schritt4_productmanufacturer_SQLBefehle_")
+                Assert.Contains("update product_manufacturer set product_manufacturer.id=unhex('" & Krypto & "0030000000002') where product_manufacturer.id=unhex('" & Lieferant & "');", Befehle)
+                Assert.Contains("update product set product.product_manufacturer_id=unhex('" & Krypto & "0030000000002') where product.product_manufacturer_id=unhex('" & Lieferant & "');", Befehle)
+
+                ' Schritt 3: nur der Hersteller, auf den kein Produkt zeigt
+                Hersteller_anlegen(Altlast, "Altlast KG")
+                Wechsel.CmdClear.PerformClick()
+                Wechsel.CmdSchritt3.PerformClick()
+                Assert.Contains("Folgende Hersteller haben keinen einzigen Artikel zugewiesen:" & vbNewLine & "Altlast KG" & vbNewLine & "-----", Wechsel.TxtAblauf.Text)
+                Assert.DoesNotContain("Lieferant GmbH", Wechsel.TxtAblauf.Text)
+
+                ' Schritt 5: Bilder ohne das Crypto-Präfix werden über die API gelöscht
+                Using M As New Meldungen("Yes")
+                    Wechsel.CmdSchritt5.PerformClick()
+                    Assert.Contains("NICHT durch büro+ angelegt", Assert.Single(M.Texte))
+                End Using
+                Assert.StartsWith("Alle Bilder anhand der Produkt - Bilderzuordnung gelöscht", Wechsel.TxtAblauf.Text)
+                Assert.DoesNotContain("Problem", Wechsel.TxtAblauf.Text)
+                Assert.Equal("0", ShopWert("select count(*) from media where id=unhex(@p0);", FremdesBild))
+                Assert.Equal("1", ShopWert("select count(*) from media where id=unhex(@p0);", EigenesBild))
+
+                ' prüfen: die Tabellen des Shops, die nicht zum bekannten Bestand gehören
+                Wechsel.CmdGesamtanzahlTabellen.PerformClick()
+                Assert.StartsWith("Folgende Tabellen gibt es im Shopware Shop, die NICHT zur Standardtabelle gehören.", Wechsel.TxtAblauf.Text)
+                Dim Fremde As String() = Wechsel.TxtAblauf.Lines.Last.Split(","c)
+                Assert.Equal({"b2b_debtor_contact", "vio_customer_price"}, Fremde.OrderBy(Function(t) t))
+            Finally
+                Directory.Delete(Ordner, True)
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Kategorien_einmalig_uebernehmen_schreibt_die_Kategorienummern_des_Shops_ins_Selektionsfeld_der_ERP_Artikel()
+        Hauptsprache_Deutsch()
+        ERP_anmelden()
+        ShopBefehl("update category_translation set custom_fields=@p0 where category_id=unhex(@p1) and language_id=unhex(@p2);", "{""Kategorienummer"": 7}", Katalog, Deutsch)
+        ShopBefehl("insert into category (id, version_id, parent_id, active, created_at) values (unhex(@p0), unhex(@p1), unhex(@p2), 1, now());", Tischkultur, Live, Katalog)
+        ShopBefehl("insert into category_translation (category_id, category_version_id, language_id, name, custom_fields, created_at) values (unhex(@p0), unhex(@p1), unhex(@p2), @p3, @p4, now());",
+                   Tischkultur, Live, Deutsch, "Tischkultur", "{""Kategorienummer"": 8}")
+        ' der Artikel A-100 ist im Shop in beiden Kategorien
+        ShopBefehl("update product set product_number=@p0 where id=unhex(@p1);", "A-100", Kaffeetasse)
+        For Each Kategorie As String In {Katalog, Tischkultur}
+            ShopBefehl("insert into product_category (product_id, product_version_id, category_id, category_version_id) values (unhex(@p0), unhex(@p1), unhex(@p2), unhex(@p1));",
+                       Kaffeetasse, Live, Kategorie)
+        Next
+        FBSetProgrammParameter("KatPflege", FBProgramParameterType.STRING, "BACKEND")
+        Using New ShopApi(Datenbank)
+            Assert.Equal("", Shopware6_Zusatzfeld_Anlegen("CS_SC6_KatNr", "Kategorienummer", "category"))
+            Dim Einstellungen As FrmEinstSyncKatEinstellungen = Seite(Of FrmEinstSyncKatEinstellungen)("SYNCKATEGORIE_EINSTELLUNGEN")
+            ' angeboten werden die Selektionsfelder vom Typ WideString
+            Assert.Equal({"????? - KEIN FELD AUSGEWÄHLT!", "SEL2 - SEL2"}, Einstellungen.ComboArtikel_KatSelFeld.Items.Cast(Of String))
+            Assert.True(Einstellungen.ComboArtikel_KatSelFeld.Enabled)
+            Einstellungen.ComboArtikel_KatSelFeld.SelectedIndex = 1
+            Using M As New Meldungen("Yes", "OK")
+                Einstellungen.CmdKatÜbernehmen.PerformClick()
+                Assert.Contains("Alles abgearbeitet.", M.Texte.Last)
+            End Using
+            Verlassen()
+            Assert.Equal("SEL2", Parameter("Artikel_KatSelFeld"))
+        End Using
+
+        ' in die Daten des ERP geschrieben, das Änderungsdatum der Artikel unverändert
+        Dim Artikel = Xml.Linq.XDocument.Load(Environment.GetEnvironmentVariable("BPNT_DATA")).Root.Elements("Tabelle").Single(Function(t) t.@Name = "Artikel").Elements("Satz")
+        Dim Tasse = Artikel.Single(Function(s) s.@ArtNr = "A-100")
+        Assert.Equal({"7", "8"}, Tasse.@SEL2.Split(","c).OrderBy(Function(n) n))
+        Assert.Equal("2026-01-10T09:00:00", Tasse.@LtzAend)
+        Assert.Equal("", If(Artikel.Single(Function(s) s.@ArtNr = "A-200").@SEL2, ""))
+    End Sub
+
     Private Shared Function Texte(Zeile As Object) As List(Of String)
         Dim Liste As New List(Of String)
         For i As Integer = 0 To Zeile.Cells.Count - 1
