@@ -76,19 +76,6 @@ Public Class AbgleichTests
         Return Abgleich.DGVDownload.Rows.Cast(Of Windows.Forms.DataGridViewRow).Select(Function(r) CStr(r.Cells(3).Value)).Reverse().ToList()
     End Function
 
-    ''' <summary>Eine Feldzuweisung Shop nach ERP, wie die Zuweisungsseite sie speichert: Formel und ihre Bezeichner.</summary>
-    Private Shared Sub Zuweisung(Zieltabelle As String, Feldname As String, Feldtyp As String, Formel As String)
-        Using Befehl As New FirebirdSql.Data.FirebirdClient.FbCommand("update or insert into FELDZUWEISUNGEN (ZIELTABELLE, FELDNAME, FELDTYP, FELDZUWEISUNG, USEDIDENTIFIERS, UPORDOWN, INAKTIV, INVISIBLE) " &
-                                      "values (@Zieltabelle, @Feldname, @Feldtyp, @Formel, @Bezeichner, 'DOWN', 'False', 0) matching (ZIELTABELLE, FELDNAME, UPORDOWN)", FB_Tabellen)
-            Befehl.Parameters.AddWithValue("@Zieltabelle", Zieltabelle)
-            Befehl.Parameters.AddWithValue("@Feldname", Feldname)
-            Befehl.Parameters.AddWithValue("@Feldtyp", Feldtyp)
-            Befehl.Parameters.AddWithValue("@Formel", Formel)
-            Befehl.Parameters.AddWithValue("@Bezeichner", LL19.LL_Get_UsedIdentifierslist(Formel))
-            Befehl.ExecuteNonQuery()
-        End Using
-    End Sub
-
     ''' <summary>Die Anschrift aus der Kundenadresse; PLZ, Strasse, Ort und Land sind auch die Schlüssel der Dublettenprüfung.</summary>
     Private Shared Sub Anschriftzuweisungen()
         Zuweisung("ANSCHRIFT", "PLZ", "STRING", "customer.customeraddress_zipcode")

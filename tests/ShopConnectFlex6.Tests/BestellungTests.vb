@@ -1,6 +1,5 @@
 Imports System.Reflection
 Imports System.Windows.Forms
-Imports FirebirdSql.Data.FirebirdClient
 Imports ShopConnectFlex6
 Imports Xunit
 
@@ -21,18 +20,6 @@ Public Class BestellungTests
         ShopDatenbank(Shop)
     End Sub
 
-    ''' <summary>A mapping as the Vorgang pages store it: formula and the identifiers it uses.</summary>
-    Private Shared Sub Zuweisung(SQL As String, Zieltabelle As String, Feldname As String, Feldtyp As String, Formel As String)
-        Using Befehl As New FbCommand(SQL, FB_Tabellen)
-            Befehl.Parameters.AddWithValue("@Zieltabelle", Zieltabelle)
-            Befehl.Parameters.AddWithValue("@Feldname", Feldname)
-            Befehl.Parameters.AddWithValue("@Feldtyp", Feldtyp)
-            Befehl.Parameters.AddWithValue("@Formel", Formel)
-            Befehl.Parameters.AddWithValue("@Bezeichner", LL19.LL_Get_UsedIdentifierslist(Formel))
-            Befehl.ExecuteNonQuery()
-        End Using
-    End Sub
-
     <Fact>
     Public Sub Down_legt_die_bezahlten_Bestellungen_als_Vorgang_an_und_merkt_jede_Position()
         ' every box on the way (migration notice, DEMO question, errors) is answered with OK
@@ -50,17 +37,14 @@ Public Class BestellungTests
                     Assert.True(Pruefung.Voraussetzungen_Pruefen())
                 End Using
                 FBSetProgrammParameter("HauptspracheID", FBProgramParameterType.STRING, "2fbb5fe2e29a4d70aa5854ce7ce3e20b")
-                Const Neu As String = "insert into FELDZUWEISUNGEN (ZIELTABELLE, FELDNAME, FELDTYP, FELDZUWEISUNG, USEDIDENTIFIERS, UPORDOWN, INAKTIV, INVISIBLE) " &
-                    "values (@Zieltabelle, @Feldname, @Feldtyp, @Formel, @Bezeichner, 'DOWN', 'False', 0)"
-                Zuweisung(Neu, "VORGANG", "ART", "INTEGER", "21")
-                Zuweisung(Neu, "VORGANG", "WSHOPID", "STRING", "order.order_id")
-                Zuweisung(Neu, "VORGANGPOSITION", "ARTNR", "STRING", "CS_JSON_GetStringValue (""productNumber"", orderlineitem.orderlineitem_payload)")
-                Zuweisung(Neu, "VORGANGPOSITION", "MGE", "DOUBLE", "orderlineitem.orderlineitem_quantity")
-                Zuweisung(Neu, "VORGANGPOSITION", "EPRST", "DOUBLE", "orderlineitem.orderlineitem_unit_price")
-                Zuweisung(Neu, "VORGANGPOSITION", "IKLSTKZ", "BOOLEAN", "true")
+                Zuweisung("VORGANG", "ART", "INTEGER", "21")
+                Zuweisung("VORGANG", "WSHOPID", "STRING", "order.order_id")
+                Zuweisung("VORGANGPOSITION", "ARTNR", "STRING", "CS_JSON_GetStringValue (""productNumber"", orderlineitem.orderlineitem_payload)")
+                Zuweisung("VORGANGPOSITION", "MGE", "DOUBLE", "orderlineitem.orderlineitem_quantity")
+                Zuweisung("VORGANGPOSITION", "EPRST", "DOUBLE", "orderlineitem.orderlineitem_unit_price")
+                Zuweisung("VORGANGPOSITION", "IKLSTKZ", "BOOLEAN", "true")
                 ' the row the database set-up gives every new database: lines on invoice or paid only
-                Zuweisung("update FELDZUWEISUNGEN set FELDZUWEISUNG=@Formel, USEDIDENTIFIERS=@Bezeichner where ZIELTABELLE=@Zieltabelle and FELDNAME=@Feldname and FELDTYP=@Feldtyp",
-                          "VORGANGPOSITION", "sc6_abholung", "BOOLEAN",
+                Zuweisung("VORGANGPOSITION", "sc6_abholung", "BOOLEAN",
                           "If(orderlineitem.ordertransaction_payment_method_id=SWZahlart:Rechnung,true,orderlineitem.ordertransaction_state_id=SWBezahlstatus:Bezahlt)")
                 ' older than the days a line that is not taken over is checked again
                 MySQLExecuteSQLNonQuery("update `order` set order_date_time = now() - interval 10 day;", False)

@@ -103,22 +103,6 @@ Public Class SynchronisationTests
         End Using
     End Sub
 
-    ''' <summary>Beantwortet Monos Speichern-Dialog, den Aktion öffnet, mit dem Dateinamen Datei.</summary>
-    Private Shared Sub Speichern_als(Datei As String, Aktion As Action)
-        Dim Flags As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic
-        Using Uhr As New Timer With {.Interval = 100}
-            AddHandler Uhr.Tick, Sub()
-                                     For Each Dialog As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Visible AndAlso f.GetType.Name = "DialogForm").ToList
-                                         Dim Besitzer As Object = Dialog.GetType.GetField("owner", Flags).GetValue(Dialog)
-                                         CType(GetType(FileDialog).GetField("fileNameComboBox", Flags).GetValue(Besitzer), ComboBox).Text = Datei
-                                         CType(GetType(FileDialog).GetField("openSaveButton", Flags).GetValue(Besitzer), Button).PerformClick()
-                                     Next
-                                 End Sub
-            Uhr.Start()
-            Aktion()
-        End Using
-    End Sub
-
     <Fact>
     Public Sub Crypto_ID_wird_erzeugt_und_bleibt_bei_Nein()
         Dim Allgemein As FrmEinstSyncAllgemein = Seite(Of FrmEinstSyncAllgemein)("SYNCALLGEMEIN")

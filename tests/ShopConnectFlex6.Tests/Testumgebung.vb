@@ -54,6 +54,35 @@ Public Module Testumgebung
         FBHashProgrammParameter.Clear()
     End Sub
 
+    ''' <summary>Eine Feldzuweisung Shop nach ERP, wie die Zuweisungsseite sie speichert: Formel und ihre Bezeichner.</summary>
+    Public Sub Zuweisung(Zieltabelle As String, Feldname As String, Feldtyp As String, Formel As String)
+        Using Befehl As New FbCommand("update or insert into FELDZUWEISUNGEN (ZIELTABELLE, FELDNAME, FELDTYP, FELDZUWEISUNG, USEDIDENTIFIERS, UPORDOWN, INAKTIV, INVISIBLE) " &
+                                      "values (@Zieltabelle, @Feldname, @Feldtyp, @Formel, @Bezeichner, 'DOWN', 'False', 0) matching (ZIELTABELLE, FELDNAME, UPORDOWN)", FB_Tabellen)
+            Befehl.Parameters.AddWithValue("@Zieltabelle", Zieltabelle)
+            Befehl.Parameters.AddWithValue("@Feldname", Feldname)
+            Befehl.Parameters.AddWithValue("@Feldtyp", Feldtyp)
+            Befehl.Parameters.AddWithValue("@Formel", Formel)
+            Befehl.Parameters.AddWithValue("@Bezeichner", LL19.LL_Get_UsedIdentifierslist(Formel))
+            Befehl.ExecuteNonQuery()
+        End Using
+    End Sub
+
+    ''' <summary>Beantwortet Monos Speichern-Dialog, den Aktion öffnet, mit dem Dateinamen Datei.</summary>
+    Public Sub Speichern_als(Datei As String, Aktion As Action)
+        Dim Flags As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic
+        Using Uhr As New System.Windows.Forms.Timer With {.Interval = 100}
+            AddHandler Uhr.Tick, Sub()
+                                     For Each Dialog As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form).Where(Function(f) f.Visible AndAlso f.GetType.Name = "DialogForm").ToList
+                                         Dim Besitzer As Object = Dialog.GetType.GetField("owner", Flags).GetValue(Dialog)
+                                         CType(GetType(System.Windows.Forms.FileDialog).GetField("fileNameComboBox", Flags).GetValue(Besitzer), System.Windows.Forms.ComboBox).Text = Datei
+                                         CType(GetType(System.Windows.Forms.FileDialog).GetField("openSaveButton", Flags).GetValue(Besitzer), System.Windows.Forms.Button).PerformClick()
+                                     Next
+                                 End Sub
+            Uhr.Start()
+            Aktion()
+        End Using
+    End Sub
+
 End Module
 
 ''' <summary>
