@@ -5,7 +5,7 @@
 # (inside Xvfb when there is no display). Arguments are handed on to the program (e.g. noauto).
 set -euo pipefail
 cd "$(dirname "$0")/.."
-export MONO_IOMAP=all
+export MONO_IOMAP=all LANG=de_DE.UTF-8  # the German culture the program is written for
 bash scripts/setup.sh
 mariadb --socket=/run/mysqld/mysqld.sock -e "use shop" 2>/dev/null || bash stubs/shop/setup.sh
 dotnet build src/ShopConnectFlex6.vbproj -nologo -v:q

@@ -3,7 +3,7 @@
 # Ends with one line "N passed, N failed".
 set -u
 cd "$(dirname "$0")/.."
-export MONO_IOMAP=all
+export MONO_IOMAP=all LANG=de_DE.UTF-8  # the German culture the program is written for
 dotnet build tests/ShopConnectFlex6.Tests/ShopConnectFlex6.Tests.vbproj -nologo -v:q || { echo "0 passed, 1 failed"; exit 1; }
 XUNIT="${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
 LOG="$(mktemp)"

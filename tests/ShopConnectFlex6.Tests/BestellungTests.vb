@@ -46,8 +46,8 @@ Public Class BestellungTests
                 ' the row the database set-up gives every new database: lines on invoice or paid only
                 Zuweisung("VORGANGPOSITION", "sc6_abholung", "BOOLEAN",
                           "If(orderlineitem.ordertransaction_payment_method_id=SWZahlart:Rechnung,true,orderlineitem.ordertransaction_state_id=SWBezahlstatus:Bezahlt)")
-                ' older than the days a line that is not taken over is checked again
-                MySQLExecuteSQLNonQuery("update `order` set order_date_time = now() - interval 10 day;", False)
+                ' older than the days a line that is not taken over is checked again, dated on the 20th (read as dd.mm.yyyy under de-DE)
+                MySQLExecuteSQLNonQuery("update `order` set order_date_time = date_format(now() - interval 2 month, '%Y-%m-20 11:00:00');", False)
 
                 Haupt.ToolStripMenuItemAbgleichen.PerformClick()
                 Dim Abgleich As FrmAbgleich = CType(AnzeigeFormular, FrmAbgleich)
