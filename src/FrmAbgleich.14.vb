@@ -148,7 +148,7 @@ Partial Public Class FrmAbgleich
                     Meldung &= "Bitte korrigieren !"
                     Protokoll.WriteErrorEntry(Meldung)
                     fortschrittsmeldung.Art = BGWProgressArt.FEHLER
-                    fortschrittsmeldung.DGVStatusmeldung = "kein finaler Bezahlstatus hinterlegt!"
+                    fortschrittsmeldung.Meldung = "kein finaler Bezahlstatus hinterlegt!"
                     worker.ReportProgress(0, fortschrittsmeldung)
                     GoTo Lieferstatus
 
@@ -468,7 +468,7 @@ Lieferstatus:
                     Meldung &= "Bitte korrigieren !"
                     Protokoll.WriteErrorEntry(Meldung)
                     fortschrittsmeldung.Art = BGWProgressArt.FEHLER
-                    fortschrittsmeldung.DGVStatusmeldung = "kein finaler Lieferstatus hinterlegt!"
+                    fortschrittsmeldung.Meldung = "kein finaler Lieferstatus hinterlegt!"
                     worker.ReportProgress(0, fortschrittsmeldung)
                     GoTo Bestellstatus
                 End If
@@ -794,7 +794,7 @@ Bestellstatus:
                     Meldung &= "Bitte korrigieren !"
                     Protokoll.WriteErrorEntry(Meldung)
                     fortschrittsmeldung.Art = BGWProgressArt.FEHLER
-                    fortschrittsmeldung.DGVStatusmeldung = "kein finaler Bestellstatus hinterlegt!"
+                    fortschrittsmeldung.Meldung = "kein finaler Bestellstatus hinterlegt!"
                     worker.ReportProgress(0, fortschrittsmeldung)
                     GoTo StatusEnde
                 End If

@@ -231,6 +231,22 @@ Public Class AbgleichTests
     End Sub
 
     <Fact>
+    Public Sub Statusupload_ohne_finalen_Bestellstatus_meldet_es_in_der_Statustabelle()
+        Anmelden()
+        ' nur die Bestellstatusprüfung, rund um die Uhr; kein Status mit dem Haken "Endstatus"
+        FBSetProgrammParameter("STATUS_BESTELL_UHRZEITVON", FBProgramParameterType.STRING, "0")
+        FBSetProgrammParameter("STATUS_BESTELL_UHRZEITBIS", FBProgramParameterType.STRING, "23")
+        Dim Abgleich As FrmAbgleich = Oeffnen()
+
+        ' die dritte Phase von Down, wie CmdDownload sie startet und abwartet
+        BGWStatusUpload_Status = BGW_Status.LAEUFT
+        Abgleich.BGWStatusUpload.RunWorkerAsync()
+        Warten(Function() BGWStatusUpload_Status <> BGW_Status.LAEUFT)
+
+        Assert.Contains("kein finaler Bestellstatus hinterlegt!", Statuszeilen(Abgleich))
+    End Sub
+
+    <Fact>
     Public Sub Warteschlange_laedt_ein_eingereihtes_Dokument_als_Rechnung_der_Bestellung_hoch()
         Anmelden()
         Dim Datei As String = Path.Combine(Path.GetTempPath(), "sc6_dok_" & Guid.NewGuid.ToString("N") & ".pdf")
