@@ -2050,8 +2050,9 @@ Partial Public Class FrmAbgleich
                                 MySQLArtikelZeitStopper.Restart()
 
                                 ' The same rule as for the product applies: MySQL only with
-                                ' the setting and the Enterprise edition.
-                                If MySQLArtikeAuchTranslationlupdate = False Or CSProgrammLizenz.EnterpriseEdition = False Then
+                                ' the setting and the Enterprise edition, and not for a new
+                                ' article, whose translation rows do not exist yet.
+                                If MySQLArtikeAuchTranslationlupdate = False Or CSProgrammLizenz.EnterpriseEdition = False Or NeueArtikel Then
                                     ' The custom field JSON is sent only when at least one
                                     ' custom field was assigned for this language. The integer
                                     ' and boolean clean-up alone is not written.

@@ -515,8 +515,8 @@ Partial Module MdlSCSWFlex6
                                            "'" & Replace(Referenzartnr, "'", "''") & "'," &
                                            "'" & Replace(OptionIDsString, "'", "''") & "'," &
                                            "'" & bereich & "'," &
-                                           Positionswert.ToString & "," &
-                                           " 0);"
+                                           " 0," &
+                                           Positionswert.ToString & ");"
 
             Dim errortext As String = ""
             ' errortext is not read afterwards. The function returns True whether the insert

@@ -2,7 +2,7 @@ Imports System.IO
 
 ''' <summary>
 ''' Pictures of the ERP: BPBild_extrahieren writes the picture of a record's picture field
-''' (Bild&lt;Nummer&gt;, Base64 in the data) to a file and tells its type and extension.
+''' (picture 1 is the field Bild, the others Bild&lt;Nummer&gt;) to a file and tells its type and extension.
 ''' </summary>
 Public Module mdlBPKonstBilder
 
@@ -56,13 +56,8 @@ Public Module mdlBPKonstBilder
                 DS.Fields("ID").AsInteger = CInt(Bild.SET_BPID)
                 If Not DS.GotoKey() Then Return Bild
             End If
-            Dim Inhalt = DS.Fields("Bild" & Bild.SET_Bildnummer.ToString).AsString.Trim
-            If Inhalt = "" Then Return Bild
-            If Inhalt.ToLower.StartsWith("link:") Then
-                Bild.GET_Bildtyp = BPBildType.LINK
-                Return Bild
-            End If
-            Dim Daten = Convert.FromBase64String(Inhalt)
+            Dim Daten = DS.Fields(If(Bild.SET_Bildnummer > 1, "Bild" & Bild.SET_Bildnummer.ToString, "Bild")).AsBytes
+            If Daten Is Nothing Then Return Bild
             Select Case True
                 Case Daten.Length > 3 AndAlso Daten(0) = &HFF AndAlso Daten(1) = &HD8
                     Bild.GET_Bildtyp = BPBildType.JPEG : Bild.GET_Endung = "jpg"

@@ -344,9 +344,10 @@ Public Module mdlBPNext
     End Function
 
     Public Function BPMandant_AVkBez_Initialisieren(Optional MitInit As Boolean = True) As Boolean
-        If Not BPTabelle_Oeffnen(BPMandant_AVkBez, "Mandant_AVkBez", "MANDANT_AVKBEZ", False) Then Return False
+        If Not BPTabelle_Oeffnen(BPMandant_AVkBez, "Mandant_AVkBez", "MANDANT_AVKBEZ", False) OrElse Not BPMandant_Initialisieren() Then Return False
         BPAnzahl_freigeschalteter_Preise = BPMandant_AVkBez.RecordCount
-        BPAnzahl_Freigeschalteter_Rabattgruppen = BPMandant_AVkBez.RecordCount
+        ' the number of enabled discount tiers (Rab0, Rab1, … of each price) is a setting of the client
+        BPAnzahl_Freigeschalteter_Rabattgruppen = BPMandant.Fields("AnzRab").AsInteger
         Return True
     End Function
 
@@ -816,13 +817,17 @@ Public Module mdlBPNext
     End Function
 
     ''' <summary>
-    ''' Adds the special positions of a finished order to its document: for rows 1 to 8 the formulas
-    ''' SONDERARTNR&lt;n&gt;, SONDERARTMENGE&lt;n&gt; and SONDERARTPREIS&lt;n&gt; (settings, evaluated with the
-    ''' current formula variables) give article number, quantity and price; an empty number or
-    ''' quantity 0 adds nothing. "" when all went well, else the message for the status list.
+    ''' Completes the document of an order whose positions are all in, once: an order with its marker
+    ''' (CS_SC6 row sonderartnr_order, also set by hand on the repair page) is left alone. Otherwise adds
+    ''' the special positions: for rows 1 to 8 the formulas SONDERARTNR&lt;n&gt;, SONDERARTMENGE&lt;n&gt; and
+    ''' SONDERARTPREIS&lt;n&gt; (settings, evaluated with the current formula variables) give article number,
+    ''' quantity and price; an empty number or quantity 0 adds nothing. Then writes the marker with the
+    ''' document number and, as set on the page Vorgang ▸ Allgemein, unlocks, posts and recalculates the
+    ''' document. "" when all went well, else the message for the status list.
     ''' </summary>
     Public Function BPSonderArtNr_Anlegen60(OrderID As String, BelegNr As String, VersionID As String) As String
         Dim Meldungen As String = ""
+        If MySQLGetStringValue_With_Parameter("select csid from CS_SC6 where swtable='sonderartnr_order' and swid=@swid;", New Hashtable From {{"@swid", OrderID.ToLower}}) <> "" Then Return ""
         For n As Integer = 1 To 8
             Dim FormelNr = StringNOTDBNull(FBGetProgrammParameter("SONDERARTNR" & n, FBProgramParameterType.STRING, "APPPARAMETER", Nothing), "")
             If FormelNr.Trim = "" Then Continue For
@@ -844,6 +849,22 @@ Public Module mdlBPNext
                 Meldungen &= "Sonderartikel " & n & " zum Beleg " & BelegNr & " (Bestellung " & OrderID & "): " & ex.Message & " "
             End Try
         Next
+        MySQL_UpdateOrInsert_Hash(MySQLUorI_ENUM.INSERT, "CS_SC6", New Hashtable From {{"csid", Guid.NewGuid.ToString("N")}, {"swtable", "sonderartnr_order"}, {"swid", OrderID.ToLower},
+                                  {"bptable", "VORGANG"}, {"bpid", 0}, {"reference", "SONDERARTNR:" & BelegNr}, {"swversionid", VersionID}, {"created_at", Now}}, "")
+        Try
+            BPSpecialObjectVorgangAnlegen = BPapp.GetSpecialObject(BpNT.SpecialObjects.obVorgang)
+            BPSpecialObjectVorgangAnlegen.Edit(BelegNr)
+            If CBool(FBHashGetProgrammParameter("VorgangSperrenBisKomplett", FBProgramParameterType.BOOLEAN)) Then
+                BPSpecialObjectVorgangAnlegen.DataSet.Fields("GSPKZ").Value = False
+                BPSpecialObjectVorgangAnlegen.DataSet.Fields("GSPINFO").Value = BPSpecialObjectVorgangAnlegen.DataSet.Fields("GSPINFO").AsString.Replace("Vorgang noch nicht komplett eingelesen durch ShopConnectFlex", "")
+            End If
+            If CBool(FBHashGetProgrammParameter("VorgangBuchen", FBProgramParameterType.BOOLEAN)) Then BPSpecialObjectVorgangAnlegen.Buchen()
+            If CBool(FBHashGetProgrammParameter("VorgangPreisNeuBerechnen", FBProgramParameterType.BOOLEAN)) Then BPSpecialObjectVorgangAnlegen.Berechnen()
+            BPSpecialObjectVorgangAnlegen.Post()
+        Catch ex As Exception
+            BPSpecialObjectVorgangAnlegen.Cancel()
+            Meldungen &= "Beleg " & BelegNr & " (Bestellung " & OrderID & ") abschließen: " & ex.Message
+        End Try
         If Meldungen <> "" Then Protokoll.WriteErrorEntry("BPSonderArtNr_Anlegen60: " & Meldungen)
         Return Meldungen.Trim
     End Function

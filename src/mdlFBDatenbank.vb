@@ -55,7 +55,9 @@ Public Module mdlFBDatenbank
     ''' Grundstruktur einer neuen Datenbank (Stand DBVERSION 0) mit der Zeile der Feldzuweisung
     ''' sc6_abholung (Bedingung, ob eine Bestellposition übernommen wird: zunächst jede; die Vorgabe
     ''' nach Zahlart setzt Datenbank_auf_Updates_Pruefen) und den Zeilen des Standardpreises der Artikel
-    ''' (SC6_PREISBRUTTO, SC6_PREISNETTO, SC6_WÄHRUNG; ihre Vorgaben setzt ebenfalls Datenbank_auf_Updates_Pruefen).
+    ''' (SC6_PREISBRUTTO, SC6_PREISNETTO, SC6_WÄHRUNG; ihre Vorgaben setzt ebenfalls Datenbank_auf_Updates_Pruefen). Die Preiszeilen
+    ''' tragen diese Vorgaben schon als Zuweisung: der Standardpreis geht bei jedem Upload mit, so bleiben sie aktualisierbar.
+    ''' Die Zeilen der Bilder (SC6_BILD01 … SC6_BILD12, SC6_BILD der Kategorie und des Herstellers) legt FBConnectToDatabase dazu an.
     ''' Alles Weitere legt Datenbank_auf_Updates_Pruefen an.
     ''' </summary>
     Private ReadOnly FBGrundstruktur As String() = {
@@ -83,13 +85,13 @@ Public Module mdlFBDatenbank
             "HTML_SCHRIFTART, PFLICHT, UPORDOWN, INAKTIV, INVISIBLE) VALUES ('sc6_abholung', 'BOOLEAN', 'POSITION ÜBERNEHMEN', 'VORGANGPOSITION', '', 0, 'True', '', " &
             "'False', 'False', 'False', 'True', 'DOWN', 'False', 0)",
         "INSERT INTO FELDZUWEISUNGEN (FELDNAME, FELDTYP, FELDBESCHREIBUNG, ZIELTABELLE, QUELLTABELLE, FELDLAENGE, FELDZUWEISUNG, VORGABE, FELDNOUPDATE, HTML, " &
-            "HTML_SCHRIFTART, PFLICHT, UPORDOWN, INAKTIV, INVISIBLE) VALUES ('SC6_PREISBRUTTO', 'DOUBLE', 'Preis (brutto)', 'product', 'ARTIKEL', 255, '', '', " &
+            "HTML_SCHRIFTART, PFLICHT, UPORDOWN, INAKTIV, INVISIBLE) VALUES ('SC6_PREISBRUTTO', 'DOUBLE', 'Preis (brutto)', 'product', 'ARTIKEL', 255, 'ARTIKEL.Vk0__PreisBt', '', " &
             "'False', 'False', 'False', 'True', 'UP', 'False', 0)",
         "INSERT INTO FELDZUWEISUNGEN (FELDNAME, FELDTYP, FELDBESCHREIBUNG, ZIELTABELLE, QUELLTABELLE, FELDLAENGE, FELDZUWEISUNG, VORGABE, FELDNOUPDATE, HTML, " &
-            "HTML_SCHRIFTART, PFLICHT, UPORDOWN, INAKTIV, INVISIBLE) VALUES ('SC6_PREISNETTO', 'DOUBLE', 'Preis (netto)', 'product', 'ARTIKEL', 255, '', '', " &
+            "HTML_SCHRIFTART, PFLICHT, UPORDOWN, INAKTIV, INVISIBLE) VALUES ('SC6_PREISNETTO', 'DOUBLE', 'Preis (netto)', 'product', 'ARTIKEL', 255, 'ARTIKEL.Vk0__PreisNt', '', " &
             "'False', 'False', 'False', 'True', 'UP', 'False', 0)",
         "INSERT INTO FELDZUWEISUNGEN (FELDNAME, FELDTYP, FELDBESCHREIBUNG, ZIELTABELLE, QUELLTABELLE, FELDLAENGE, FELDZUWEISUNG, VORGABE, FELDNOUPDATE, HTML, " &
-            "HTML_SCHRIFTART, PFLICHT, UPORDOWN, INAKTIV, INVISIBLE) VALUES ('SC6_WÄHRUNG', 'STRING', 'Währung des Preises', 'product', 'ARTIKEL', 255, '', '', " &
+            "HTML_SCHRIFTART, PFLICHT, UPORDOWN, INAKTIV, INVISIBLE) VALUES ('SC6_WÄHRUNG', 'STRING', 'Währung des Preises', 'product', 'ARTIKEL', 255, 'Währung:EUR', '', " &
             "'False', 'False', 'False', 'False', 'UP', 'False', 0)"
     }
 
@@ -111,6 +113,19 @@ Public Module mdlFBDatenbank
             If Not FBExistsTable("APPPARAMETER") Then
                 For Each SQL As String In FBGrundstruktur
                     Using cmd As New FbCommand(SQL, FB_Tabellen)
+                        cmd.ExecuteNonQuery()
+                    End Using
+                Next
+                ' die Zeilen der Bilder: zwölf Artikelbilder, das Bild der Kategorie und das des Herstellers
+                For Each Bildzeile As String() In Enumerable.Range(1, 12).Select(Function(i) {"SC6_BILD" & i.ToString("00"), "Artikelbild " & i.ToString, "product", "ARTIKEL"}).
+                        Concat({New String() {"SC6_BILD", "Kategoriebild", "category", "ARTIKELKATEGORIEN"}, New String() {"SC6_BILD", "Herstellerbild", "product_manufacturer", "HERSTELLER"}})
+                    Using cmd As New FbCommand("INSERT INTO FELDZUWEISUNGEN (FELDNAME, FELDTYP, FELDBESCHREIBUNG, ZIELTABELLE, QUELLTABELLE, FELDLAENGE, FELDZUWEISUNG, VORGABE, FELDNOUPDATE, " &
+                                               "HTML, HTML_SCHRIFTART, PFLICHT, UPORDOWN, INAKTIV, INVISIBLE) VALUES (@Feldname, 'STRING', @Beschreibung, @Zieltabelle, @Quelltabelle, 255, '', '', " &
+                                               "'False', 'False', 'False', 'False', 'UP', 'False', 0)", FB_Tabellen)
+                        cmd.Parameters.AddWithValue("@Feldname", Bildzeile(0))
+                        cmd.Parameters.AddWithValue("@Beschreibung", Bildzeile(1))
+                        cmd.Parameters.AddWithValue("@Zieltabelle", Bildzeile(2))
+                        cmd.Parameters.AddWithValue("@Quelltabelle", Bildzeile(3))
                         cmd.ExecuteNonQuery()
                     End Using
                 Next

@@ -206,6 +206,20 @@ Namespace BpNT
             Positionen.Speichern()
         End Sub
 
+        ''' <summary>Posts the document being edited: its GebuchtKz is set.</summary>
+        Public Sub Buchen()
+            DataSet.Fields("GebuchtKz").Value = True
+        End Sub
+
+        ''' <summary>Recalculates the document being edited: its total GPreisBt is the sum of its positions' quantity × unit price.</summary>
+        Public Sub Berechnen()
+            Dim Beleg = DataSet.Fields("BelegNr").AsString
+            Dim Zahl = Function(s As Dictionary(Of String, Object), f As String) If(s.ContainsKey(f) AndAlso s(f) IsNot Nothing, CDbl(s(f)), 0.0)
+            SyncLock BpDaten.Sperre
+                DataSet.Fields("GPreisBt").Value = Positionen.DataSet.Tabelle.Saetze.Where(Function(s) s.ContainsKey("BelegNr") AndAlso CStr(s("BelegNr")) = Beleg).Sum(Function(s) Zahl(s, "Mge") * Zahl(s, "EPr"))
+            End SyncLock
+        End Sub
+
         Public Sub Cancel()
             DataSet.Cancel()
             Positionen.DataSet.Cancel()

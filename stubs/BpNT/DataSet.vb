@@ -411,9 +411,11 @@ Namespace BpNT
             End Get
         End Property
 
+        ''' <summary>The field's value; a picture field (Bild) reads as the text "(BLOB)", or "(blob)" when it holds no picture (the picture itself: AsBytes).</summary>
         Public Property Value As Object
             Get
                 If Not _Fd.Zugriff Then Throw New UnauthorizedAccessException("Kein Zugriff auf das Feld " & _Fd.Name)
+                If _Fd.Typ = AutoFieldType.Bild Then Return If(AsBytes Is Nothing, "(blob)", "(BLOB)")
                 Dim w = _Ds.Werte(False)
                 Dim v As Object = Nothing
                 If w IsNot Nothing AndAlso w.TryGetValue(_Fd.Name, v) AndAlso v IsNot Nothing Then Return v
@@ -422,6 +424,16 @@ Namespace BpNT
             Set(v As Object)
                 _Ds.Werte(True)(_Fd.Name) = BpDaten.Wandeln(_Fd.Typ, v)
             End Set
+        End Property
+
+        ''' <summary>The content of a picture field (kept Base64 in the data file); Nothing when it is empty.</summary>
+        Public ReadOnly Property AsBytes As Byte()
+            Get
+                Dim w = _Ds.Werte(False)
+                Dim v As Object = Nothing
+                If w Is Nothing OrElse Not w.TryGetValue(_Fd.Name, v) OrElse CStr(If(v, "")).Trim = "" Then Return Nothing
+                Return Convert.FromBase64String(CStr(v))
+            End Get
         End Property
 
         Public Property AsVariant As Object

@@ -50,6 +50,7 @@ Public Class ArtikelabgleichTests
         MySQLVerbindung_Trennen()
         CSProgrammLizenz.LizenzIstGueltig = False
         CSProgrammLizenz.ModulKundenspezifischePreise = False
+        CSProgrammLizenz.EnterpriseEdition = False
     End Sub
 
     ''' <summary>The field lists of the mapping editors for these shop tables, then the formulas typed into them.</summary>
@@ -61,8 +62,11 @@ Public Class ArtikelabgleichTests
         Next
     End Sub
 
-    ''' <summary>Opens the sync view, then runs the category, the article or the customer price phase's worker as CmdUpload_Click does (status LAEUFT, wait); gives the phase's end state.</summary>
-    Private Shared Function Phase(Kategorien As Boolean, Optional Preise As Boolean = False) As BGW_Status
+    ''' <summary>
+    ''' Opens the sync view, then runs the category, the article or the customer price phase's worker as CmdUpload_Click does (status LAEUFT, wait);
+    ''' with Medien then ticks "Media Warteschlange abarbeiten" and waits until the queue is empty. Gives the phase's end state.
+    ''' </summary>
+    Private Shared Function Phase(Kategorien As Boolean, Optional Preise As Boolean = False, Optional Medien As Boolean = False) As BGW_Status
         Using Ansicht As New FrmAbgleich, Boxen As New Meldungen("OK")
             Dim Bereit As Boolean
             AddHandler Ansicht.Shown, Sub() Bereit = True
@@ -91,6 +95,14 @@ Public Class ArtikelabgleichTests
             Do While Zustand() = BGW_Status.LAEUFT And Now < Ende
                 Application.DoEvents()
             Loop
+            If Medien Then
+                AnzeigeFormular = Ansicht
+                Ansicht.ChkMediaabarbeiten.Checked = True
+                Do Until (Not BGW_MediaQueueUpload.IsBusy AndAlso FBGetRecordcount("MEDIAQUEUE", "", Nothing) = 0) Or Now > Ende
+                    Application.DoEvents()
+                Loop
+                Ansicht.ChkMediaabarbeiten.Checked = False
+            End If
             Return Zustand()
         End Using
     End Function
@@ -130,6 +142,110 @@ Public Class ArtikelabgleichTests
                                          "from product p join product_translation t on t.product_id=p.id and t.language_id=unhex('" & Deutsch & "') " &
                                          "left join product_manufacturer_translation m on m.product_manufacturer_id=p.product_manufacturer_id and m.language_id=t.language_id " &
                                          "where p.product_number not like 'SW%';"))
+    End Sub
+
+    <Fact>
+    Public Sub Bilder_von_Artikel_und_Kategorie_kommen_ueber_die_Medienwarteschlange_in_den_Shop()
+        Zuweisungen("ARTIKELKATEGORIEN", "category", Nothing, "active", "true", "SC6_BILD", "ARTIKELKATEGORIEN.Bild + ARTIKELKATEGORIEN.Bez")
+        Zuweisungen("ARTIKELKATEGORIEN", "category_translation", New List(Of String) From {Deutsch}, "name", "ARTIKELKATEGORIEN.Bez")
+        Assert.Equal(BGW_Status.FERTIG, Phase(Kategorien:=True, Medien:=True))
+        Zuweisungen("ARTIKEL", "product", Nothing, "product_number", "ARTIKEL.ARTNR", "active", "true", "tax_id", "'a2000000000000000000000000000019'")
+        Zuweisungen("ARTIKEL", "product_translation", New List(Of String) From {Deutsch, Englisch}, "name", "ARTIKEL.KuBez1")
+        ' picture 1's default taken over, as the mapping editor's button does
+        Assert.True(FBExecuteSQLNonQuery("update Feldzuweisungen set Feldzuweisung=Vorgabe, Inaktiv='False' where Zieltabelle='product' and Feldname='SC6_BILD01';"))
+
+        Assert.Equal(BGW_Status.FERTIG, Phase(Kategorien:=False, Medien:=True))
+
+        ' A-100 and category 1 have a PNG in the ERP's picture field Bild; A-200 has none
+        Assert.Equal("A-100|png|0|1", MySQLGetStringVALUE("select group_concat(concat(p.product_number,'|',m.file_extension,'|',pm.position,'|',p.product_media_id=pm.id)) " &
+                                                         "from product p join product_media pm on pm.product_id=p.id join media m on m.id=pm.media_id;"))
+        Dim Kueche = GenerateIDfromBPID(BPTabellenname_Auswahl.ARTIKELKATEGORIEN, 1, "ab12cd34ef56ab78cd9", 1)
+        Assert.Equal("png", MySQLGetStringVALUE("select m.file_extension from category c join media m on m.id=c.media_id where c.id=unhex('" & Kueche & "');"))
+    End Sub
+
+    <Fact>
+    Public Sub Staffelpreise_Autofill_fuellt_die_Mengen_und_jede_Staffel_kommt_in_den_Shop()
+        Zuweisungen("ARTIKEL", "product", Nothing,
+                    "product_number", "ARTIKEL.ARTNR", "active", "true", "tax_id", "'a2000000000000000000000000000019'",
+                    "SC6_PREISBRUTTO", "ARTIKEL.Vk0__PreisBt", "SC6_PREISNETTO", "ARTIKEL.Vk0__PreisNt", "SC6_WÄHRUNG", "Währung:EUR")
+        Zuweisungen("ARTIKEL", "product_translation", New List(Of String) From {Deutsch, Englisch}, "name", "ARTIKEL.KuBez1")
+        FBSetProgrammParameter("NeverUsePriceRules", FBProgramParameterType.BOOLEAN, False)
+        FBHashProgrammParameter.Clear()
+        ' Artikel ▸ Staffelpreise: the rule "Alle Kunden" (selected first), price group "0 - Endkunde", Prozentrabatt, the autofill answered Yes
+        Using Seite As New FrmEinstSyncArtikPreise, Antwort As New Meldungen("Yes")
+            Seite.Show()
+            Application.DoEvents()
+            Seite.ComboVerkaufspreisgruppe.SelectedIndex = 0
+            Seite.RadProzentrabatt.Checked = True
+            Seite.CmdVerkaufspreisgruppeAutofill.PerformClick()
+            Seite.TxtPreisregelArtikelbedingung.Text = "true"
+            Seite.Close()
+        End Using
+
+        Assert.Equal(BGW_Status.FERTIG, Phase(Kategorien:=False))
+
+        ' A-200's discount tiers from 1, 10 and 50 pieces (the demo client enables three)
+        Assert.Equal("1-9|10-49|50-", MySQLGetStringVALUE("select group_concat(concat(pp.quantity_start,'-',coalesce(pp.quantity_end,'')) order by pp.quantity_start separator '|') " &
+                                                          "from product_price pp join product p on p.id=pp.product_id where p.product_number='A-200';"))
+    End Sub
+
+    ''' <summary>The ERP article A-100 changed as in the ERP's article window: its fields set, then saved (the new LtzAend marks it changed).</summary>
+    Private Shared Sub Artikel_aendern(ParamArray Werte As Object())
+        BPArtikel.Indices("Nr").Select()
+        BPArtikel.SetKey()
+        BPArtikel.Fields("ArtNr").AsString = "A-100"
+        Assert.True(BPArtikel.GotoKey())
+        BPArtikel.Edit()
+        For i = 0 To Werte.Length - 1 Step 2
+            BPArtikel.Fields(CStr(Werte(i))).Value = Werte(i + 1)
+        Next
+        BPArtikel.Post()
+    End Sub
+
+    <Fact>
+    Public Sub Zweiter_Upload_sendet_den_geaenderten_Preis_aus_dem_ERP()
+        Zuweisungen("ARTIKEL", "product", Nothing,
+                    "product_number", "ARTIKEL.ARTNR", "active", "true", "tax_id", "'a2000000000000000000000000000019'",
+                    "SC6_PREISBRUTTO", "ARTIKEL.Vk0__PreisBt", "SC6_PREISNETTO", "ARTIKEL.Vk0__PreisNt", "SC6_WÄHRUNG", "Währung:EUR")
+        Zuweisungen("ARTIKEL", "product_translation", New List(Of String) From {Deutsch, Englisch}, "name", "ARTIKEL.KuBez1")
+        Assert.Equal(BGW_Status.FERTIG, Phase(Kategorien:=False))
+        Artikel_aendern("Vk0.PreisBt", 7.5, "Vk0.PreisNt", 6.3)
+
+        Assert.Equal(BGW_Status.FERTIG, Phase(Kategorien:=False))
+
+        Assert.Equal("A-100|7.5|6.3,A-200|24.5|20.59", MySQLGetStringVALUE("select group_concat(concat(product_number,'|',json_extract(price,'$.cb7d2554b0ce847cd82f3ac9bd1c0dfca.gross'),'|'," &
+                                                                           "json_extract(price,'$.cb7d2554b0ce847cd82f3ac9bd1c0dfca.net')) order by product_number) from product where product_number like 'A-%';"))
+    End Sub
+
+    <Fact>
+    Public Sub Zubehoer_kommt_ueber_die_Wartetabelle_an_seiner_Position_ins_Cross_Selling()
+        Zuweisungen("ARTIKEL", "product", Nothing, "product_number", "ARTIKEL.ARTNR", "active", "true", "tax_id", "'a2000000000000000000000000000019'")
+        Zuweisungen("ARTIKEL", "product_translation", New List(Of String) From {Deutsch, Englisch}, "name", "ARTIKEL.KuBez1")
+
+        Assert.Equal(BGW_Status.FERTIG, Phase(Kategorien:=False))
+        ' as CmdUpload_Click goes on after the article phase
+        Assert.True(Shopware6_Wartetabelle_abarbeiten())
+
+        ' A-200 is A-100's first accessory in the ERP; A-200 is uploaded after A-100, so the link waits in the queue first
+        Assert.Equal("A-100|A-200|1", MySQLGetStringVALUE("select group_concat(concat(h.product_number,'|',z.product_number,'|',a.position)) from product_cross_selling_assigned_products a " &
+                                                          "join product_cross_selling c on c.id=a.cross_selling_id join product h on h.id=c.product_id join product z on z.id=a.product_id;"))
+    End Sub
+
+    <Fact>
+    Public Sub Enterprise_erster_Upload_legt_neue_Artikel_mit_allen_Sprachen_an()
+        ' Enterprise page: Produkt Stammdaten, Produkt Sprachen, Lieferzeit und Lagerbestand über MySQL
+        CSProgrammLizenz.EnterpriseEdition = True
+        For Each Name In {"EntUpdateArtUseMySQL", "EntUpdateArtTranslateUseMySQL", "EntUpdateArtDelTimeStockUseMySQL"}
+            FBSetProgrammParameter(Name, FBProgramParameterType.BOOLEAN, True)
+        Next
+        FBHashProgrammParameter.Clear()
+        Zuweisungen("ARTIKEL", "product", Nothing, "product_number", "ARTIKEL.ARTNR", "active", "true", "tax_id", "'a2000000000000000000000000000019'")
+        Zuweisungen("ARTIKEL", "product_translation", New List(Of String) From {Deutsch, Englisch}, "name", "ARTIKEL.KuBez1")
+
+        Assert.Equal(BGW_Status.FERTIG, Phase(Kategorien:=False))
+
+        Assert.Equal("A-100:2,A-200:2,B'400:2", MySQLGetStringVALUE("select group_concat(concat(p.product_number,':',(select count(*) from product_translation t where t.product_id=p.id)) order by p.product_number) " &
+                                                                    "from product p where p.product_number not like 'SW%';"))
     End Sub
 
     <Fact>

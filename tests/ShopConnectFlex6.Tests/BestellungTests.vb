@@ -20,8 +20,8 @@ Public Class BestellungTests
         ShopDatenbank(Shop)
     End Sub
 
-    <Fact>
-    Public Sub Down_legt_die_bezahlten_Bestellungen_als_Vorgang_an_und_merkt_jede_Position()
+    ''' <summary>Signs in as the login window does, sets the order mappings and runs Down in the sync view Anzahl times.</summary>
+    Private Shared Sub Down(Optional Anzahl As Integer = 1)
         ' every box on the way (migration notice, DEMO question, errors) is answered with OK
         Using Api As New ShopApi(Shop), Antwort As New Meldungen("OK"), Login As New FrmLogin
             Datenbank_auf_Updates_Pruefen()
@@ -51,20 +51,30 @@ Public Class BestellungTests
 
                 Haupt.ToolStripMenuItemAbgleichen.PerformClick()
                 Dim Abgleich As FrmAbgleich = CType(AnzeigeFormular, FrmAbgleich)
-                Dim Ende As Date = Now.AddSeconds(60)
-                Do Until Abgleich.CmdDownload.Enabled OrElse Now > Ende
-                    Application.DoEvents()
-                Loop
-                Abgleich.CmdDownload.PerformClick()
+                For i = 1 To Anzahl
+                    Dim Ende As Date = Now.AddSeconds(60)
+                    Do Until Abgleich.CmdDownload.Enabled OrElse Now > Ende
+                        Application.DoEvents()
+                    Loop
+                    Abgleich.CmdDownload.PerformClick()
+                Next
             Finally
                 ' closing the main window ends the program, so it is only disposed
                 Haupt.Dispose()
             End Try
         End Using
+    End Sub
+
+    ''' <summary>A table of the ERP data as Post wrote it back.</summary>
+    Private Function Saetze(Tabelle As String) As IEnumerable(Of XElement)
+        Return XDocument.Load(Erp).Root.Elements("Tabelle").Single(Function(t) t.@Name = Tabelle).Elements("Satz")
+    End Function
+
+    <Fact>
+    Public Sub Down_legt_die_bezahlten_Bestellungen_als_Vorgang_an_und_merkt_jede_Position()
+        Down()
 
         ' order 10001 (invoice, paid) is the new document; order 10000 (paid in advance, open) is not taken over
-        Dim Daten As XElement = XDocument.Load(Erp).Root
-        Dim Saetze = Function(Tabelle As String) Daten.Elements("Tabelle").Single(Function(t) t.@Name = Tabelle).Elements("Satz")
         Dim Vorgang As XElement = Saetze("Vorgang").Single(Function(s) s.@WSHOPID = "e0000000000000000000000000000002")
         Assert.Equal("21", Vorgang.@Art)
         Assert.Equal({"SW10001 1 20 True", "SW10002 1 10 True"},
@@ -73,6 +83,35 @@ Public Class BestellungTests
         Assert.Equal("BPBELEGNR:" & Vorgang.@BelegNr, MySQLGetStringVALUE("select reference from CS_SC6 where swtable='order' and swid='e0000000000000000000000000000002';"))
         Assert.Equal("e5000000000000000000000000000001=BELEGNR:OHNE,e5000000000000000000000000000002=BELEGNR:" & Vorgang.@BelegNr & ",e5000000000000000000000000000003=BELEGNR:" & Vorgang.@BelegNr,
                      MySQLGetStringVALUE("select group_concat(concat(swid,'=',reference) order by swid) from CS_SC6 where swtable='orderlineitem';"))
+        MySQLVerbindung_Trennen()
+    End Sub
+
+    <Fact>
+    Public Sub Down_schliesst_den_vollstaendigen_Vorgang_mit_Versandposition_einmal_ab()
+        ' the shipping article in the ERP; Vorgang ▸ Sonderartikelnummern row 1 and Vorgang ▸ Allgemein: lock until complete, post, recalculate
+        Dim Daten As XDocument = XDocument.Load(Erp)
+        Daten.Root.Elements("Tabelle").Single(Function(t) t.@Name = "Artikel").Add(New XElement("Satz", New XAttribute("ID", "7"), New XAttribute("ArtNr", "VERSAND"), New XAttribute("StSchl", "1")))
+        Daten.Save(Erp)
+        Using Seite As New FrmEinstSyncVorgangSonderArtNr
+            Seite.Show()
+            Application.DoEvents()
+            Seite.txtSonderArtNr1.Text = "if(order.order_shipping_total=0,'','VERSAND')"
+            Seite.txtSonderArtMenge1.Text = "1"
+            Seite.txtSonderArtPreis1.Text = "order.order_shipping_total"
+            Seite.Close()
+        End Using
+        For Each Name In {"VorgangSperrenBisKomplett", "VorgangBuchen", "VorgangPreisNeuBerechnen"}
+            FBSetProgrammParameter(Name, FBProgramParameterType.BOOLEAN, True)
+        Next
+
+        Down(Anzahl:=2)
+
+        ' order 10001's two lines and its shipping line, once; unlocked, posted, its total the sum of the lines
+        Dim Vorgang As XElement = Saetze("Vorgang").Single(Function(s) s.@WSHOPID = "e0000000000000000000000000000002")
+        Assert.Equal({"SW10001 1 20", "SW10002 1 10", "VERSAND 1 5"},
+                     Saetze("VorgangPosition").Where(Function(s) s.@BelegNr = Vorgang.@BelegNr).Select(Function(s) s.@ArtNr & " " & s.@Mge & " " & s.@EPr).ToArray())
+        Assert.Equal("False True 35 ", Vorgang.@GSPKZ & " " & Vorgang.@GebuchtKz & " " & Vorgang.@GPreisBt & " " & Vorgang.@GSPINFO)
+        Assert.Equal("SONDERARTNR:" & Vorgang.@BelegNr, MySQLGetStringVALUE("select group_concat(reference) from CS_SC6 where swtable='sonderartnr_order' and swid='e0000000000000000000000000000002';"))
         MySQLVerbindung_Trennen()
     End Sub
 

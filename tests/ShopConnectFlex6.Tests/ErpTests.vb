@@ -110,11 +110,11 @@ Public Class ErpTests
             GetType(FrmEinstSyncArtikPreise).GetMethod("CmdVerkaufspreisgruppeAutofill_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Seite, {Nothing, Nothing})
             Antwort.Stop()
 
-            ' every formula the page wrote previews; gross tier 0 is the tier-0 price 18.53 plus 19 % of tax key 1
+            ' every formula the page wrote for the client's three discount tiers previews; gross tier 0 is the tier-0 price 18.53 plus 19 % of tax key 1
             Dim Aktuell As FieldInfo = GetType(FrmEinstSyncArtikPreise).GetField("AktuellesControl", BindingFlags.NonPublic Or BindingFlags.Instance)
             Dim Felder = Enumerable.Range(0, 10).SelectMany(Function(i) {"TxtStaffelpreisbrutto" & i, "TxtStaffelpreisnetto" & i}).
                 Select(Function(n) Seite.Controls.Find(n, True)(0)).Where(Function(f) f.Text <> "").ToList()
-            Assert.Equal(8, Felder.Count)
+            Assert.Equal(10, Felder.Count)
             For Each Feld In Felder
                 Aktuell.SetValue(Seite, Feld)
                 Seite.TxtVorschau.BackColor = Color.White

@@ -55,7 +55,8 @@ Namespace ShopServer
         ' JSON field → column where the names differ
         Private ReadOnly Spaltennamen As New Dictionary(Of String, String) From {
             {"product.manufacturer_id", "product_manufacturer_id"}, {"product.cover_id", "product_media_id"},
-            {"product.feature_set_id", "product_feature_set_id"}, {"customer.group_id", "customer_group_id"}}
+            {"product.feature_set_id", "product_feature_set_id"}, {"customer.group_id", "customer_group_id"},
+            {"product_configurator_setting.option_id", "property_group_option_id"}}
 
         Private ReadOnly Zielzustand As New Dictionary(Of String, String) From {
             {"process", "in_progress"}, {"complete", "completed"}, {"cancel", "cancelled"}, {"reopen", "open"}, {"storno", "cancelled"},
@@ -217,8 +218,9 @@ Namespace ShopServer
 
         Private Sub MedienUpload(K As HttpListenerContext, Id As String, Datei As Byte())
             If Not Vorhanden("media", Id) Then Antwort(K, 404, NichtGefunden("media", Id)) : Return
-            Dim Endung As String = If(K.Request.QueryString("extension"), "").ToLower
-            Dim Name As String = If(K.Request.QueryString("fileName"), Id)
+            ' a parameter given twice counts once, as a web server takes it
+            Dim Endung As String = If(K.Request.QueryString.GetValues("extension")?(0), "").ToLower
+            Dim Name As String = If(K.Request.QueryString.GetValues("fileName")?(0), Id)
             If Wert1("select count(*) from media where file_name=@p0 and file_extension=@p1 and id<>unhex(@p2)", Name, Endung, Id) <> "0" Then
                 Antwort(K, 400, Fehler(400, "CONTENT__MEDIA_DUPLICATED_FILE_NAME", "A file with the name """ & Name & "." & Endung & """ already exists."))
                 Return
