@@ -249,6 +249,32 @@ Public Class ArtikelabgleichTests
     End Sub
 
     <Fact>
+    Public Sub BPFelder_Seite_waehlt_das_Artikelfeld_in_das_der_Upload_die_Shop_URL_schreibt()
+        ' Einstellungen → büro+ Felder: the article's text field ShopURL chosen, then another page opened (the page stores on leaving)
+        Dim Fenster As FrmEinstAllgemein = Einstellungen_oeffnen()
+        Try
+            Knoten_klicken(Fenster, "DB_BPFELDER")
+            Dim Seite As FrmEinstAllgBPFelder = CType(Einstform, FrmEinstAllgBPFelder)
+            Assert.Contains("WSHOPKZ", Seite.ComboBPArtikel_WebshopkennzeichenIndexfeld.Items.Cast(Of String))
+            Seite.ComboSWArtURL_in_BPArtikel.SelectedItem = "ShopURL"
+            Knoten_klicken(Fenster, "DB_ALLGEMEIN")
+        Finally
+            Fenster.Dispose()
+        End Try
+        Assert.Equal("ShopURL", FBGetProgrammParameter("SWArtURL_in_BPArtikel").ToString)
+        Zuweisungen("ARTIKEL", "product", Nothing, "product_number", "ARTIKEL.ARTNR", "active", "true", "tax_id", "'a2000000000000000000000000000019'")
+        Zuweisungen("ARTIKEL", "product_translation", New List(Of String) From {Deutsch, Englisch}, "name", "ARTIKEL.KuBez1")
+
+        Assert.Equal(BGW_Status.FERTIG, Phase(Kategorien:=False))
+
+        BPArtikel.Indices("Nr").Select()
+        BPArtikel.SetKey()
+        BPArtikel.Fields("ArtNr").AsString = "A-100"
+        Assert.True(BPArtikel.GotoKey())
+        Assert.Equal("http://127.0.0.1/detail/" & GenerateIDfromBPID(BPTabellenname_Auswahl.ARTIKEL, 1, "ab12cd34ef56ab78cd9", 1), BPArtikel.Fields("ShopURL").AsString)
+    End Sub
+
+    <Fact>
     Public Sub Kundenspezifische_Preise_kommen_netto_in_vio_customer_price()
         Zuweisungen("ARTIKEL", "product", Nothing,
                     "product_number", "ARTIKEL.ARTNR", "stock", "ARTIKEL_LAGER_1.Bstd", "active", "true", "tax_id", "'a2000000000000000000000000000019'",
