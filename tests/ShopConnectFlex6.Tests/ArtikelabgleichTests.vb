@@ -189,12 +189,17 @@ Public Class ArtikelabgleichTests
                                                           "from product_price pp join product p on p.id=pp.product_id where p.product_number='A-200';"))
     End Sub
 
-    ''' <summary>The ERP article A-100 changed as in the ERP's article window: its fields set, then saved (the new LtzAend marks it changed).</summary>
-    Private Shared Sub Artikel_aendern(ParamArray Werte As Object())
+    ''' <summary>Puts the ERP's article dataset on A-100.</summary>
+    Private Shared Sub A100_suchen()
         BPArtikel.Indices("Nr").Select()
         BPArtikel.SetKey()
         BPArtikel.Fields("ArtNr").AsString = "A-100"
         Assert.True(BPArtikel.GotoKey())
+    End Sub
+
+    ''' <summary>The ERP article A-100 changed as in the ERP's article window: its fields set, then saved (the new LtzAend marks it changed).</summary>
+    Private Shared Sub Artikel_aendern(ParamArray Werte As Object())
+        A100_suchen()
         BPArtikel.Edit()
         For i = 0 To Werte.Length - 1 Step 2
             BPArtikel.Fields(CStr(Werte(i))).Value = Werte(i + 1)
@@ -267,10 +272,7 @@ Public Class ArtikelabgleichTests
 
         Assert.Equal(BGW_Status.FERTIG, Phase(Kategorien:=False))
 
-        BPArtikel.Indices("Nr").Select()
-        BPArtikel.SetKey()
-        BPArtikel.Fields("ArtNr").AsString = "A-100"
-        Assert.True(BPArtikel.GotoKey())
+        A100_suchen()
         Assert.Equal("http://127.0.0.1/detail/" & GenerateIDfromBPID(BPTabellenname_Auswahl.ARTIKEL, 1, "ab12cd34ef56ab78cd9", 1), BPArtikel.Fields("ShopURL").AsString)
     End Sub
 
