@@ -136,14 +136,14 @@ Partial Public Class FrmAbgleich
                 For Each vorgangstatusZeile In FBDataset.Tables("Vorgangstatus").Rows
                     If IntegerNotDBNull(vorgangstatusZeile("STATUSFINAL"), 0) = 1 Then
                         sqlstring &= "(`order_transaction`.`state_id`<>unhex('" & Regex.Replace(StringNOTDBNull(vorgangstatusZeile("STATUSID"), "").ToString, "[^0-9A-Fa-f]", "") & "'))"
-                        sqlstring &= " AND "
+                        sqlstring &= " AND  "
                     End If
                 Next
 
-                ' Going on requires the string to end with exactly the separator appended at 102,
-                ' because 117 cuts exactly five characters from the end. Changing the separator
-                ' means changing both places.
-                If Not (sqlstring.EndsWith(" AND ")) Then
+                ' Going on requires the string to end with the two-space separator appended at
+                ' 102; the version terms end in " AND " with one space and do not count. 117 cuts
+                ' five characters, leaving one space before the closing bracket.
+                If Not (sqlstring.EndsWith(" AND  ")) Then
                     Meldung = "Problem: Es gibt keinen Bezahlstatus, der den Haken' Ist finaler Status' hat - das darf nicht sein, weil das System sonst ewig versuchen würde den Status zu ändern." & Chr(13) & Chr(10)
                     Meldung &= "Bitte korrigieren !"
                     Protokoll.WriteErrorEntry(Meldung)
@@ -154,9 +154,9 @@ Partial Public Class FrmAbgleich
 
                 End If
 
-                ' Drops the trailing " AND " and closes the bracket opened after WHERE. Example:
-                ' "WHERE ((`state_id`<>unhex('AB')) AND " becomes "WHERE
-                ' ((`state_id`<>unhex('AB'))) ".
+                ' Drops the trailing " AND " (one space stays) and closes the bracket opened after
+                ' WHERE. Example: "WHERE ((`state_id`<>unhex('AB')) AND  " becomes "WHERE
+                ' ((`state_id`<>unhex('AB')) ) ".
                 sqlstring = Strings.Left(sqlstring, sqlstring.Length() - 5) & ") "
                 ' Grouping by order id gives one row per order, even when several transaction or
                 ' version rows match the join.

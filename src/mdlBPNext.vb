@@ -820,14 +820,22 @@ Public Module mdlBPNext
     ''' Completes the document of an order whose positions are all in, once: an order with its marker
     ''' (CS_SC6 row sonderartnr_order, also set by hand on the repair page) is left alone. Otherwise adds
     ''' the special positions: for rows 1 to 8 the formulas SONDERARTNR&lt;n&gt;, SONDERARTMENGE&lt;n&gt; and
-    ''' SONDERARTPREIS&lt;n&gt; (settings, evaluated with the current formula variables) give article number,
-    ''' quantity and price; an empty number or quantity 0 adds nothing. Then writes the marker with the
+    ''' SONDERARTPREIS&lt;n&gt; (settings, evaluated with the order's own values) give article number,
+    ''' quantity and price; an empty number or quantity 0 adds nothing. When all went in, writes the marker with the
     ''' document number and, as set on the page Vorgang ▸ Allgemein, unlocks, posts and recalculates the
     ''' document. "" when all went well, else the message for the status list.
     ''' </summary>
     Public Function BPSonderArtNr_Anlegen60(OrderID As String, BelegNr As String, VersionID As String) As String
         Dim Meldungen As String = ""
         If MySQLGetStringValue_With_Parameter("select csid from CS_SC6 where swtable='sonderartnr_order' and swid=@swid;", New Hashtable From {{"@swid", OrderID.ToLower}}) <> "" Then Return ""
+        ' the formulas read this order's own values, named as MdlSCSWFlex6.7 names them when it creates the document
+        If MySQLFillDataset("sonderartnr_order", 30, "", "select * from `order` where id=unhex(@id) and version_id=unhex(@version);", "", New Hashtable From {{"@id", OrderID}, {"@version", VersionID}}) Then
+            For Each Zeile As DataRow In MySQLDataset.Tables("sonderartnr_order").Rows
+                For Each Spalte As DataColumn In Zeile.Table.Columns
+                    LL.Variables.Add("order.order_" & Spalte.ColumnName, If(TypeOf Zeile(Spalte) Is Byte(), BitConverter.ToString(CType(Zeile(Spalte), Byte())).Replace("-", "").ToLower, Zeile(Spalte)))
+                Next
+            Next
+        End If
         For n As Integer = 1 To 8
             Dim FormelNr = StringNOTDBNull(FBGetProgrammParameter("SONDERARTNR" & n, FBProgramParameterType.STRING, "APPPARAMETER", Nothing), "")
             If FormelNr.Trim = "" Then Continue For
@@ -849,22 +857,25 @@ Public Module mdlBPNext
                 Meldungen &= "Sonderartikel " & n & " zum Beleg " & BelegNr & " (Bestellung " & OrderID & "): " & ex.Message & " "
             End Try
         Next
-        MySQL_UpdateOrInsert_Hash(MySQLUorI_ENUM.INSERT, "CS_SC6", New Hashtable From {{"csid", Guid.NewGuid.ToString("N")}, {"swtable", "sonderartnr_order"}, {"swid", OrderID.ToLower},
-                                  {"bptable", "VORGANG"}, {"bpid", 0}, {"reference", "SONDERARTNR:" & BelegNr}, {"swversionid", VersionID}, {"created_at", Now}}, "")
-        Try
-            BPSpecialObjectVorgangAnlegen = BPapp.GetSpecialObject(BpNT.SpecialObjects.obVorgang)
-            BPSpecialObjectVorgangAnlegen.Edit(BelegNr)
-            If CBool(FBHashGetProgrammParameter("VorgangSperrenBisKomplett", FBProgramParameterType.BOOLEAN)) Then
-                BPSpecialObjectVorgangAnlegen.DataSet.Fields("GSPKZ").Value = False
-                BPSpecialObjectVorgangAnlegen.DataSet.Fields("GSPINFO").Value = BPSpecialObjectVorgangAnlegen.DataSet.Fields("GSPINFO").AsString.Replace("Vorgang noch nicht komplett eingelesen durch ShopConnectFlex", "")
-            End If
-            If CBool(FBHashGetProgrammParameter("VorgangBuchen", FBProgramParameterType.BOOLEAN)) Then BPSpecialObjectVorgangAnlegen.Buchen()
-            If CBool(FBHashGetProgrammParameter("VorgangPreisNeuBerechnen", FBProgramParameterType.BOOLEAN)) Then BPSpecialObjectVorgangAnlegen.Berechnen()
-            BPSpecialObjectVorgangAnlegen.Post()
-        Catch ex As Exception
-            BPSpecialObjectVorgangAnlegen.Cancel()
-            Meldungen &= "Beleg " & BelegNr & " (Bestellung " & OrderID & ") abschließen: " & ex.Message
-        End Try
+        ' a missing special position leaves the document locked and unmarked, so a later Down completes it
+        If Meldungen = "" Then
+            MySQL_UpdateOrInsert_Hash(MySQLUorI_ENUM.INSERT, "CS_SC6", New Hashtable From {{"csid", Guid.NewGuid.ToString("N")}, {"swtable", "sonderartnr_order"}, {"swid", OrderID.ToLower},
+                                      {"bptable", "VORGANG"}, {"bpid", 0}, {"reference", "SONDERARTNR:" & BelegNr}, {"swversionid", VersionID}, {"created_at", Now}}, "")
+            Try
+                BPSpecialObjectVorgangAnlegen = BPapp.GetSpecialObject(BpNT.SpecialObjects.obVorgang)
+                BPSpecialObjectVorgangAnlegen.Edit(BelegNr)
+                If CBool(FBHashGetProgrammParameter("VorgangSperrenBisKomplett", FBProgramParameterType.BOOLEAN)) Then
+                    BPSpecialObjectVorgangAnlegen.DataSet.Fields("GSPKZ").Value = False
+                    BPSpecialObjectVorgangAnlegen.DataSet.Fields("GSPINFO").Value = BPSpecialObjectVorgangAnlegen.DataSet.Fields("GSPINFO").AsString.Replace("Vorgang noch nicht komplett eingelesen durch ShopConnectFlex", "")
+                End If
+                If CBool(FBHashGetProgrammParameter("VorgangBuchen", FBProgramParameterType.BOOLEAN)) Then BPSpecialObjectVorgangAnlegen.Buchen()
+                If CBool(FBHashGetProgrammParameter("VorgangPreisNeuBerechnen", FBProgramParameterType.BOOLEAN)) Then BPSpecialObjectVorgangAnlegen.Berechnen()
+                BPSpecialObjectVorgangAnlegen.Post()
+            Catch ex As Exception
+                BPSpecialObjectVorgangAnlegen.Cancel()
+                Meldungen &= "Beleg " & BelegNr & " (Bestellung " & OrderID & ") abschließen: " & ex.Message
+            End Try
+        End If
         If Meldungen <> "" Then Protokoll.WriteErrorEntry("BPSonderArtNr_Anlegen60: " & Meldungen)
         Return Meldungen.Trim
     End Function

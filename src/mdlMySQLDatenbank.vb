@@ -170,10 +170,15 @@ Public Module mdlMySQLDatenbank
     ''' gibt es die Tabelle danach nicht (Tables(Tabellenname) ist Nothing).
     ''' </summary>
     Public Function MySQLFillDataset(ByVal Tabellenname As String, ByVal AdapterIndex As Integer, ByVal Filter As String,
-                                     ByVal SQL As String, Optional ByVal Sortierung As String = "") As Boolean
+                                     ByVal SQL As String, Optional ByVal Sortierung As String = "", Optional ByVal Parameter As Hashtable = Nothing) As Boolean
         If MySQLDataset.Tables.Contains(Tabellenname) Then MySQLDataset.Tables.Remove(Tabellenname)
         Try
             Using Adapter As New MySqlDataAdapter(MySQLBefehl(SQL))
+                If Parameter IsNot Nothing Then
+                    For Each Paar As DictionaryEntry In Parameter
+                        Adapter.SelectCommand.Parameters.AddWithValue(Paar.Key.ToString, Paar.Value)
+                    Next
+                End If
                 Adapter.Fill(MySQLDataset, Tabellenname)
             End Using
             If Filter <> "" Or Sortierung <> "" Then

@@ -247,6 +247,21 @@ Public Class AbgleichTests
     End Sub
 
     <Fact>
+    Public Sub Statusupload_ohne_finalen_Bezahlstatus_meldet_es_trotz_Versionsfilter()
+        Anmelden()
+        ' nur die Bezahlstatusprüfung; die Bestellungen des Shops haben eine Live-Version, deren Filter auf " AND " endet
+        FBSetProgrammParameter("STATUS_BEZAHL_UHRZEITVON", FBProgramParameterType.STRING, "0")
+        FBSetProgrammParameter("STATUS_BEZAHL_UHRZEITBIS", FBProgramParameterType.STRING, "23")
+        Dim Abgleich As FrmAbgleich = Oeffnen()
+
+        BGWStatusUpload_Status = BGW_Status.LAEUFT
+        Abgleich.BGWStatusUpload.RunWorkerAsync()
+        Warten(Function() BGWStatusUpload_Status <> BGW_Status.LAEUFT)
+
+        Assert.Contains("kein finaler Bezahlstatus hinterlegt!", Statuszeilen(Abgleich))
+    End Sub
+
+    <Fact>
     Public Sub Warteschlange_laedt_ein_eingereihtes_Dokument_als_Rechnung_der_Bestellung_hoch()
         Anmelden()
         Dim Datei As String = Path.Combine(Path.GetTempPath(), "sc6_dok_" & Guid.NewGuid.ToString("N") & ".pdf")
@@ -257,7 +272,7 @@ Public Class AbgleichTests
 
         ' der Haken startet den Zeitgeber, dessen Takt die Warteschlange abarbeitet
         Abgleich.ChkMediaabarbeiten.Checked = True
-        Warten(Function() FBGetRecordcount("MEDIAQUEUE", "", Nothing) = 0 AndAlso Not BGW_MediaQueueUpload.IsBusy)
+        Warten(Function() Not BGW_MediaQueueUpload.IsBusy AndAlso FBGetRecordcount("MEDIAQUEUE", "", Nothing) = 0)
 
         Assert.Equal("e0000000000000000000000000000002 invoice 900 1 " & Groesse.ToString,
                      MySQLGetStringVALUE("select concat(lower(hex(d.order_id)), ' ', t.technical_name, ' ', d.document_number, ' ', d.sent, ' ', m.file_size) " &

@@ -20,8 +20,8 @@ Public Class BestellungTests
         ShopDatenbank(Shop)
     End Sub
 
-    ''' <summary>Signs in as the login window does, sets the order mappings and runs Down in the sync view Anzahl times.</summary>
-    Private Shared Sub Down(Optional Anzahl As Integer = 1)
+    ''' <summary>Signs in as the login window does, sets the order mappings and runs Down in the sync view Anzahl times, Zwischendurch before each further run.</summary>
+    Private Shared Sub Down(Optional Anzahl As Integer = 1, Optional Zwischendurch As Action = Nothing)
         ' every box on the way (migration notice, DEMO question, errors) is answered with OK
         Using Api As New ShopApi(Shop), Antwort As New Meldungen("OK"), Login As New FrmLogin
             Datenbank_auf_Updates_Pruefen()
@@ -56,6 +56,7 @@ Public Class BestellungTests
                     Do Until Abgleich.CmdDownload.Enabled OrElse Now > Ende
                         Application.DoEvents()
                     Loop
+                    If i > 1 AndAlso Zwischendurch IsNot Nothing Then Zwischendurch()
                     Abgleich.CmdDownload.PerformClick()
                 Next
             Finally
@@ -86,9 +87,8 @@ Public Class BestellungTests
         MySQLVerbindung_Trennen()
     End Sub
 
-    <Fact>
-    Public Sub Down_schliesst_den_vollstaendigen_Vorgang_mit_Versandposition_einmal_ab()
-        ' the shipping article in the ERP; Vorgang ▸ Sonderartikelnummern row 1 and Vorgang ▸ Allgemein: lock until complete, post, recalculate
+    ''' <summary>The shipping article in the ERP; Vorgang ▸ Sonderartikelnummern row 1 and Vorgang ▸ Allgemein: lock until complete, post, recalculate.</summary>
+    Private Sub Versandposition_einstellen()
         Dim Daten As XDocument = XDocument.Load(Erp)
         Daten.Root.Elements("Tabelle").Single(Function(t) t.@Name = "Artikel").Add(New XElement("Satz", New XAttribute("ID", "7"), New XAttribute("ArtNr", "VERSAND"), New XAttribute("StSchl", "1")))
         Daten.Save(Erp)
@@ -103,6 +103,11 @@ Public Class BestellungTests
         For Each Name In {"VorgangSperrenBisKomplett", "VorgangBuchen", "VorgangPreisNeuBerechnen"}
             FBSetProgrammParameter(Name, FBProgramParameterType.BOOLEAN, True)
         Next
+    End Sub
+
+    <Fact>
+    Public Sub Down_schliesst_den_vollstaendigen_Vorgang_mit_Versandposition_einmal_ab()
+        Versandposition_einstellen()
 
         Down(Anzahl:=2)
 
@@ -112,6 +117,24 @@ Public Class BestellungTests
                      Saetze("VorgangPosition").Where(Function(s) s.@BelegNr = Vorgang.@BelegNr).Select(Function(s) s.@ArtNr & " " & s.@Mge & " " & s.@EPr).ToArray())
         Assert.Equal("False True 35 ", Vorgang.@GSPKZ & " " & Vorgang.@GebuchtKz & " " & Vorgang.@GPreisBt & " " & Vorgang.@GSPINFO)
         Assert.Equal("SONDERARTNR:" & Vorgang.@BelegNr, MySQLGetStringVALUE("select group_concat(reference) from CS_SC6 where swtable='sonderartnr_order' and swid='e0000000000000000000000000000002';"))
+        MySQLVerbindung_Trennen()
+    End Sub
+
+    <Fact>
+    Public Sub Down_vervollstaendigt_einen_Vorgang_spaeter_mit_dem_Versand_seiner_eigenen_Bestellung()
+        Versandposition_einstellen()
+        ' both orders paid; 10000 (shipping 1.11) names an article the ERP lacks, 10001 (shipping 8.88) is read after it
+        MySQLExecuteSQLNonQuery("update `order` set shipping_total = if(order_number = '10000', 1.11, 8.88);", False)
+        MySQLExecuteSQLNonQuery("update order_transaction set state_id = unhex('b3000000000000000000000000000003');", False)
+        MySQLExecuteSQLNonQuery("update order_line_item set payload = replace(payload, 'SW10001', 'SW10009') where order_id = unhex('e0000000000000000000000000000001');", False)
+
+        ' before the second Down the line names a known article, so 10000 is completed there
+        Down(2, Sub() MySQLExecuteSQLNonQuery("update order_line_item set payload = replace(payload, 'SW10009', 'SW10001');", False))
+
+        Dim Vorgang As XElement = Saetze("Vorgang").Single(Function(s) s.@WSHOPID = "e0000000000000000000000000000001")
+        Assert.Equal({"SW10001 2 20", "VERSAND 1 1.11"},
+                     Saetze("VorgangPosition").Where(Function(s) s.@BelegNr = Vorgang.@BelegNr).Select(Function(s) s.@ArtNr & " " & s.@Mge & " " & s.@EPr).ToArray())
+        Assert.Equal("False True", Vorgang.@GSPKZ & " " & Vorgang.@GebuchtKz)
         MySQLVerbindung_Trennen()
     End Sub
 

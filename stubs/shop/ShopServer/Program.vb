@@ -362,6 +362,11 @@ Namespace ShopServer
             If Tabelle = "media" Then
                 Dim Datei As String = Wert1("select path from media where id=unhex(@p0)", Id)
                 If Datei <> "" AndAlso File.Exists(Path.Combine(Dateiordner, Datei)) Then File.Delete(Path.Combine(Dateiordner, Datei))
+                ' its uses go with it: the product pictures (and a cover on them), the pictures of categories and manufacturers
+                Ausfuehren("update product set product_media_id=null where product_media_id in (select id from product_media where media_id=unhex(@p0))", Id)
+                Ausfuehren("delete from product_media where media_id=unhex(@p0)", Id)
+                Ausfuehren("update category set media_id=null where media_id=unhex(@p0)", Id)
+                Ausfuehren("update product_manufacturer set media_id=null where media_id=unhex(@p0)", Id)
             End If
             Ausfuehren("delete from `" & Tabelle & "` where id=unhex(@p0)", Id)
         End Sub
