@@ -267,14 +267,20 @@ Partial Public Class FrmAbgleich
 
 
             ' Calling RunWorkerAsync on a busy BackgroundWorker throws InvalidOperationException,
-            ' so a fresh instance replaces it. Assigning to the WithEvents field rewires the
+            ' so the running worker is cancelled and awaited before a fresh instance replaces it.
+            ' Assigning to the WithEvents field rewires the
             ' Handles clauses. The progress and cancellation flags default to False on a new
             ' worker, so they must be set again.
             If BGWDown_Adresse.IsBusy Then
+                BGWDown_Adresse.CancelAsync()
+                While BGWDown_Adresse.IsBusy
+                    Application.DoEvents()
+                End While
                 BGWDown_Adresse.Dispose()
                 BGWDown_Adresse = New BackgroundWorker
                 BGWDown_Adresse.WorkerReportsProgress = True
                 BGWDown_Adresse.WorkerSupportsCancellation = True
+                BGWDown_Adresse_Status = BGW_Status.LAEUFT
             End If
             BGWDown_Adresse.RunWorkerAsync()
 
@@ -330,10 +336,15 @@ Partial Public Class FrmAbgleich
             BGWDown_VPO_Status = BGW_Status.LAEUFT
 
             If BGWDown_VPO.IsBusy Then
+                BGWDown_VPO.CancelAsync()
+                While BGWDown_VPO.IsBusy
+                    Application.DoEvents()
+                End While
                 BGWDown_VPO.Dispose()
                 BGWDown_VPO = New BackgroundWorker
                 BGWDown_VPO.WorkerReportsProgress = True
                 BGWDown_VPO.WorkerSupportsCancellation = True
+                BGWDown_VPO_Status = BGW_Status.LAEUFT
             End If
             BGWDown_VPO.RunWorkerAsync()
 
@@ -382,10 +393,15 @@ Partial Public Class FrmAbgleich
 
 
             If BGWStatusUpload.IsBusy Then
+                BGWStatusUpload.CancelAsync()
+                While BGWStatusUpload.IsBusy
+                    Application.DoEvents()
+                End While
                 BGWStatusUpload.Dispose()
                 BGWStatusUpload = New BackgroundWorker
                 BGWStatusUpload.WorkerReportsProgress = True
                 BGWStatusUpload.WorkerSupportsCancellation = True
+                BGWStatusUpload_Status = BGW_Status.LAEUFT
             End If
             BGWStatusUpload.RunWorkerAsync()
             While (BGWStatusUpload_Status = BGW_Status.LAEUFT)
@@ -444,10 +460,15 @@ Partial Public Class FrmAbgleich
                 BGWUP_DokUpload_Status = BGW_Status.LAEUFT
 
                 If BGWUP_DokUpload.IsBusy Then
+                    BGWUP_DokUpload.CancelAsync()
+                    While BGWUP_DokUpload.IsBusy
+                        Application.DoEvents()
+                    End While
                     BGWUP_DokUpload.Dispose()
                     BGWUP_DokUpload = New BackgroundWorker
                     BGWUP_DokUpload.WorkerReportsProgress = True
                     BGWUP_DokUpload.WorkerSupportsCancellation = True
+                    BGWUP_DokUpload_Status = BGW_Status.LAEUFT
                 End If
                 BGWUP_DokUpload.RunWorkerAsync()
 
