@@ -41,6 +41,7 @@ Partial Public Class FrmAbgleich
         Dim SWOrderNummer As String
         Dim SWLetzteOrderID As String
         Dim SWLetzteBPBelegNummer As String
+        Dim BelegVorher As String
 
         Dim LLSCFName As String
 
@@ -282,7 +283,7 @@ Partial Public Class FrmAbgleich
                 'Wenn eine neue Bestellung beginnt innerhalb des Datensatzes (1. Datensatz mit OrderID)
                 If (SWLetzteOrderID <> "") And ((SWLetzteOrderID.ToLower = SWOrderID.ToLower) = False) AndAlso (SWLetzteBPBelegNummer <> "") Then
                     Protokoll.WriteEntry("Sonderartikelnummer wird angelegt für Beleg: " & SWLetzteBPBelegNummer, Protokoll_Protokollierstufe.Erweitert)
-                    SonderArtMeldung = BPSonderArtNr_Anlegen60(SWLetzteOrderID, SWLetzteBPBelegNummer, SWVersionID)
+                    SonderArtMeldung = BPSonderArtNr_Anlegen60(SWLetzteOrderID, SWLetzteBPBelegNummer, IDVersionen.Item(SWLetzteOrderID).ToString)
 
                     If SonderArtMeldung <> "" Then
                         Progress.Art = BGWProgressArt.DGVSTATUSMELDUNG
@@ -291,6 +292,8 @@ Partial Public Class FrmAbgleich
                     End If
                 End If
 
+                ' A line rejected for good gets back the mark of its order's earlier lines.
+                BelegVorher = If(SWLetzteOrderID.ToLower = SWOrderID.ToLower, SWLetzteBPBelegNummer, "")
                 SWLetzteOrderID = SWOrderID
                 SWLetzteBPBelegNummer = ""
 
@@ -355,7 +358,7 @@ Partial Public Class FrmAbgleich
                 '(`order`.`primary_order_transaction_id` = `order_transaction`.`id`) nicht funktionieren,
                 'Allerdings brauchen wir die letzte transaktion: mögliche Dopplung in order-transaction kann zu falschen Daten führen
                 If Das_Shopware_Feld_Ist_Vorhanden.Contains("order.primary_order_transaction_id") Then
-                    SqlStatement &= " LEFT JOIN `order_transaction` ON (`order`.`primary_order_transaction_id` = `order_transaction`.`id`)"
+                    SqlStatement &= " LEFT JOIN `order_transaction` ON (`order`.`primary_order_transaction_id` = `order_transaction`.`id` AND `order`.`primary_order_transaction_version_id` = `order_transaction`.`version_id`)"
                 Else
                     SqlStatement &= " LEFT JOIN `order_transaction` ON (`order`.`id` = `order_transaction`.`order_id`)"
                 End If
@@ -484,6 +487,7 @@ Partial Public Class FrmAbgleich
                         SQLSortstatement.Append("NOW())")
                         SqlStatement = SQLSortstatement.ToString
                         MySQLExecuteSQLNonQuery(SqlStatement, False)
+                        SWLetzteBPBelegNummer = BelegVorher
 
                     End If
                     GoTo NächstePosition
@@ -701,7 +705,7 @@ Partial Public Class FrmAbgleich
                     BPAnlegeWert_Feldliste.Remove("EPRST")
 
                 Catch ex As Exception
-                    VPOPreis = -1
+                    VPOPreis = 0
                 End Try
 
                 '--------------------------------------------------------
@@ -859,14 +863,14 @@ Partial Public Class FrmAbgleich
 
                 Try
                     BPSpecialObjectVorgangAnlegen.Edit(BPBelegNr)
+                    BPSpecialObjectVorgangAnlegen.Post()
 
                 Catch ex As Exception
-                    ' An edit failure is only logged, and Post below still runs.
+                    ' An edit or post failure is only logged.
                     Meldung = "(Nach Pos) Es gab einen Fehler beim Editieren vom Vorgang: " & BPBelegNr & vbNewLine & ex.Message
                     Protokoll.WriteErrorEntry("BGWDown_VPO: " & Meldung & " - " & ex.Message)
 
                 End Try
-                BPSpecialObjectVorgangAnlegen.Post()
 
                 ' Marks the current order as having a document for the special-article step at 253
                 ' or 821.
@@ -908,7 +912,7 @@ NächstePosition:
             ' here after the loop.
             If Not SWOrderID = "" And SWLetzteBPBelegNummer <> "" Then 'Bei der letzten bestellung, die eingelesen wird, kann der 1. Artikel ein Gutscheinartikel sein. 
                 Protokoll.WriteEntry("Sonderartikelnummer (2. Routine) wird angelegt für Beleg: " & SWLetzteBPBelegNummer, Protokoll_Protokollierstufe.Erweitert)
-                SonderArtMeldung = BPSonderArtNr_Anlegen60(SWOrderID, SWLetzteBPBelegNummer, SWVersionID)
+                SonderArtMeldung = BPSonderArtNr_Anlegen60(SWLetzteOrderID, SWLetzteBPBelegNummer, IDVersionen.Item(SWLetzteOrderID).ToString)
                 If SonderArtMeldung <> "" Then
                     Progress.Art = BGWProgressArt.DGVSTATUSMELDUNG
                     Progress.DGVStatusmeldung = SonderArtMeldung

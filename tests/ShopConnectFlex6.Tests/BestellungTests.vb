@@ -20,8 +20,8 @@ Public Class BestellungTests
         ShopDatenbank(Shop)
     End Sub
 
-    ''' <summary>Signs in as the login window does, sets the order mappings and runs Down in the sync view Anzahl times, Zwischendurch before each further run.</summary>
-    Private Shared Sub Down(Optional Anzahl As Integer = 1, Optional Zwischendurch As Action = Nothing)
+    ''' <summary>Signs in as the login window does, sets the order mappings (the line price only with Preis) and runs Down in the sync view Anzahl times, Zwischendurch before each further run.</summary>
+    Private Shared Sub Down(Optional Anzahl As Integer = 1, Optional Zwischendurch As Action = Nothing, Optional Preis As Boolean = True)
         ' every box on the way (migration notice, DEMO question, errors) is answered with OK
         Using Api As New ShopApi(Shop), Antwort As New Meldungen("OK"), Login As New FrmLogin
             Datenbank_auf_Updates_Pruefen()
@@ -41,7 +41,7 @@ Public Class BestellungTests
                 Zuweisung("VORGANG", "WSHOPID", "STRING", "order.order_id")
                 Zuweisung("VORGANGPOSITION", "ARTNR", "STRING", "CS_JSON_GetStringValue (""productNumber"", orderlineitem.orderlineitem_payload)")
                 Zuweisung("VORGANGPOSITION", "MGE", "DOUBLE", "orderlineitem.orderlineitem_quantity")
-                Zuweisung("VORGANGPOSITION", "EPRST", "DOUBLE", "orderlineitem.orderlineitem_unit_price")
+                If Preis Then Zuweisung("VORGANGPOSITION", "EPRST", "DOUBLE", "orderlineitem.orderlineitem_unit_price")
                 Zuweisung("VORGANGPOSITION", "IKLSTKZ", "BOOLEAN", "true")
                 ' the row the database set-up gives every new database: lines on invoice or paid only
                 Zuweisung("VORGANGPOSITION", "sc6_abholung", "BOOLEAN",
@@ -84,6 +84,16 @@ Public Class BestellungTests
         Assert.Equal("BPBELEGNR:" & Vorgang.@BelegNr, MySQLGetStringVALUE("select reference from CS_SC6 where swtable='order' and swid='e0000000000000000000000000000002';"))
         Assert.Equal("e5000000000000000000000000000001=BELEGNR:OHNE,e5000000000000000000000000000002=BELEGNR:" & Vorgang.@BelegNr & ",e5000000000000000000000000000003=BELEGNR:" & Vorgang.@BelegNr,
                      MySQLGetStringVALUE("select group_concat(concat(swid,'=',reference) order by swid) from CS_SC6 where swtable='orderlineitem';"))
+        MySQLVerbindung_Trennen()
+    End Sub
+
+    <Fact>
+    Public Sub Down_ohne_Preiszuweisung_laesst_den_Positionen_den_Preis_des_ERP()
+        Down(Preis:=False)
+
+        Dim Vorgang As XElement = Saetze("Vorgang").Single(Function(s) s.@WSHOPID = "e0000000000000000000000000000002")
+        Assert.Equal({"SW10001", "SW10002"}, Saetze("VorgangPosition").Where(Function(s) s.@BelegNr = Vorgang.@BelegNr).Select(Function(s) s.@ArtNr).ToArray())
+        Assert.DoesNotContain("-1", Saetze("VorgangPosition").Where(Function(s) s.@BelegNr = Vorgang.@BelegNr).Select(Function(s) s.@EPr))
         MySQLVerbindung_Trennen()
     End Sub
 
