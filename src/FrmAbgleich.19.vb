@@ -241,6 +241,14 @@ Partial Public Class FrmAbgleich
 
                 Dim tempFehler As String = ""
                 FBExecuteSQLNonQuery(tempQuery, Nothing, tempFehler)
+                If tempFehler <> "" Then
+                    Protokoll.WriteErrorEntry("Es gab einen Fehler beim Eintragen der Datei: " & ARCHIVEFile & " in die MEDIAQUEUE. Die Datei wird zurück in den Quellordner verschoben: " & tempFehler)
+                    Try
+                        File.Move(ARCHIVEFile, NONEFile)
+                    Catch ex As Exception
+                        Protokoll.WriteErrorEntry("Es gab einen Fehler die Datei: " & ARCHIVEFile & " in den Quellordner: " & NONEFile & " zurück zu verschieben: " & ex.Message)
+                    End Try
+                End If
             End If
         Next f
 
@@ -282,6 +290,7 @@ Partial Public Class FrmAbgleich
         Exit Sub
 
 Fehler:
+        FehlerText = Meldung
         Protokoll.WriteErrorEntry(FehlerText)
 
         If mySender.CancellationPending Then
@@ -289,7 +298,7 @@ Fehler:
             Exit Sub
         End If
 
-        e.Result = 100
+        e.Result = 0
     End Sub
 
     ''' <summary>
@@ -396,7 +405,7 @@ Fehler:
             BGWUP_DokUpload_Status = BGW_Status.FERTIG
         Else
             Meldung = "Ein Fehler ist bei UP_DokUpload aufgetreten. Bitte prüfen Sie das Protokoll."
-            Abgleich_DGVStatus_Eintragen_Ohne_Datatable(DGVStatustabelle.BESTELLUNG, "Alle Rechnungsdokumente abgeglichen.", Meldungsfarbe.rot)
+            Abgleich_DGVStatus_Eintragen_Ohne_Datatable(DGVStatustabelle.BESTELLUNG, Meldung, Meldungsfarbe.rot)
             MessageBox.Show(Meldung, "FEHLER", MessageBoxButtons.OK, MessageBoxIcon.Error)
             BGWUP_DokUpload_Status = BGW_Status.ABBRUCH
         End If
