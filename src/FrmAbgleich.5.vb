@@ -378,15 +378,20 @@ Testartikelliste_Check_Ende:
                 BGWUP_ArtikelKategorien_Status = BGW_Status.LAEUFT
 
                 ' RunWorkerAsync cannot be called on a worker that is still busy. A busy worker is
-                ' therefore replaced by a new one with progress reporting and cancellation enabled
-                ' again.
+                ' therefore cancelled and awaited, then replaced by a new one with progress reporting and
+                ' cancellation enabled again.
                 If BGWUP_ArtikelKategorien.IsBusy Then
 
+                    BGWUP_ArtikelKategorien.CancelAsync()
+                    While BGWUP_ArtikelKategorien.IsBusy
+                        Application.DoEvents()
+                    End While
                     BGWUP_ArtikelKategorien.Dispose()
 
                     BGWUP_ArtikelKategorien = New BackgroundWorker
                     BGWUP_ArtikelKategorien.WorkerReportsProgress = True
                     BGWUP_ArtikelKategorien.WorkerSupportsCancellation = True
+                    BGWUP_ArtikelKategorien_Status = BGW_Status.LAEUFT
                 End If
 
                 BGWUP_ArtikelKategorien.RunWorkerAsync()
@@ -483,11 +488,16 @@ Testartikelliste_Check_Ende:
 
             If BGWUP_Artikel.IsBusy Then
 
+                BGWUP_Artikel.CancelAsync()
+                While BGWUP_Artikel.IsBusy
+                    Application.DoEvents()
+                End While
                 BGWUP_Artikel.Dispose()
 
                 BGWUP_Artikel = New BackgroundWorker
                 BGWUP_Artikel.WorkerReportsProgress = True
                 BGWUP_Artikel.WorkerSupportsCancellation = True
+                BGWUP_Artikel_Status = BGW_Status.LAEUFT
             End If
 
             BGWUP_Artikel.RunWorkerAsync()
@@ -640,11 +650,16 @@ Lagerabgleich_Umsatz_uebertragen:
 
             If BGWUP_LagerUndUmsatz.IsBusy Then
 
+                BGWUP_LagerUndUmsatz.CancelAsync()
+                While BGWUP_LagerUndUmsatz.IsBusy
+                    Application.DoEvents()
+                End While
                 BGWUP_LagerUndUmsatz.Dispose()
 
                 BGWUP_LagerUndUmsatz = New BackgroundWorker
                 BGWUP_LagerUndUmsatz.WorkerReportsProgress = True
                 BGWUP_LagerUndUmsatz.WorkerSupportsCancellation = True
+                BGWUP_LagerundUmsatz_Status = BGW_Status.LAEUFT
             End If
 
 
@@ -740,11 +755,16 @@ Lagerabgleich_Umsatz_not_OK:
 
                 If BGWUP_Adresse.IsBusy Then
 
+                    BGWUP_Adresse.CancelAsync()
+                    While BGWUP_Adresse.IsBusy
+                        Application.DoEvents()
+                    End While
                     BGWUP_Adresse.Dispose()
 
                     BGWUP_Adresse = New BackgroundWorker
                     BGWUP_Adresse.WorkerReportsProgress = True
                     BGWUP_Adresse.WorkerSupportsCancellation = True
+                    BGWUP_Adresse_Status = BGW_Status.LAEUFT
                 End If
 
 
@@ -836,11 +856,16 @@ Adressupload_end:
 
                 If BGWUP_IndivPreise.IsBusy Then
 
+                    BGWUP_IndivPreise.CancelAsync()
+                    While BGWUP_IndivPreise.IsBusy
+                        Application.DoEvents()
+                    End While
                     BGWUP_IndivPreise.Dispose()
 
                     BGWUP_IndivPreise = New BackgroundWorker
                     BGWUP_IndivPreise.WorkerReportsProgress = True
                     BGWUP_IndivPreise.WorkerSupportsCancellation = True
+                    BGWUP_IndivPreise_Status = BGW_Status.LAEUFT
 
                 End If
 
@@ -909,6 +934,8 @@ Abgleich_ende:
         CmdUploadAbbruch.Enabled = False
 
         CmdUpload.Enabled = True
+        ' Stays off while an order sync, which switched it off, still runs.
+        CmdAdressdublette.Enabled = CmdDownload.Enabled
 
         Exit Sub
 
