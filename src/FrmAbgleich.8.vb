@@ -457,7 +457,7 @@ Partial Public Class FrmAbgleich
         ' The name check keeps a second queue window from opening. The window is placed 70 pixels
         ' below the button's top, relative to the parent form.
         If Not FormIsVisible("frmMediaqueue") Then
-            MediaQueueFormular = New FrmMediaQueue
+            MediaQueueFormular = FrmMediaQueue
             MediaQueueFormular.Show()
             MediaQueueFormular.BringToFront()
             MediaQueueFormular.Left = Me.ParentForm.Left + CmdMediaQueue.Left
