@@ -38,6 +38,7 @@ Public Class FrmAdressDubletten
         Dim i As Integer = 0
         Dim Sql As String
         Dim Meldung As String
+        Dim Geprueft As String = ""
 
         FBFillDataset("CUSTOMER_DUBLETTE", 25, "", "Select first 28 * from Customer_DUBLETTE;", "", Nothing, Nothing)
 
@@ -71,6 +72,7 @@ Public Class FrmAdressDubletten
                     Sql = Sql & " ( customer.id=unhex('" & SQLWert(StringNOTDBNull(rowDUBLETTE("SWCUSTOMERID"), ""), True) & "') AND customer_address.id=unhex('" & SQLWert(addressid, True) & "') ) OR"
                 End If
 
+                Geprueft &= If(Geprueft = "", "", ",") & "'" & SQLWert(StringNOTDBNull(rowDUBLETTE("SWCUSTOMERID"), "")) & "'"
                 i += 1
             End If
 
@@ -108,12 +110,11 @@ Public Class FrmAdressDubletten
             End If
 
             Try
-                ' Empties the whole CUSTOMER_DUBLETTE table, including rows beyond the 25 that
-                ' were queried.
+                ' Removes only the CUSTOMER_DUBLETTE rows of the customers that were queried.
                 If MySQLDataset.Tables("Dubletten").Rows.Count = 0 Then
                     MessageBox.Show("In der Dublettentabelle sind Datensätze enthalten, die es im Shop als Adresse gar nicht mehr gibt. Die Dublettentabelle wurde bereinigt.")
                     '-- ist ja richtig, wenn nach dem Einlesen alle gelöscht werden würden, dann ist kein Shopkunde - also keine Dublette mehr..
-                    Sql = "Delete from Customer_DUBLETTE"
+                    Sql = "Delete from Customer_DUBLETTE where SWCUSTOMERID in (" & Geprueft & ")"
                     Call FBExecuteSQLNonQuery(Sql, Nothing, "")
                 End If
             Catch ex As Exception
@@ -376,12 +377,14 @@ Public Class FrmAdressDubletten
             LblBPAdrNr.Size = New Size(0, 0)
         End If
 
-        Me.Height = CInt(FBGetProgrammParameter("FRMDUBLETTE_HEIGHT", FBProgramParameterType.INTEGER, "APPPARAMETER", Nothing))
+        Dim Hoehe As Integer = CInt(FBGetProgrammParameter("FRMDUBLETTE_HEIGHT", FBProgramParameterType.INTEGER, "APPPARAMETER", Nothing))
+        Dim Breite As Integer = CInt(FBGetProgrammParameter("FRMDUBLETTE_WIDTH", FBProgramParameterType.INTEGER, "APPPARAMETER", Nothing))
+        Me.Height = Hoehe
         Me.Top = CInt(FBGetProgrammParameter("FRMDUBLETTE_TOP", FBProgramParameterType.INTEGER, "APPPARAMETER", Nothing))
         Me.Left = CInt(FBGetProgrammParameter("FRMDUBLETTE_LEFT", FBProgramParameterType.INTEGER, "APPPARAMETER", Nothing))
-        Me.Width = CInt(FBGetProgrammParameter("FRMDUBLETTE_WIDTH", FBProgramParameterType.INTEGER, "APPPARAMETER", Nothing))
+        Me.Width = Breite
 
-        If Me.Height = 0 And Me.Width = 0 Then
+        If Hoehe = 0 And Breite = 0 Then
             Me.WindowState = FormWindowState.Maximized
         Else
             ' These minimums match the designer's MinimumSize of 640 x 460; negative positions are
