@@ -138,7 +138,7 @@ Public Class FrmDBSync
         ' they were added. Entries beginning with "b" sort before the "Shopware" ones, so ERP
         ' tables come before shop tables.
         For Index As Integer = 0 To checkLBTabellen.Items.Count - 1
-            checkLBTabellen.SelectedItem = Index
+            checkLBTabellen.SelectedIndex = Index
             Protokoll.WriteEntry("Geprüft wird die " & Index.ToString & ". Tabelle:" & CStr(checkLBTabellen.Items(Index)), MeldungsTyp.Information)
             ' Every entry whose first four letters are "SHOP" (case ignored) first tests the MySQL
             ' connection. The test is tried twice before the run is aborted.
@@ -322,6 +322,20 @@ Public Class FrmDBSync
             If (AnzBPIndivPreisDatensaetze > 0) And (AnzBPIndivPreise = 0) Then
                 Meldung = "ShopConnectFlex hat keine individuellen Artikelpreise aus büro+ einlesen können." & vbNewLine
                 Meldung &= "Beim letzten Abgleich waren aber: " & AnzBPIndivPreisDatensaetze & " vorhanden." & vbNewLine
+                Meldung &= "Hier könnte was nicht stimmen !" & vbNewLine
+                Meldung &= "Empfehlung: Starten Sie ShopConnectFlex erneut und machen Sie abermals einen DBSYNC." & vbNewLine
+                Meldung &= "Kontaktieren Sie Allerex, wenn das Problem weiterhin besteht."
+                Protokoll.WriteErrorEntry(Meldung)
+                FrmMessageboxTimer.MessageboxCloseTime = 0
+                FrmMessageboxTimer.Messageboxmeldung = Meldung
+                FrmMessageboxTimer.MessageboxTitel = "HINWEIS - Fehler ?"
+                FrmMessageboxTimer.Bild = FrmMessageboxTimer.BildEnum.Ausrufezeichen
+                FrmMessageboxTimer.ShowDialog()
+            End If
+            Dim AnzSWIndivPreise As Integer = FBGetRecordcount("SYNC_S_INDIVPREISE", "Select * from Sync_S_INDIVPREISE;", Nothing)
+            If (AnzSWIndivPreisDatensaetze > 0) And (AnzSWIndivPreise = 0) Then
+                Meldung = "ShopConnectFlex hat keine individuellen Artikelpreise aus dem Shop einlesen können." & vbNewLine
+                Meldung &= "Beim letzten Abgleich waren aber: " & AnzSWIndivPreisDatensaetze & " vorhanden." & vbNewLine
                 Meldung &= "Hier könnte was nicht stimmen !" & vbNewLine
                 Meldung &= "Empfehlung: Starten Sie ShopConnectFlex erneut und machen Sie abermals einen DBSYNC." & vbNewLine
                 Meldung &= "Kontaktieren Sie Allerex, wenn das Problem weiterhin besteht."
