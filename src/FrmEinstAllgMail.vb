@@ -57,6 +57,16 @@ Public Class FrmEinstAllgMail
             Exit Sub
         End If
 
+        Dim SMTPPort As Integer
+        If Not Integer.TryParse(Me.TxtSMTPPort.Text, SMTPPort) Then
+            Protokoll.WriteEntryProcedure("Ungültiger SMTP Port angegeben.", 999)
+            Me.TxtSMTPPort.Select()
+            Me.lblSMTPVerbindungMeldung.Visible = True
+            Me.lblSMTPVerbindungMeldung.Text = "Ungültiger SMTP Port angegeben."
+            Me.lblSMTPVerbindungMeldung.BackColor = Color.LightPink
+            Exit Sub
+        End If
+
         If Me.TxtSMTPAbsender.Text = "" Then
             Protokoll.WriteEntryProcedure("Kein Mailabsender angegeben.", 999)
             Me.TxtSMTPAbsender.Select()
@@ -75,9 +85,8 @@ Public Class FrmEinstAllgMail
         Dim rc As String = "", Meldung As String = ""
 
         Cursor = Cursors.WaitCursor
-        ' CInt needs the port text to be a whole number. The checks above only test that it is not
-        ' empty.
-        rc = SendSMTPeMail(Me.TxtSMTPEmpfaenger.Text, Me.TxtSMTPAbsender.Text, "Testnachricht von ShopConnect für Shopware", "Testnachricht von ShopConnect für Shopware", Me.TxtSMTPServer.Text, 1, Nothing, Me.TxtSMTPAuthUser.Text, Me.TxtSMTPAuthPassword.Text, CInt(Me.TxtSMTPPort.Text), "", Me.chkSMTPEnableSSL.Checked)
+        ' The port text was converted to a whole number by the checks above.
+        rc = SendSMTPeMail(Me.TxtSMTPEmpfaenger.Text, Me.TxtSMTPAbsender.Text, "Testnachricht von ShopConnect für Shopware", "Testnachricht von ShopConnect für Shopware", Me.TxtSMTPServer.Text, 1, Nothing, Me.TxtSMTPAuthUser.Text, Me.TxtSMTPAuthPassword.Text, SMTPPort, "", Me.chkSMTPEnableSSL.Checked)
         Cursor = Cursors.Default
 
         Protokoll.WriteEntryProcedure(rc, 999)
