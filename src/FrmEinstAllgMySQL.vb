@@ -194,6 +194,11 @@ Public Class FrmEinstAllgMySQL
 
 Raussprung:
 
+        ' Unticking fires CheckedChanged, which enables all fields again and calls
+        ' Grundinitialisierung. This is how a failing step stops the automatic chain in the Shown
+        ' handler.
+        If ChkMYSQLAutoConnectOnOpenSettings.Checked = True Then ChkMYSQLAutoConnectOnOpenSettings.Checked = False
+
         LblMySQLzustand.Text = "MySQL Verbindung ist nicht aufgebaut"
         LblMySQLzustand.BackColor = Color.LightPink
         TxtProtokollMySQL.BackColor = Color.LightPink
@@ -202,11 +207,6 @@ Raussprung:
         TxtProtokollMySQL.Text = AntwortString & vbCrLf & "---------------" & vbCrLf & TxtProtokollMySQL.Text
 
         FrmEinstAllgemein.ToolStripMenuItemSchliessen.Enabled = True
-
-        ' Unticking fires CheckedChanged, which enables all fields again and calls
-        ' Grundinitialisierung. This is how a failing step stops the automatic chain in the Shown
-        ' handler.
-        If ChkMYSQLAutoConnectOnOpenSettings.Checked = True Then ChkMYSQLAutoConnectOnOpenSettings.Checked = False
 
         Windows.Forms.Cursor.Current = Cursors.Default
 
@@ -571,6 +571,7 @@ Raussprung:
 Raussprung:
 
         Windows.Forms.Cursor.Current = Cursors.Default
+        If ChkMYSQLAutoConnectOnOpenSettings.Checked = True Then ChkMYSQLAutoConnectOnOpenSettings.Checked = False
         LblSSHTunnelzustand.Text = "SSH Tunnel ist nicht aufgebaut"
         LblSSHTunnelzustand.BackColor = Color.LightPink
 
@@ -584,7 +585,6 @@ Raussprung:
         Cmd2_MySQLTest.BackColor = Color.PeachPuff
 
         FrmEinstAllgemein.ToolStripMenuItemSchliessen.Enabled = True
-        If ChkMYSQLAutoConnectOnOpenSettings.Checked = True Then ChkMYSQLAutoConnectOnOpenSettings.Checked = False
 
     End Sub
 
@@ -704,6 +704,7 @@ Raussprung:
 Raussprung:
 
         Windows.Forms.Cursor.Current = Cursors.Default
+        If ChkMYSQLAutoConnectOnOpenSettings.Checked = True Then ChkMYSQLAutoConnectOnOpenSettings.Checked = False
         LblMySQLzustand.Text = "MySQL Datenbankverbindungsfehler"
         LblMySQLzustand.BackColor = Color.LightPink
         Cmd3_MySQLDatenbanktest.BackColor = Color.LightPink
@@ -715,8 +716,6 @@ Raussprung:
         TxtProtokollMySQL.BackColor = Color.LightPink
 
         FrmEinstAllgemein.ToolStripMenuItemSchliessen.Enabled = True
-
-        If ChkMYSQLAutoConnectOnOpenSettings.Checked = True Then ChkMYSQLAutoConnectOnOpenSettings.Checked = False
 
     End Sub
 
@@ -883,6 +882,8 @@ Raussprung:
 
 Raussprung:
 
+        If ChkMYSQLAutoConnectOnOpenSettings.Checked = True Then ChkMYSQLAutoConnectOnOpenSettings.Checked = False
+
         TxtProtokollAPI.BackColor = Color.LightPink
         Cmd5_APIPrüfen.BackColor = Color.LightPink
 
@@ -890,8 +891,6 @@ Raussprung:
 
         LblAPIZustand.Text = "Zugangsdaten nicht korrekt"
         LblAPIZustand.BackColor = Color.LightPink
-
-        If ChkMYSQLAutoConnectOnOpenSettings.Checked = True Then ChkMYSQLAutoConnectOnOpenSettings.Checked = False
 
 
         Windows.Forms.Cursor.Current = Me.DefaultCursor
@@ -971,11 +970,10 @@ Raussprung:
             Cmd5_APIPrüfen.Enabled = True
 
         Else
+            If ChkMYSQLAutoConnectOnOpenSettings.Checked = True Then ChkMYSQLAutoConnectOnOpenSettings.Checked = False
             Cmd4_SC6DBTabelleTest.BackColor = Color.LightPink
             TxtSC6DBTabelleTest.Text = "SC6 Tabelle nicht vorhanden"
             TxtSC6DBTabelleTest.BackColor = Color.LightPink
-
-            If ChkMYSQLAutoConnectOnOpenSettings.Checked = True Then ChkMYSQLAutoConnectOnOpenSettings.Checked = False
 
         End If
 
