@@ -203,6 +203,8 @@ Public Class FrmEinstAllgemein
                 EinstFormName = EinstFormluarAufrufName.ARTIKELKATEGORIENUPLOAD
             Case "ARTIKELKATEGORIENUPLOADSPRACHE"
                 EinstFormName = EinstFormluarAufrufName.ARTIKELKATEGORIENUPLOADSPRACHE
+            Case "KATEGORIENALLGEMEIN"
+                EinstFormName = EinstFormluarAufrufName.ARTIKELKATEGORIENALLGEMEIN
             Case "HERSTELLERUPLOAD"
                 EinstFormName = EinstFormluarAufrufName.HERSTELLERUPLOAD
             Case "HERSTELLERUPLOADSPRACHE"
@@ -256,6 +258,7 @@ Public Class FrmEinstAllgemein
                         Formularname = cl.Name
                         Try
                             Einstform = ObjectFinder.CreateForm(Formularname)
+                            Einstform.TopLevel = False
                             SplitContainer1.Panel2.Controls.Add(Einstform)
 
                             Einstform.Dock = DockStyle.Fill
