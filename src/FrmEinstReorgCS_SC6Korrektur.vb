@@ -150,7 +150,7 @@ Public Class FrmEinstReorgCS_SC6Korrektur
                 SQLBefehlNeu.AppendLine(" LEFT JOIN `state_machine_state` sms ON (o.`state_id` = sms.`id`)")
                 ' The primary transaction column is joined only where the shop schema has it.
                 If Das_Shopware_Feld_Ist_Vorhanden.Contains("order.primary_order_transaction_id") Then
-                    SQLBefehlNeu.AppendLine(" LEFT JOIN `order_transaction` ot ON (o.`primary_order_transaction_id` = ot.`id`)")
+                    SQLBefehlNeu.AppendLine(" LEFT JOIN `order_transaction` ot ON (o.`primary_order_transaction_id` = ot.`id` AND o.`primary_order_transaction_version_id` = ot.`version_id`)")
                 Else
                     SQLBefehlNeu.AppendLine(" LEFT JOIN `order_transaction` ot ON (o.`id` = ot.`order_id`)")
                 End If
@@ -665,9 +665,9 @@ Public Class FrmEinstReorgCS_SC6Korrektur
 
         Select Case EinstFormName
             Case EinstFormluarAufrufName.POSKORREKTUR
-                MessageBoxDialog = MessageBox.Show("Sicher, dass alle Bestellpositionen vor dem " & DTP_VorDatum.Value.ToShortDateString & " als 'bearbeitet' markiert werden sollen?" & vbCrLf & "Dieser Vorgang kann nicht abgebrochen werden!")
+                MessageBoxDialog = MessageBox.Show("Sicher, dass alle Bestellpositionen vor dem " & DTP_VorDatum.Value.ToShortDateString & " als 'bearbeitet' markiert werden sollen?" & vbCrLf & "Dieser Vorgang kann nicht abgebrochen werden!", "als bearbeitet markieren?", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2)
             Case EinstFormluarAufrufName.SONDERARTNRKORREKTUR
-                MessageBoxDialog = MessageBox.Show("Sicher, dass alle Sonderartikelnummern vor dem " & DTP_VorDatum.Value.ToShortDateString & " als 'bearbeitet' markiert werden sollen?" & vbCrLf & "Dieser Vorgang kann nicht abgebrochen werden!")
+                MessageBoxDialog = MessageBox.Show("Sicher, dass alle Sonderartikelnummern vor dem " & DTP_VorDatum.Value.ToShortDateString & " als 'bearbeitet' markiert werden sollen?" & vbCrLf & "Dieser Vorgang kann nicht abgebrochen werden!", "als bearbeitet markieren?", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2)
             Case Else
                 Exit Sub
         End Select
