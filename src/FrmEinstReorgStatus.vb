@@ -266,7 +266,7 @@ Public Class FrmEinstReorgStatus
                 ' state is shown. Otherwise all transactions of an order are joined, and the
                 ' grouping keeps only one of their states. The flag is set in the Shown handler.
                 If Das_Shopware_Feld_Ist_Vorhanden.Contains("order.primary_order_transaction_id") = True Then
-                    SQLstatement = SQLstatement & " INNER Join `order_transaction` ON (`order`.`primary_order_transaction_id` = `order_transaction`.`id`)"
+                    SQLstatement = SQLstatement & " INNER Join `order_transaction` ON (`order`.`primary_order_transaction_id` = `order_transaction`.`id` AND `order`.`primary_order_transaction_version_id` = `order_transaction`.`version_id`)"
                 Else
                     SQLstatement = SQLstatement & " INNER Join `order_transaction` ON (`order`.`id` = `order_transaction`.`order_id`)"
                 End If
@@ -312,8 +312,10 @@ Public Class FrmEinstReorgStatus
 
         LblGesamtanzahl.Text = Anzahl.ToString & " Datensätze"
 
-        ' Exits before binding, so the grid is not rebound to the empty result.
+        ' Binds the empty result before exiting, so no rows from an earlier load stay selectable.
         If Anzahl = 0 Then
+            DGVOrder.DataSource = MySQLDataset.Tables("order")
+            DGVOrder.DataBind()
             Meldung = "Keine Zeile gefunden, deren Status zu ändern wäre."
             MessageBox.Show(Meldung)
             MDLAllgemein.Protokoll.WriteEntry(Meldung & vbCrLf & SQLstatement, 999)
