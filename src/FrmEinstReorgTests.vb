@@ -29,6 +29,8 @@ Public Class FrmEinstReorgTests
         ' New lines are put in front, so the newest entry is on top.
         TxtProtokoll.Text = Meldung & vbNewLine & TxtProtokoll.Text
 
+        CmdAnlegen.Enabled = False
+        Try
         GesamtZeit.Start()
         'enlische LanguageID holen
         EnglishLanguageID = MySQLGetStringVALUE("Select hex(id) from language where language.name='English';").ToLower
@@ -47,10 +49,10 @@ Public Class FrmEinstReorgTests
             Shopware6_Category_Update("12345678901234567890123456789012", HauptspracheID, UpdateFelder, Nothing)
 
 
-            ' Both bounds are inclusive, so this runs NudKatAnzahl.Value + 1 times, and a value of
-            ' 0 still creates one top category. Each pass creates 1 + 5 + 25 = 31 categories, so 2
+            ' Both bounds are inclusive, so this runs NudKatAnzahl.Value times, and a value of
+            ' 0 creates no top category. Each pass creates 1 + 5 + 25 = 31 categories, so 2
             ' passes make 62 and leave KategorieCounter at 62.
-            For i = 10000 To CInt(NudKatAnzahl.Value) + 10000
+            For i = 10000 To CInt(NudKatAnzahl.Value) + 9999
 
                 ' The 22-character prefix plus the 10-digit padded counter gives a 32-character
                 ' ID, the same length as the root ID. For example, counter 7 gives
@@ -166,6 +168,9 @@ Public Class FrmEinstReorgTests
         Protokoll.WriteEntry(Meldung, 999)
         TxtProtokoll.Text = Meldung & vbNewLine & TxtProtokoll.Text
         GesamtZeit.Stop()
+        Finally
+            CmdAnlegen.Enabled = True
+        End Try
 
 
     End Sub
