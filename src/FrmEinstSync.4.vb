@@ -76,11 +76,13 @@ Partial Public Class FrmEinstSync
                 'der Eintrag wird geleert
                 Dim strSQL As String = "Update Feldzuweisungen set UsedIdentifiers='' where ID=" & LblID.Text & ";"
                 StrErg = ""
-                ' The error text returned in StrErg is not checked, so a failed clear leaves the
-                ' old identifier list in place without any notice.
+                ' An error text returned in StrErg is shown in the preview and written to the log.
                 FBExecuteSQLNonQuery(strSQL, Nothing, StrErg)
+                If StrErg <> "" Then Throw New Exception(StrErg)
             Catch ex As Exception
-
+                strMessage = "FEHLER:" & ex.Message
+                LblVorschau.Text = strMessage
+                Protokoll.WriteErrorEntry("Feldzuweisung_Textchange:" & strMessage)
             End Try
 
 
@@ -95,6 +97,7 @@ Partial Public Class FrmEinstSync
                 Dim StrSQL As String = "Update Feldzuweisungen set UsedIdentifiers='" & LL19.LL_Get_UsedIdentifierslist(strBuffer).Replace("'", "''") & "' where ID=" & LblID.Text & ";"
                 StrErg = ""
                 FBExecuteSQLNonQuery(StrSQL, Nothing, StrErg)
+                If StrErg <> "" Then Throw New Exception(StrErg)
 
                 'hier wird ausgewertet:
                 LblVorschau.Text = Replacestr(LL19.LL.EvaluateExpression(strBuffer, boolDefaultFVariables), "¶", vbCrLf)
