@@ -317,6 +317,12 @@ Partial Public Class FrmEinstSync
                         imeinstDefaultNeue = True 'Es ist mindestens eine Anschrift da, auch wenn nicht als Rechnungsanschrift hinterlegt - dann wird die erste genommen
                         BPAnschriften.Next()
                     Loop
+                    If imeinstDefaultNeue = True Then
+                        BPAnschriften.SetKey()
+                        BPAnschriften_AdrNr.AsString = strDemoArtikelnummer
+                        BPAnschriften.KeyFieldCount = 1
+                        imeinstDefaultNeue = Not BPAnschriften.GotoKey
+                    End If
                 Else
                     imeinstDefaultNeue = True
                     Call Protokoll.WriteErrorEntry("Zu dieser Adressnummer wurde keine Standard Rechnungsanschrift gefunden - die erste Anschrift wird verwendet.")
@@ -378,7 +384,7 @@ Partial Public Class FrmEinstSync
                             ' Without a contact in the shop it stays 0, and the address lookup
                             ' uses AnsNr 0.
                             deransnr = IntegerNotDBNull(BPAnsprechpartner.Fields("AnsNr").Value, 0)
-                            Call Protokoll.WriteEntry("Der Ansprechpartner mit der ID: " & BPAnsprechpartner.Fields("ID").ToString & "(" & StringNOTDBNull(BPAnsprechpartner.Fields("Nna").Text, "") & ") wurde ausgewählt.", 999)
+                            Call Protokoll.WriteEntry("Der Ansprechpartner mit der ID: " & BPAnsprechpartner.Fields("ID").Value.ToString & "(" & StringNOTDBNull(BPAnsprechpartner.Fields("Nna").Text, "") & ") wurde ausgewählt.", 999)
                             Exit Do
                         End If
                         BPAnsprechpartner.Next()
@@ -469,7 +475,7 @@ Partial Public Class FrmEinstSync
 
 
                         'unter custom_fields schauen, ob b2b vorhanden ist und die "b2b_auth_id" auslesen
-                        strB2BCustomerFields = MySQLGetStringVALUE("select custom_fields FROM `order` where order.id = unhex('" & MySql.Data.MySqlClient.MySqlHelper.EscapeString(strDemoArtikelnummer.ToLower) & "') order BY created_at DESC LIMIT 1;")
+                        strB2BCustomerFields = MySQLGetStringVALUE("select custom_fields FROM `order` where `order`.id = unhex('" & MySql.Data.MySqlClient.MySqlHelper.EscapeString(strDemoArtikelnummer.ToLower) & "') order BY created_at DESC LIMIT 1;")
                         If strB2BCustomerFields <> "" Then
                             Try
                                 Call imB2Border.Load(strB2BCustomerFields)
@@ -484,8 +490,8 @@ Partial Public Class FrmEinstSync
                         End If
 
                         ' This checks that a debtor contact exists for the id taken from the
-                        ' order. If it doesn't, the default id is used without a second check.
-                        ' Only a missing default id aborts the preview.
+                        ' order. If it doesn't, the default id is used and checked as well.
+                        ' A missing contact for the default id aborts the preview.
                         strsql = "Select id from `b2b_debtor_contact` where auth_id=" & imB2BAuth_id.ToString & ";"
                         If MySQLGetLongVALUE(strsql) = 0 Then
                             If imB2BAuth_id = defaultID Then
@@ -493,6 +499,11 @@ Partial Public Class FrmEinstSync
                                 GoTo EndFehlerText
                             Else
                                 imB2BAuth_id = defaultID
+                                strsql = "Select id from `b2b_debtor_contact` where auth_id=" & imB2BAuth_id.ToString & ";"
+                                If MySQLGetLongVALUE(strsql) = 0 Then
+                                    MessageBox.Show("Die unter Adresse --> Allgemein --> B2B Suite hinterlegte Standard ID ist nicht vorhanden. Bitte prüfen - hier wird abgebrochen.")
+                                    GoTo EndFehlerText
+                                End If
                             End If
                         End If
 
@@ -581,7 +592,7 @@ Partial Public Class FrmEinstSync
                 ' joined. Otherwise every transaction of the order matches, and Limit 1 keeps a
                 ' single row.
                 If Das_Shopware_Feld_Ist_Vorhanden.Contains("order.primary_order_transaction_id") = True Then
-                    sqlabfrage = sqlabfrage & " LEFT OUTER JOIN `order_transaction` ON (`order`.`primary_order_transaction_id` = `order_transaction`.`id`)"
+                    sqlabfrage = sqlabfrage & " LEFT OUTER JOIN `order_transaction` ON (`order`.`primary_order_transaction_id` = `order_transaction`.`id` AND `order`.`primary_order_transaction_version_id` = `order_transaction`.`version_id`)"
                 Else
                     sqlabfrage = sqlabfrage & " LEFT OUTER JOIN `order_transaction` ON (`order`.`id` = `order_transaction`.`order_id`)"
                 End If
@@ -684,7 +695,7 @@ Partial Public Class FrmEinstSync
 							sqlabfrage = sqlabfrage & " `order_transaction`.`" & strFeldname & "` as ordertransaction_" & strFeldname & ","
 						Else
 							If strFeldname.ToLower = "updated_at" Then
-								sqlabfrage = sqlabfrage & " max(`order_transaction`.`" & strFeldname & "`) as ordertransaction_" & strFeldname & ","
+								sqlabfrage = sqlabfrage & " (SELECT max(`ot_max`.`" & strFeldname & "`) FROM `order_transaction` `ot_max` WHERE `ot_max`.`order_id` = `order`.`id`) as ordertransaction_" & strFeldname & ","
 							Else
 								sqlabfrage = sqlabfrage & " `order_transaction`.`" & strFeldname & "` as ordertransaction_" & strFeldname & ","
 							End If
