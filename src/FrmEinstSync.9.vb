@@ -54,6 +54,7 @@ Partial Public Class FrmEinstSync
                             ' remaining rows are still processed.
                             DGVFelder_CellClick(DGVFelder, New PureComponents.EntrySet.Lists.LightGrid.CellClickEventArgs(DGVFelder.Rows(i).Cells(1)))
                         Catch
+                            Continue For
                         End Try
                         DGVFelder.Refresh()
                         CmdMagic.PerformClick()
@@ -254,6 +255,7 @@ Partial Public Class FrmEinstSync
         cmd.Parameters.AddWithValue("@ID", CInt(LblID.Text))
         If Not FBExecuteQueryWithParameter(cmd).Result Then
             cmd.Dispose()
+            Exit Sub
         End If
 
         cmd.Dispose()
