@@ -51,7 +51,7 @@ Public Class FrmEinstSyncAllgemeinChangeCrypto
         End If
         TxtAblauf.BackColor = Color.LightYellow
         ' Both backup files of this click share this timestamp.
-        Zeitstempel = Format([Now], "yyyyMMdd") & "_" & Format([Now], "hh_mm_ss")
+        Zeitstempel = Format([Now], "yyyyMMdd") & "_" & Format([Now], "HH_mm_ss")
         PBarFortschritt.Visible = True
         Zieldateiname = Zielordner & "\" & "Kategorien_Schritt1_category_Originaltabelle_" & Zeitstempel & ".csv"
 
@@ -193,7 +193,7 @@ Public Class FrmEinstSyncAllgemeinChangeCrypto
 
         ' This method takes its own timestamp, so its files may carry a later second than the
         ' backup files made in CmdSchritt1 for the same click.
-        Zeitstempel = Format([Now], "yyyyMMdd") & "_" & Format([Now], "hh_mm_ss")
+        Zeitstempel = Format([Now], "yyyyMMdd") & "_" & Format([Now], "HH_mm_ss")
         'Gucken ob die Tabelle bf_category_mapping existiert.
         Existsmappingtable = MySQLExistsTable("bf_category_mapping")
 
@@ -484,7 +484,7 @@ Public Class FrmEinstSyncAllgemeinChangeCrypto
         Dim FieldExists As Boolean
         Dim BazTypeStringAzubi As String
 
-        Zeitstempel = Format([Now], "yyyyMMdd") & "_" & Format([Now], "hh_mm_ss")
+        Zeitstempel = Format([Now], "yyyyMMdd") & "_" & Format([Now], "HH_mm_ss")
         'Gucken ob Feld cart in Tabelle cart existiert
         FieldExists = MySQLFieldExists("cart", "cart")
 
@@ -859,7 +859,7 @@ Public Class FrmEinstSyncAllgemeinChangeCrypto
         Dim BPArtikelNummerCrypto As String
         Dim BPAdressnummer As String
 
-        Zeitstempel = Format([Now], "yyyyMMdd") & "_" & Format([Now], "hh_mm_ss")
+        Zeitstempel = Format([Now], "yyyyMMdd") & "_" & Format([Now], "HH_mm_ss")
         If HauptspracheID = "" Then
             HauptspracheID = FBGetProgrammParameter("HauptspracheID", FBProgramParameterType.STRING, "APPPARAMETER", Nothing).ToString
         End If
@@ -1181,7 +1181,7 @@ Public Class FrmEinstSyncAllgemeinChangeCrypto
                 Exit Sub
             End If
             TxtAblauf.BackColor = Color.LightYellow
-            Zeitstempel = Format([Now], "yyyyMMdd") & "_" & Format([Now], "hh_mm_ss")
+            Zeitstempel = Format([Now], "yyyyMMdd") & "_" & Format([Now], "HH_mm_ss")
             PBarFortschritt.Visible = True
             Zieldateiname = Zielordner & "\" & "Artikel_Schritt2_product_Originaltabelle_" & Zeitstempel & ".csv"
 
@@ -1278,7 +1278,7 @@ Public Class FrmEinstSyncAllgemeinChangeCrypto
             Exit Sub
         End If
         TxtAblauf.BackColor = Color.LightYellow
-        Zeitstempel = Format([Now], "yyyyMMdd") & "_" & Format([Now], "hh_mm_ss")
+        Zeitstempel = Format([Now], "yyyyMMdd") & "_" & Format([Now], "HH_mm_ss")
         PBarFortschritt.Visible = True
         Zieldateiname = Zielordner & "\" & "Hersteller_Schritt3_product_manufacturer_Originaltabelle_" & Zeitstempel & ".csv"
 
@@ -1995,7 +1995,7 @@ Public Class FrmEinstSyncAllgemeinChangeCrypto
         End If
 
         If FieldExists = True Then
-            MyMySqlCommand &= "   update cart set cart.rule_ids=Replace(rule_ids,p_alteid,p_neueid);" & vbNewLine
+            MyMySqlCommand &= "   update cart set cart.cart=Replace(cart,p_alteid,p_neueid);" & vbNewLine
         End If
 
 
