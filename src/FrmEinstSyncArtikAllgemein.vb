@@ -2,6 +2,7 @@ Public Class FrmEinstSyncArtikAllgemein
 
     Private Sub FrmEinstSyncArtikelAllgemein_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         Dim sql As String
+        If Trim(txtBPARTSelFeld_SCSWWSHOPID.Text) <> "" Then
         ' All six updates write the same value, "ARTIKEL." plus the upper-cased text box content,
         ' into Feldzuweisung, UsedIdentifiers and Vorgabe of the OXID rows for both oxarticles and
         ' oxartextends. For example, "sel3" becomes "ARTIKEL.SEL3". Single quotes are doubled so
@@ -42,6 +43,8 @@ Public Class FrmEinstSyncArtikAllgemein
         xreturn = ""
         FBExecuteSQLNonQuery(sql, Nothing, xreturn)
 
+        End If
+
         ' Form values are saved only after all field mapping updates have run.
         Pure_Formularfelder_Schreiben(Me, "APPPARAMETER", Nothing, Nothing)
 
@@ -78,7 +81,7 @@ Public Class FrmEinstSyncArtikAllgemein
             End If
         Next
         ' The method stops here before Comboseleintragen. Closing the form still writes the
-        ' current text box value.
+        ' current text box value if it is not empty.
         If ComboBPARTSelFeld_SCSWWSHOPID.Items.Count = 0 Then
             MessageBox.Show("Kein SCSWWSHOPID Selektionsfeld bei den Artikelkategorien gefunden - das muss im büro+ angelegt sein!")
             Exit Sub
