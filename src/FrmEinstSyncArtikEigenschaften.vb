@@ -204,7 +204,7 @@ Public Class FrmEinstSyncArtikEigenschaften
             ' multiline preview.
             MyText = Replacestr(LL.EvaluateExpression(MyEigenschaft, False), "¶", vbCrLf)
 
-            MyText = Replacestr(MyText, vbCr, vbCrLf)
+            MyText = Replacestr(Replacestr(MyText, vbCrLf, vbCr), vbCr, vbCrLf)
 
             txtVorschauEigenschaft.Text = MyText
             txtVorschauEigenschaft.BackColor = System.Drawing.Color.LightGreen
@@ -240,7 +240,7 @@ Public Class FrmEinstSyncArtikEigenschaften
         Try
             MyText = Replacestr(LL.EvaluateExpression(MyEigenschaft, False), "¶", vbCrLf)
 
-            MyText = Replacestr(MyText, vbCr, vbCrLf)
+            MyText = Replacestr(Replacestr(MyText, vbCrLf, vbCr), vbCr, vbCrLf)
 
             lblSC6_EIGENSCHAFTENSET_vorschau.Text = MyText
             lblSC6_EIGENSCHAFTENSET_vorschau.BackColor = System.Drawing.Color.LightGreen
