@@ -168,10 +168,10 @@ Partial Public Class FrmEinstSyncArtikPreise
         TxtStaffelpreisAb9.Text = "0"
         TxtStaffelpreisBis9.Text = "99999999"
 
-        ' With two or fewer enabled discount groups nothing below runs, so every tier keeps the
+        ' With no enabled discount group nothing below runs, so every tier keeps the
         ' constant defaults above. Each block writes the upper bound of tier k and the start of
         ' tier k+1 from the discount quantities Rab k and Rab k+1.
-        If BPAnzahl_Freigeschalteter_Rabattgruppen > 2 Then
+        If BPAnzahl_Freigeschalteter_Rabattgruppen > 0 Then
             If BPAnzahl_Freigeschalteter_Rabattgruppen > 0 Then
                 ' Upper bound of tier 0 is the start of the next discount minus 1, so tiers never
                 ' overlap. If Rab0 starts at quantity 1 or less, it coincides with the base tier
@@ -326,15 +326,11 @@ Partial Public Class FrmEinstSyncArtikPreise
                 L_VKText = L_VKText & "IF(Val(ARTIKEL.Vk" & L_Verkaufsgruppen_nummer & "__Rab8__Mge) > 0,"
                 L_VKText = L_VKText & "Val(ARTIKEL.Vk" & L_Verkaufsgruppen_nummer & "__Rab8__Mge) - 1, 99999999))) "
 
-                L_VKText = "If (ARTIKEL.Vk0__RabKz = False, 99999999,"
-                L_VKText = L_VKText & "If (Val(ARTIKEL.Vk0__Rab0__Mge) <= 1, 99999999,"
-                L_VKText = L_VKText & "If (Val(ARTIKEL.Vk0__Rab8__Mge) > 0, Val(ARTIKEL.Vk0__Rab8__Mge) - 1, 99999999)))"
-
                 TxtStaffelpreisBis8.Text = L_VKText
 
-                L_VKText = "IF(ARTIKEL.Vk0__RabKz=False,0,"
-                L_VKText = L_VKText & "IF(VAL(ARTIKEL.Vk0__Rab0__Mge)<=1,VAL(ARTIKEL.Vk0__Rab0__Mge),"
-                L_VKText = L_VKText & "VAL(ARTIKEL.Vk0__Rab8__Mge)))"
+                L_VKText = "IF(ARTIKEL.Vk" & L_Verkaufsgruppen_nummer & "__RabKz=False,0,"
+                L_VKText = L_VKText & "IF(VAL(ARTIKEL.Vk" & L_Verkaufsgruppen_nummer & "__Rab0__Mge)<=1,VAL(ARTIKEL.Vk" & L_Verkaufsgruppen_nummer & "__Rab9__Mge),"
+                L_VKText = L_VKText & "VAL(ARTIKEL.Vk" & L_Verkaufsgruppen_nummer & "__Rab8__Mge)))"
 
                 TxtStaffelpreisAb9.Text = L_VKText
             End If
