@@ -1,5 +1,8 @@
 Public Class FrmEinstSyncKatEinstellungen
 
+    Private FuellenLaeuft As Boolean = False
+    Private KatNrFehlt As Boolean = False
+
     Private Sub FrmEinstSyncKatEinstellungen_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         ' Defaults are written before saving so that an empty value is never stored.
         If TxtKatPflege.Text = "" Then TxtKatPflege.Text = "CLASSIC"
@@ -174,7 +177,7 @@ Fertig:
             ' tree and export are usable. The preceding Enabled = True lines are overridden here.
             ComboArtikel_KatSelFeld.Enabled = Not ChkArtikelZuKategoriezuweisung_Deaktivieren.Checked
             PBarFortschritt.Enabled = Not ChkArtikelZuKategoriezuweisung_Deaktivieren.Checked
-            CmdKategoriebaumAktualisieren.Enabled = Not ChkArtikelZuKategoriezuweisung_Deaktivieren.Checked
+            CmdKategoriebaumAktualisieren.Enabled = Not ChkArtikelZuKategoriezuweisung_Deaktivieren.Checked AndAlso Not CmdKatFelderAnlegen.Enabled
             TVSW6Kategorien.Enabled = Not ChkArtikelZuKategoriezuweisung_Deaktivieren.Checked
             CmdTreeviewToText.Enabled = Not ChkArtikelZuKategoriezuweisung_Deaktivieren.Checked
         Else
@@ -304,7 +307,12 @@ Fertig:
 Fertig:
         ' Both the normal path and the early exits end here. Rerunning the backend check refreshes
         ' all status buttons and reloads the tree.
-        RadKatPflege_backend.PerformClick()
+        FuellenLaeuft = True
+        Try
+            RadKatPflege_backend.PerformClick()
+        Finally
+            FuellenLaeuft = False
+        End Try
 
     End Sub
 
@@ -425,10 +433,13 @@ Fertig:
                 PopulateTreeView(newNode, lngcurrent, Kateorietabelle)
             End If
         Next
-        ' If any row on this level has no number, the fill routine runs. The fill ends by
+        ' If any row in the tree has no number, the fill routine runs once the top level is done. The fill ends by
         ' rerunning the backend check, which reloads this tree.
-        If doppelteKatNr Then
-            CmdKatFelderFüllen_Click(Me, Nothing)
+        If doppelteKatNr Then KatNrFehlt = True
+        If parentID = "" Then
+            Dim Fuellen As Boolean = KatNrFehlt AndAlso Not FuellenLaeuft
+            KatNrFehlt = False
+            If Fuellen Then CmdKatFelderFüllen_Click(Me, Nothing)
         End If
     End Sub
 
@@ -582,7 +593,7 @@ Fertig:
                 ContentPosnR = MySQLDataset.Tables("ArtKat").Select("product_number = '" & strArtikelnummer.Replace("'", "''") & "'")
                 If ContentPosnR.Length Then
                     For Each dr As DataRow In ContentPosnR
-                        ContentPosn &= SP6Cat.Item(dr("CatID").ToString).ToString & ","
+                        If SP6Cat.ContainsKey(dr("CatID").ToString) Then ContentPosn &= SP6Cat.Item(dr("CatID").ToString).ToString & ","
                     Next
                     If ContentPosn.EndsWith(",") Then ContentPosn = ContentPosn.Substring(0, ContentPosn.Length - 1)
                 End If
