@@ -36,8 +36,8 @@ Public Class FrmEinstSyncSprache
         Else
             LupenFeldercheck = False
             If FrmRelationen.Visible Then FrmRelationen.Close()
-            ' The layout, the sample number and the current row are saved only when a sample
-            ' number is set. With no sample record loaded there is nothing to keep.
+            ' The layout and the sample number are saved only when a sample number is set. The
+            ' current row is always saved.
             If ComboBPVorschauDemoBPNr.Text.Trim <> "" Then
                 Dim layoutorder As String = LightGrid_SaveColumnLayoutOrder(DGVFelder)
 
@@ -53,8 +53,8 @@ Public Class FrmEinstSyncSprache
                         FBSetProgrammParameter("BPVORSCHAUDEMOHERSTELLERNR", FBProgramParameterType.STRING, ComboBPVorschauDemoBPNr.Text, "APPPARAMETER", Nothing)
                 End Select
 
-                FeldzuweisungSpeichern()
             End If
+            FeldzuweisungSpeichern()
         End If
 
     End Sub
@@ -590,6 +590,7 @@ FehlerProtokollieren:
         ' are stored as the strings "True" or "False", not as numbers.
         If Not FBExecuteQueryWithParameter(cmd).Result Then
             cmd.Dispose()
+            Exit Sub
         End If
         cmd.Dispose()
 
@@ -696,8 +697,11 @@ FehlerProtokollieren:
                 Dim SQLString As String = "Update Feldzuweisungen set UsedIdentifiers='' " & "where ID=" & LblID.Text & ";"
                 Rueckmeldung = ""
                 FBExecuteSQLNonQuery(SQLString, Nothing, Rueckmeldung)
+                If Rueckmeldung <> "" Then Throw New Exception(Rueckmeldung)
             Catch ex As Exception
-
+                LogMsg = "FEHLER:" & ex.Message
+                LblVorschau.Text = LogMsg
+                Protokoll.WriteErrorEntry("Sprache Feldzuweisung_Textchange:" & LogMsg)
             End Try
 
         Else
@@ -709,8 +713,9 @@ FehlerProtokollieren:
                 Dim cmd As New FirebirdSql.Data.FirebirdClient.FbCommand(SQLString)
                 cmd.Parameters.AddWithValue("@UsedIdentifiers", LL_Get_UsedIdentifierslist(SourceContent))
                 cmd.Parameters.AddWithValue("@ID", CType(LblID.Text, Integer))
-                FBExecuteQueryWithParameter(cmd)
+                Dim Ergebnis As FBEQWPStruct = FBExecuteQueryWithParameter(cmd)
                 cmd.Dispose()
+                If Not Ergebnis.Result Then Throw New Exception(Ergebnis.Message)
 
 
                 ' The pilcrow sign in evaluated text is shown as a line break.
@@ -1010,7 +1015,7 @@ Ende:
 
         If DGVFelder.Rows.Count > 0 Then
             Try
-                DGVFelder.ScrollToRow(i)
+                DGVFelder.ScrollToRow(DGVFelder.Rows.Count - 1)
                 DGVFelder.CurrentRow = DGVFelder.Rows(DGVFelder.Rows.Count - 1)
                 DGVFelder.Refresh()
             Catch ex As Exception
@@ -1249,7 +1254,7 @@ Ende:
                 Else
 
                     ' The loop walks the addresses of this number and stops on the first one with
-                    ' StdReKZ set. If none has it, KeineVarianten ends True.
+                    ' StdReKZ set. If none has it, the first address of the number is taken again.
                     Do While Not BPAnschriften.Eof And BPAnschriften_AdrNr.Text = BPDemoArtikelnr
                         If BooleanNotDBnull(BPAnschriften.Fields("StdReKZ").Value, False) Then
                             KeineVarianten = False
@@ -1259,6 +1264,12 @@ Ende:
                         End If
                         BPAnschriften.Next()
                     Loop
+                    If KeineVarianten Then
+                        BPAnschriften.SetKey()
+                        BPAnschriften_AdrNr.AsString = BPDemoArtikelnr
+                        BPAnschriften.KeyFieldCount = 1
+                        KeineVarianten = Not BPAnschriften.GotoKey
+                    End If
 
                 End If
 
