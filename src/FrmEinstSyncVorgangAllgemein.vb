@@ -228,7 +228,7 @@ Public Class FrmEinstSyncVorgangAllgemein
         Dim Message As String = ""
         If ((TxtBPVorgang_WSHOPIDFeld.Text.StartsWith("SEL"))) Then
             ' Runs before the final update, so the chosen row ends up with Gesperrt TRUE.
-            SQLBefehl = "Update FELDZUWEISUNGEN set Gesperrt=" & ChrW(39) & "FALSE" & ChrW(39) & " where " & "Feldzuweisungen.Feldname=" & ChrW(39) & "SEL%" & ChrW(39) & " AND Feldzuweisungen.Feldtyp=" & ChrW(39) & "STRING" & ChrW(39) & " and Zieltabelle=" & ChrW(39) & "VORGANG" & ChrW(39) & ";"
+            SQLBefehl = "Update FELDZUWEISUNGEN set Gesperrt=" & ChrW(39) & "FALSE" & ChrW(39) & " where " & "Feldzuweisungen.Feldname LIKE " & ChrW(39) & "SEL%" & ChrW(39) & " AND Feldzuweisungen.Feldtyp=" & ChrW(39) & "STRING" & ChrW(39) & " and Zieltabelle=" & ChrW(39) & "VORGANG" & ChrW(39) & ";"
             Message = ""
             FBExecuteSQLNonQuery(SQLBefehl, Nothing, Message)
 
