@@ -117,8 +117,9 @@ Public Class FrmEinstSyncVorgangSonderArtNr
         If CType(sender, TextBox).Text <> "" Then
             Try
                 LblVorschau.Text = Replacestr(LL.EvaluateExpression(CType(sender, TextBox).Text, False), "¶", vbCrLf)
+                LblVorschau.BackColor = Color.LightGreen
             Catch ex As Exception
-
+                LblVorschau.BackColor = Color.Pink
             End Try
         Else
             LblVorschau.Text = ""
@@ -219,7 +220,7 @@ Public Class FrmEinstSyncVorgangSonderArtNr
                     sw1 = StringNOTDBNull(dbrow("id"), "") & " - " & StringNOTDBNull(dbrow("Wert1"), "")
                     ' The saved entry is matched against the full combo text. If it is not among
                     ' these ten rows, i1 stays 0 and the first row is selected.
-                    If sw1 = ID1 Then i1 = i2
+                    If sw1.Trim = ID1 Then i1 = i2
                     i2 += 1
                     ComboVorschauDemoNr.Items.Add(sw1)
                 Next
@@ -309,6 +310,8 @@ Public Class FrmEinstSyncVorgangSonderArtNr
         Dim optional1 As Boolean
         Dim m1 As String
         Dim typ1 As LlFieldType
+
+        If IsNothing(AktuellesControl) Then Exit Sub
 
         ' Article-number fields pass the editor a different field type than quantity and price
         ' fields.
@@ -416,6 +419,8 @@ Public Class FrmEinstSyncVorgangSonderArtNr
                     GoTo fail
                 Else
                     LblVorschau.Text = ""
+                    ComboVorschauDemoNr.BackColor = SystemColors.Window
+                    cmdLL_FX.Enabled = True
                 End If
             Catch ex As Exception
                 Meldung = "Ein Fehler ist bei der SQL Abfrage aufgetreten - der Vorgang kann nicht fortgesetzt werden:" & ex.Message & vbCrLf
