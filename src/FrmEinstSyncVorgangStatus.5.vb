@@ -183,9 +183,9 @@ Partial Public Class FrmEinstSyncVorgangStatus
                 Dim VorschauID As String = StringNOTDBNull(MySQLDataRow("id"), "") & " - " & StringNOTDBNull(MySQLDataRow("Wert1"), "")
 
                 ' Finde in der DB stehende Vorschau Ordernummer heraus
-                If VorschauID = SWVorschauDemoNrDB Then
+                If VorschauID.Trim = SWVorschauDemoNrDB Then
                     ' A match needs the whole saved parameter, id plus order text, to equal the
-                    ' combined text exactly. Only the saved value was trimmed.
+                    ' combined text exactly. Both values are trimmed before the comparison.
                     item = count
                 End If
 
