@@ -21,8 +21,9 @@ Partial Public Class FrmEinstSyncVorgangStatus
         Felder.Add("StatusFinal", IIf(ChkStatusFinal.Checked, 1, 0))
         ' An empty priority is saved as 0 and also written back into the box. TxtPrio_KeyPress
         ' only lets digits and backspace through by typing.
-        If TxtPrio.Text = "" Then TxtPrio.Text = "0"
-        Felder.Add("Prio", CInt(TxtPrio.Text))
+        Dim PrioWert As Integer
+        If Not Integer.TryParse(TxtPrio.Text, PrioWert) Then TxtPrio.Text = "0"
+        Felder.Add("Prio", PrioWert)
         Felder.Add("VorgangNoCheck", IIf(ChkVorgangNoCheck.Checked, 1, 0))
         Felder.Add("VorgangNichtVorhanden", IIf(ChkVorgangNichtVorhanden.Checked, 1, 0))
         Felder.Add("Vorgang", TxtVorgang.Text.Trim)
