@@ -81,7 +81,7 @@ Public Class FrmHauptForm
         Hintergrundbild_laden()
         Statusbar_Eintragen()
 
-        Me.WindowState = FormWindowState.Normal
+        If Me.WindowState <> FormWindowState.Maximized Then Me.WindowState = FormWindowState.Normal
         Me.BringToFront()
         ' With the "dbsync" start parameter the sync view opens at once, and the autologon menu
         ' state, AutoStartAbgleich and the update check are skipped. The autologon item then keeps
@@ -351,10 +351,11 @@ Public Class FrmHauptForm
     End Sub
 
     ''' <summary>
-    ''' Updatecheck is shared state. Silent is not set here, so it keeps whatever value the last
-    ''' caller left.
+    ''' Updatecheck is shared state. Silent is set to False here, so the user always sees the
+    ''' result.
     ''' </summary>
     Private Sub ToolStripMenuItemAufNeueVersionPrüfen_Click(sender As Object, e As EventArgs) Handles ToolStripMenuItemAufNeueVersionPrüfen.Click
+        Updatecheck.Silent = False
 
         Updatecheck.CheckforBeta = False
         Updatecheck.CheckforFull = True
