@@ -642,7 +642,7 @@ CInt(6064)) Then
             Try
                 Process.Start(MyProcessStartInfo)
             Catch ex2 As Exception
-                Meldung = "Der Ordner " + CommonAppDataFolder + " kann nicht geöffnet werden: " + ex.Message
+                Meldung = "Der Ordner " + CommonAppDataFolder + " kann nicht geöffnet werden: " + ex2.Message
                 MessageBox.Show(Meldung)
             End Try
 
@@ -921,6 +921,7 @@ CInt(6064)) Then
                         BPArtikelKategorienZO_Initialisieren(False)
 
                     Catch ex As Exception
+                        Protokoll.WriteErrorEntry("BPArtikelKategorienZO_Initialisieren: " & ex.Message)
                     End Try
                 Else
                     Protokoll.WriteEntryProcedure("Die Kategoriezuordnung im büro+ ist nicht Variabel eingestellt (freie Zuordnung).", 999)
