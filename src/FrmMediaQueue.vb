@@ -60,11 +60,11 @@ Public Class FrmMediaQueue
         recordcount = FBGetRecordcount("MediaQueue", "", Nothing)
         DGVMediaQueue.StatusRowText = "Anzahl: " & recordcount.ToString
 
-        ' The list is reloaded only when it shows 10 rows or fewer and the queue holds more than
-        ' 10. A full list stays as it is, and only the count is updated.
+        ' The list is reloaded whenever its row count differs from the queue count, which is
+        ' always the case while the queue holds more entries than are shown.
         If Not IsNothing(FBDataset.Tables("MediaQueueanzeige")) Then
-            If FBDataset.Tables("MediaQueueanzeige").Rows.Count <= 10 Then
-                If recordcount > 10 Then
+            If FBDataset.Tables("MediaQueueanzeige").Rows.Count <> recordcount Then
+                If recordcount >= 0 Then
                     qrystr = "Select first " + rows.ToString + " MediaQUEUE.BPNR as Nr," _
              + "MediaQUEUE.TABLENAME as Tabelle," _
              + "MediaQUEUE.BILDNUMMER as Bild," _
