@@ -13,7 +13,7 @@ Public Class FrmEinstSyncArtikDokumente
         '///////////////////////////////////
         '// Vorschau Artikelnummer für Vorschaufenster
         FBSetProgrammParameter("BPVORSCHAUDEMOARTIKNR", FBProgramParameterType.STRING, ComboBPVorschauDemoArtikNr.Text, "APPPARAMETER", Nothing)
-        ' Saved on every close, independent of the enabled-button condition below.
+        ' Saved on every close, independent of the condition below.
         FBSetProgrammParameter("NoSyncFiles", FBProgramParameterType.BOOLEAN, ChkNoSyncFiles.Checked, "APPPARAMETER", Nothing)
 
         '//////////////////////////////////
@@ -22,9 +22,9 @@ Public Class FrmEinstSyncArtikDokumente
         '// SC6_DOK_METATITEL
         '// SC6_DOK_METAALTTEXT
 
-        'DOKUMENTE-Verarbeitung - Wird nur ausgeführt, wenn die Funktions-Buttons freigegeben sind.
+        'DOKUMENTE-Verarbeitung - Wird nur ausgeführt, wenn die Dokument-Synchronisation nicht abgeschaltet ist.
         'LL-Felderzuweisungen in DB ablegen
-        If CmdLL_FX_SC6_DOK_METATITEL.Enabled Then
+        If Not ChkNoSyncFiles.Checked Then
             'UI2DB
             Dim SQLCmd As String
             Dim Errmesg As String
@@ -629,7 +629,7 @@ currexit:
 
 
     ''' <summary>
-    ''' Checking the box disables the title button, and with it the saving of formulas in
+    ''' Checking the box disables the title button and the saving of formulas in
     ''' FormClosing. Unchecking reruns the lookup, which sets the buttons and preview for the
     ''' current article again.
     ''' </summary>
