@@ -449,8 +449,9 @@ Module MdlBPGetOrderStatus
                     ' "VORGANG.ART=1" on a record of kind 1 passes. A numeric 1 counts as false.
                     LL_Result = LL19.LL.EvaluateExpression(FXForumla, True).ToString.Trim.ToLower
                 Catch ex As Exception
-                    ' An expression that throws counts as false for this record, and the next
-                    ' record is tried. No error entry is written on this path.
+                    ' An expression that throws is logged as an error and counts as false for
+                    ' this record, and the next record is tried.
+                    Protokoll.WriteErrorEntry("Fehler beim Auflösen der Formel: " & FXForumla & " " & ex.Message)
                     LL_Result = "false"
                 End Try
 
@@ -601,7 +602,8 @@ ende:
                     ' lower-casing counts as a pass.
                     LL_Result = LL19.LL.EvaluateExpression(FXForumla, True).ToString.Trim.ToLower
                 Catch ex As Exception
-                    ' A throwing expression counts as false for this record and is not logged.
+                    ' A throwing expression is logged as an error and counts as false for this record.
+                    Protokoll.WriteErrorEntry("Fehler beim Auflösen der Formel: " & FXForumla & " " & ex.Message)
                     LL_Result = "false"
                 End Try
                 If LL_Result = "true" Then
