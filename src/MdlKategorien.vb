@@ -89,7 +89,7 @@ Module MdlKategorien
                     Dim Namenreihe As String = ""
                     ' Fetches every name that carries this number, so the log shows which
                     ' categories clash.
-                    Abfrage = "Select NAME,category_id from category_translation where JSON_EXTRACT(custom_fields, '$.Kategorienummer')=" & myData.Item("Kategorienummer").ToString & ";"
+                    Abfrage = "Select NAME,category_id from category_translation where JSON_EXTRACT(custom_fields, '$.Kategorienummer')=" & myData.Item("Kategorienummer").ToString & " and language_id=unHEX('" & Split(myData.Item("KategorienummerKombi").ToString, " - ")(0) & "');"
                     MySQLFillDataset("Namenreihe", 944, "", Abfrage, "")
                     For Each Dat As DataRow In MySQLDataset.Tables("Namenreihe").Rows
                         Namenreihe += Dat.Item("NAME").ToString & "+"
