@@ -380,6 +380,7 @@ Partial Module MdlSCSWFlex6
                 Msg &= "Stock: " & CType(Eintrag.Value, ProductID_Stock_DeliverytimeID_Struct).Stock.ToString & vbCrLf
                 Msg &= "DeliveryTimeID: " & CType(Eintrag.Value, ProductID_Stock_DeliverytimeID_Struct).DeliveryTimeID
                 Protokoll.WriteErrorEntry(Msg)
+                Fehler = True
             End If
         Next
 
