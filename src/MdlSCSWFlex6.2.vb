@@ -479,6 +479,8 @@ Partial Module MdlSCSWFlex6
                             Meldung = Meldung & "category_translation,Quelltabelle: ARTIKELKATEGORIEN"
                         ElseIf Quelltabelle = "HERSTELLER" And Zieltabellen.Contains("product_manufacturer_translation") Then
                             Meldung = Meldung & "product_manufacturer_translation,Quelltabelle: HERSTELLER"
+                        ElseIf Quelltabelle = "ARTIKEL" And Zieltabellen.Contains("product_translation") Then
+                            Meldung = Meldung & "product_translation,Quelltabelle: ARTIKEL"
 
                         ElseIf Quelltabelle = "ADRESSEN" And (Zieltabellen.Contains("customer") Or Zieltabellen.Contains("customer_address")) Then
                             Meldung = Meldung & "customer + customeraddress,Quelltabelle: ADRESSEN"
@@ -1448,7 +1450,7 @@ Variantenkennzeichen:
         If Zieltabellen.Contains("product") Then
             q = "Update Feldzuweisungen set Pflicht='True',Inaktiv='False' where Feldzuweisungen.Feldname='stock' and Feldzuweisungen.Zieltabelle='product';"
             FBExecuteSQLNonQuery(q, Nothing, "")
-            q = "Update Feldzuweisungen set Pflicht='True',Inaktiv='False' where Feldzuweisungen.Feldname='tax_Id' and Feldzuweisungen.Zieltabelle='product';"
+            q = "Update Feldzuweisungen set Pflicht='True',Inaktiv='False' where Feldzuweisungen.Feldname='tax_id' and Feldzuweisungen.Zieltabelle='product';"
             FBExecuteSQLNonQuery(q, Nothing, "")
             q = "Update Feldzuweisungen set Pflicht='True',Inaktiv='False' where Feldzuweisungen.Feldname='name' and Feldzuweisungen.Zieltabelle='product';"
             FBExecuteSQLNonQuery(q, Nothing, "")
