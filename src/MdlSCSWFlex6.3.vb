@@ -85,6 +85,7 @@ Partial Module MdlSCSWFlex6
 
             'Fortschrittsanzeige
             Dim Fortschrittsanzeige As New FrmFortschrittsanzeige
+            Try
             Fortschrittsanzeige.LblFortschritt.Text = BPTabelle
             Fortschrittsanzeige.PBarFortschritt.Minimum = 0
             ' Maximum is Fields.Count + 1 and the value only reaches Fields.Count. With 40 fields
@@ -255,6 +256,9 @@ skipupdate:
             Next
 
             Fortschrittsanzeige.Visible = False
+            Finally
+                Fortschrittsanzeige.Dispose()
+            End Try
 
         Next 'Schleife bis zum nächsten Ziel
 
@@ -285,7 +289,7 @@ skipupdate:
         neueZuweisungen.Add("VORGANGPOSITION;BEZ;BEZEICHNUNG;orderlineitem.orderlineitem_label + "" "" + if(CS_JSON_GetStringValue (""options[0].group"",orderlineitem.orderlineitem_payload)<>""!NV!"",CS_JSON_GetStringValue (""options[0].group"",orderlineitem.orderlineitem_payload) + "" : "" + CS_JSON_GetStringValue (""options[0].option"",orderlineitem.orderlineitem_payload),"""")" &
                             "+if(CS_JSON_GetStringValue (""options[1].group"",orderlineitem.orderlineitem_payload)<>""!NV!"",CS_JSON_GetStringValue (""options[1].group"",orderlineitem.orderlineitem_payload) + "" : "" + CS_JSON_GetStringValue (""options[1].option"",orderlineitem.orderlineitem_payload),"""")" &
                             "+if(CS_JSON_GetStringValue (""options[2].group"",orderlineitem.orderlineitem_payload)<>""!NV!"",CS_JSON_GetStringValue (""options[2].group"",orderlineitem.orderlineitem_payload) + "" : "" + CS_JSON_GetStringValue (""options[2].option"",orderlineitem.orderlineitem_payload),"""")" &
-                            "+if(CS_JSON_GetStringValue (""options[3].group"",orderlineitem.orderlineitem_payload)<>""!NV!"",CS_JSON_GetStringValue (""options[3].group"",orderlineitem.orderlineitem_payload) + "" : "" + CS_JSON_GetStringValue (""options[3].Option"",orderlineitem.orderlineitem_payload),"""") ;FALSE")
+                            "+if(CS_JSON_GetStringValue (""options[3].group"",orderlineitem.orderlineitem_payload)<>""!NV!"",CS_JSON_GetStringValue (""options[3].group"",orderlineitem.orderlineitem_payload) + "" : "" + CS_JSON_GetStringValue (""options[3].option"",orderlineitem.orderlineitem_payload),"""") ;FALSE")
         ' Each payment id is appended only when its key text occurs in
         ' ordertransaction_custom_fields. Ids that are present are concatenated without a
         ' separator.
