@@ -268,20 +268,21 @@ Fehler:
         strCollationIs = MySQLGetCollationTable("CS_SC6").ToUpper
         If strCollationIs <> strCollationShouldBe Then
             strSQL = "ALTER TABLE CS_SC6 MODIFY bpswid varchar(32) COLLATE " & strCollationShouldBe
-            MySQLExecuteSQLNonQuery(strSQL, False)
+            If Not MySQLExecuteSQLNonQuery(strSQL, False) Then Shopware6_Check_CS_SC6_Collation = False
             strSQL = "ALTER TABLE CS_SC6 MODIFY bptable varchar(50) COLLATE " & strCollationShouldBe
-            MySQLExecuteSQLNonQuery(strSQL, False)
+            If Not MySQLExecuteSQLNonQuery(strSQL, False) Then Shopware6_Check_CS_SC6_Collation = False
             strSQL = "ALTER TABLE CS_SC6 MODIFY csid varchar(32) COLLATE " & strCollationShouldBe
-            MySQLExecuteSQLNonQuery(strSQL, False)
+            If Not MySQLExecuteSQLNonQuery(strSQL, False) Then Shopware6_Check_CS_SC6_Collation = False
             strSQL = "ALTER TABLE CS_SC6 MODIFY reference varchar(250) COLLATE " & strCollationShouldBe
-            MySQLExecuteSQLNonQuery(strSQL, False)
+            If Not MySQLExecuteSQLNonQuery(strSQL, False) Then Shopware6_Check_CS_SC6_Collation = False
             strSQL = "ALTER TABLE CS_SC6 MODIFY swid varchar(32) COLLATE " & strCollationShouldBe
-            MySQLExecuteSQLNonQuery(strSQL, False)
+            If Not MySQLExecuteSQLNonQuery(strSQL, False) Then Shopware6_Check_CS_SC6_Collation = False
             strSQL = "ALTER TABLE CS_SC6 MODIFY swtable varchar(50) COLLATE " & strCollationShouldBe
-            MySQLExecuteSQLNonQuery(strSQL, False)
+            If Not MySQLExecuteSQLNonQuery(strSQL, False) Then Shopware6_Check_CS_SC6_Collation = False
             strSQL = "ALTER TABLE CS_SC6 COLLATE " & strCollationShouldBe & ";"
             Protokoll.WriteEntryProcedure("Collation der Tabelle CS_SC6 wird geändert: " & vbNewLine & strSQL, 999)
-            MySQLExecuteSQLNonQuery(strSQL, False)
+            If Not MySQLExecuteSQLNonQuery(strSQL, False) Then Shopware6_Check_CS_SC6_Collation = False
+            If Not Shopware6_Check_CS_SC6_Collation Then Protokoll.WriteErrorEntry("Fehler beim Ändern der Collation der Tabelle CS_SC6 auf " & strCollationShouldBe)
         End If
     End Function
     Public Sub Update_GetUsedIdentifier(ByVal Feldnamenliste As List(Of String))
@@ -292,12 +293,16 @@ Fehler:
             Call FBFillDataset("Feldzuweisung_Ident", 270, "", strSQL, "", Nothing, Nothing)
             Try
                 For Each row As DataRow In FBDataset.Tables("Feldzuweisung_Ident").Rows
-                    strIdentifierList = LL19.LL_Get_UsedIdentifierslist(StringNOTDBNull(row("Feldzuweisung"), ""))
-                    strSQL = "Update Feldzuweisungen set UsedIdentifiers='" & strIdentifierList.Replace("'", "''") & "' where feldzuweisungen.id=" & row("ID").ToString & ";"
-                    FBExecuteSQLNonQuery(strSQL, Nothing, "")
+                    Try
+                        strIdentifierList = LL19.LL_Get_UsedIdentifierslist(StringNOTDBNull(row("Feldzuweisung"), ""))
+                        strSQL = "Update Feldzuweisungen set UsedIdentifiers='" & strIdentifierList.Replace("'", "''") & "' where feldzuweisungen.id=" & row("ID").ToString & ";"
+                        FBExecuteSQLNonQuery(strSQL, Nothing, "")
+                    Catch ex As Exception
+                        Protokoll.WriteErrorEntry("Fehler beim Aktualisieren der UsedIdentifiers für Feldzuweisung ID " & row("ID").ToString & " (" & strFeldname & "): " & ex.Message)
+                    End Try
                 Next
             Catch ex As Exception
-
+                Protokoll.WriteErrorEntry("Fehler beim Lesen der Feldzuweisungen für " & strFeldname & ": " & ex.Message)
             End Try
         Next
     End Sub
