@@ -352,9 +352,10 @@ Partial Module MdlSCSWFlex6
                 Else
                     'Wenn der Ansprechpartner nicht gefunden werden konnte, dann wird die Verknüpfung gelöscht
                     HASHKUNDEAP_ID = 0
-                    ' The contact behind the link no longer exists, so the link row is removed and
-                    ' the address is then handled as unlinked.
+                    ' The contact behind the link no longer exists, so the cache entry and the link
+                    ' row are removed and the address is then handled as unlinked.
                     NewBPID = ""
+                    HashSWCustomeridBPAspID.Remove(SWCustomerID)
                     SQLAbfrage = "Delete from CS_SC6 where CS_SC6.swid='" & MySqlHelper.EscapeString(SWCustomerID) & "' and CS_SC6.swtable='customer' and CS_SC6.bptable='ANSPRECHPARTNER';"
                     MySQLExecuteSQLNonQuery(SQLAbfrage, False)
                 End If
@@ -573,8 +574,8 @@ Partial Module MdlSCSWFlex6
 
                                         If BPAnsprechpartner2.GotoKey Then
                                             Do While BPAnsprechpartner2.Fields.Item("AdrNr").Text = BPSpecialObjectDoublette.LastAdrNr And Not BPAnsprechpartner2.Eof
-                                                If StringNOTDBNull(BPAnsprechpartner2.Fields.Item("EMail1").Text, "").ToLower() = DuMail.ToLower Or
-                                                    StringNOTDBNull(BPAnsprechpartner2.Fields.Item("EMail2").Text, "").ToLower() = DuMail.ToLower Then
+                                                If StringNOTDBNull(BPAnsprechpartner2.Fields.Item("EMail1").Text, "").ToLower().Trim = DuMail.ToLower.Trim Or
+                                                    StringNOTDBNull(BPAnsprechpartner2.Fields.Item("EMail2").Text, "").ToLower().Trim = DuMail.ToLower.Trim Then
                                                     meldung = "Es wurde eine Adressdublette bei Adresse: " & DeubletteGefunden & " gefunden, die automatisch zugewiesen wurde. AnsprechpartnerID:" & StringNOTDBNull(BPAnsprechpartner2.Fields.Item("ID").Text, "")
                                                     Protokoll.WriteEntryProcedure("17013 " & meldung, 999)
                                                     BPAdrNr = BPSpecialObjectDoublette.LastAdrNr
@@ -935,8 +936,7 @@ AdresseGefunden:
 
                     BPAnsNr = BPGetNewAnsNr(BPAdrNr)
 
-                    ' A failed insert is only logged and cancelled; the code then carries on with
-                    ' the key lookup below.
+                    ' A failed insert is logged and cancelled, and the transfer ends with "-1".
                     Try
                         BPAnschriften_Append()
                         BPAnschriften.Fields.Item("AdrNr").Text = BPAdrNr
@@ -946,6 +946,9 @@ AdresseGefunden:
 
                         Protokoll.WriteErrorEntry("Fehler beim Hinzufügen einer Anschrift: AdrNr: " & BPAdrNr & " AnsNr: " & BPAnsNr.ToString & vbCrLf & ex.Message)
                         BPAnschriften.Cancel()
+                        meldung = "Fehler beim Hinzufügen einer Anschrift: AdrNr: " & BPAdrNr & " AnsNr: " & BPAnsNr.ToString & vbCrLf & ex.Message
+                        rueckgabe = "-1"
+                        GoTo ProzedurFehler
 
                     End Try
                     meldung = "Eine neue Anschrift der Adresse: " & BPAdrNr.ToUpper & " wurde angelegt mit der Anschriftnummer: " & BPAnsNr.ToString
@@ -1155,8 +1158,8 @@ schleifeap1:
                     LLFXWERT.FXFormel = SQLAbfrage
                     LLFXWERT.FXWert = ""
                     LLFXWERT.Meldung = ""
-                    LLFXWERT.Zieltabelle = "Anschriften"
-                    LLFXWERT.Zieldataset = BPAnschriften
+                    LLFXWERT.Zieltabelle = "Ansprechpartner"
+                    LLFXWERT.Zieldataset = BPAnsprechpartner
                     LLFXWERT.Feldname = rowFeldzuweisungen.Item("Feldname").ToString
                     LLFXWERT.Zielobjekt = Nothing
                     LLFXWERT = mdlBP_LL_Felder.LL_GetFXValue(LLFXWERT)
@@ -1265,7 +1268,7 @@ schleife_anschriften2:
                     Protokoll.WriteErrorEntry("Fehler beim Versuch bei der Anschrift die Ansprechpartnernummer: " & BPAspNr & " zu hinterlegen" & vbCrLf & ex.Message)
                 End Try
 
-                StandardRechnungsAnsNr = BPAnsNr
+                If kundenadresseid_Standard_Rechnungsanschrift = KundenanschriftID Then StandardRechnungsAnsNr = BPAnsNr
 
                 ' The address link is inserted only for a shop address without one, and it stores
                 ' the Anschrift ID.
