@@ -19,6 +19,8 @@ Partial Module MdlSCSWFlex6
     ''' </summary>
     Public MySQLLastPingTime As DateTime = DateTime.MinValue
 
+    Private ReadOnly MySQLCheckTableStateLock As New Object
+
 #End Region ' Attribute
 
 #Region "Daten vorbereitende Funktionen"
@@ -33,11 +35,13 @@ Partial Module MdlSCSWFlex6
         ' Waits while another call holds the MySQL_CheckTableState_InBearbeitung flag. Every path
         ' must reach the reset before Return; if an exception escaped between setting and clearing
         ' the flag, later calls would wait indefinitely.
-        Do While MySQL_CheckTableState_InBearbeitung
-            Thread.Sleep(2)
-        Loop
+        SyncLock MySQLCheckTableStateLock
+            Do While MySQL_CheckTableState_InBearbeitung
+                Thread.Sleep(2)
+            Loop
 
-        MySQL_CheckTableState_InBearbeitung = True
+            MySQL_CheckTableState_InBearbeitung = True
+        End SyncLock
 
 MySQLState:
         Dim Suchen As Boolean
@@ -66,8 +70,8 @@ MySQLState:
                     Dim Versuche As Integer = 0
                     Do
                         Try
-                            PingResult = MySQLVerbindung.Ping
                             Versuche += 1
+                            PingResult = MySQLVerbindung.Ping
                             If PingResult = True Then
                                 MySQLLastPingTime = DateTime.Now
                             End If
@@ -197,8 +201,8 @@ MySQLState:
                 Dim Versuche As Integer = 0
                 Do
                     Try
-                        Pingresult = MySQLVerbindung.Ping
                         Versuche += 1
+                        Pingresult = MySQLVerbindung.Ping
                     Catch ex As Exception
                     End Try
                     ' Retries at 10 ms intervals while the ping fails and fewer than 5 pings have
