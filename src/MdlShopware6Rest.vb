@@ -22,6 +22,7 @@ Module MdlShopware6Rest
     ''' bounded time only.
     ''' </summary>
     Public REST_EXECUTE As Boolean = False
+    Public ReadOnly REST_EXECUTE_Lock As New Object
     ''' <summary>
     ''' These values map to the table names used in Shopware6_Updated_Created_DatumAktualisieren.
     ''' </summary>
@@ -77,13 +78,13 @@ Module MdlShopware6Rest
             End If
         Loop While Versuche < 3
 
-        ' The cache DELETE counts as successful only when the answer body is empty. Any body text
-        ' is reported as an error and "!" is returned.
-        If Not Sendanfrage = "" Then
+        ' The cache DELETE counts as successful only when an answer came and its body is empty.
+        ' Anything else is reported as an error and "!" is returned.
+        If Not Sendanfrage = "" OrElse Not ChilkatRest.LastMethodSuccess Then
             '200713 w.Response -> Sendanfrage
             RetSTR = "Es ist ein Fehler aufgetreten beim Versuch den Shopware Cache zu leeren: " & vbCrLf
             RetSTR &= "Request: (DELETE) " & Domainname & "/api" & SWApiVersion & "/_action/cache" & vbCrLf
-            RetSTR &= "Response: " & Sendanfrage.ToString & vbCrLf
+            RetSTR &= "Response: " & Sendanfrage & vbCrLf
             RetSTR &= ChilkatRest.LastErrorText
         Else
             Return ""
@@ -230,7 +231,7 @@ Versuch_SW64:
                 SWVersioninteger = 1000
             End Try
             ' These steps bring short results to four digits: 6 becomes 6000, 65 becomes 6500 and
-            ' 654 becomes 6540. Four or more digits stay as they are, and 0 stays 0. 1000 is the
+            ' 654 becomes 6540. Four digits stay, longer values are cut to four at Auswertung, and 0 stays 0. 1000 is the
             ' marker for an unreadable version, so a plain 1 also reads as unreadable.
             If (SWVersioninteger < 10) Then SWVersioninteger = SWVersioninteger * 1000
             If (SWVersioninteger < 100) Then SWVersioninteger = SWVersioninteger * 100
@@ -332,6 +333,7 @@ Auswertung2:
         If (SWVersioninteger < 100) Then SWVersioninteger = SWVersioninteger * 100
         If (SWVersioninteger < 1000) Then SWVersioninteger = SWVersioninteger * 10
 Auswertung:
+        If SWVersioninteger > 9999 Then SWVersioninteger = CInt(Left(SWVersioninteger.ToString, 4))
         Protokoll.WriteEntry("Shopware6_GetSWVersion: " & SWVersioninteger.ToString & ", " & ReturnSWVersion, 999)
         If SWVersioninteger = 1000 Then
             Meldung = "Die Shopwareversion kann nicht ausgelesen werden - wahrscheinlich kein Zugriff auf den Shop möglich. Bitte prüfen Sie die MYSQL und API Einstellungen."
@@ -394,7 +396,7 @@ Fertig:
         ' A cached token is reused while more than 60 seconds of its lifetime remain. With
         ' expires_in of 600 it is renewed after about nine minutes. Any retry count other than 0
         ' skips this check and always fetches a new token.
-        If DateAdd(DateInterval.Second, -60, Shopware6_ExpireToken) >= Now Then Return True
+        If Shopware6_ExpireToken >= DateAdd(DateInterval.Second, 60, Now) Then Return True
 Neuversuch:
         SWShopadresse = FBHashGetProgrammParameter("SHOPADRESSE", FBProgramParameterType.STRING).ToString
         SWShopBasicBenutzername = FBHashGetProgrammParameter("APIUsername", FBProgramParameterType.STRING).ToString
@@ -839,7 +841,7 @@ Fehler:
                 RetHash.Add("b_shipping_free", "shippingFree")
 
                 RetHash.Add("i_auto_increment", "autoIncrement")
-                RetHash.Add("i_available_stock", "availablestock")
+                RetHash.Add("i_available_stock", "availableStock")
                 RetHash.Add("i_max_purchase", "maxPurchase")
                 RetHash.Add("i_min_purchase", "minPurchase")
                 RetHash.Add("i_purchase_steps", "purchaseSteps")
@@ -853,7 +855,7 @@ Fehler:
 
                 RetHash.Add("n_delivery_time_id", "deliveryTimeId")
                 RetHash.Add("n_tax_id", "taxId")
-                RetHash.Add("n_unit_id", "unitID")
+                RetHash.Add("n_unit_id", "unitId")
 
                 RetHash.Add("s_custom_search_keywords", "customSearchKeywords")
                 RetHash.Add("s_cms_page_id", "cmsPageId")
@@ -891,7 +893,7 @@ Fehler:
                 RetHash.Add("d_created_at", "createdAt")
                 RetHash.Add("d_updated_at", "updatedAt")
                 RetHash.Add("i_auto_increment", "autoIncrement")
-                RetHash.Add("i_child_count", "childcount")
+                RetHash.Add("i_child_count", "childCount")
                 RetHash.Add("n_after_category_id", "afterCategoryId")
                 RetHash.Add("n_parent_id", "parentId")
                 RetHash.Add("s_after_category_id", "afterCategoryId")

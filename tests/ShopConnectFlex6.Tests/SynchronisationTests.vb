@@ -189,6 +189,14 @@ Public Class SynchronisationTests
             ' neu gelesen über die API
             Assert.Equal({"6", "6", "1", "0"}, Felder.Select(Function(f) f.Text))
             Assert.Equal(6610, SWVersioninteger)
+            ' a two-digit patch part still reads as four digits
+            Allgemein.TxtSWVersion_2.Text = "4"
+            Allgemein.TxtSWVersion_3.Text = "20"
+            Allgemein.TxtSWVersion_4.Text = "2"
+            Using New Meldungen("Yes")
+                Allgemein.CmdSWVersionsetzen.PerformClick()
+            End Using
+            Assert.Equal(6420, SWVersioninteger)
         End Using
     End Sub
 
