@@ -157,6 +157,12 @@ NeuVersuch:
                 GoTo NeuVersuch
             End If
         End If
+        If Not ChilkatRest.LastMethodSuccess Then
+            strErrMsg = "Fehler beim Löschen einer Shopwarekategorie (APISUCCESS): " & vbNewLine
+            strErrMsg &= "Request: " & "(DELETE) " & shopadresse & "/api" & SWApiVersion & "/category/" & SWCategoryID.ToLower & vbNewLine
+            strErrMsg &= ChilkatRest.LastErrorText
+            GoTo Anzeige
+        End If
         If allContacts <> "" Then
             If allContacts.ToLower.Contains("not found") Or allContacts.ToUpper.Contains("RESOURCE_NOT_FOUND") Then
                 Return ""
