@@ -119,7 +119,7 @@ Module MdlShopware6Rest_CrossSelling
                 RetCode = RetCode & "Patch: " & URI & vbNewLine
                 RetCode = RetCode & ChilkatRest.LastErrorText
                 GoTo Fehler
-            Else
+            ElseIf Year(OLDVersionTimestamp) > 1920 Then
                 MySQLExecuteSQLNonQuery("update product set updated_at='" & OLDVersionTimestamp.ToString("yyyy-MM-dd HH:mm:ss") & "' where product.id=unhex('" & SQLText(SWProductID) & "');", False)
 
             End If
@@ -128,9 +128,11 @@ Module MdlShopware6Rest_CrossSelling
 #End Region
         Return ""
 Fehler:
-        ' The timestamp is restored on the error path too. Unlike Shopware6_CrossSelling_Update,
-        ' there is no year check, so whatever value was read is written.
-        MySQLExecuteSQLNonQuery("update product set updated_at='" & OLDVersionTimestamp.ToString("yyyy-MM-dd HH:mm:ss") & "' where product.id=unhex('" & SQLText(SWProductID) & "');", False)
+        ' The timestamp is restored on the error path too. As in Shopware6_CrossSelling_Update,
+        ' a value with a year of 1920 or earlier is not written.
+        If Year(OLDVersionTimestamp) > 1920 Then
+            MySQLExecuteSQLNonQuery("update product set updated_at='" & OLDVersionTimestamp.ToString("yyyy-MM-dd HH:mm:ss") & "' where product.id=unhex('" & SQLText(SWProductID) & "');", False)
+        End If
 
         Protokoll.WriteErrorEntry("Shopware6_CrossSellingGruppe_Update:" & RetCode)
         ' Returns "!" on error after logging, and "" on success.
@@ -379,6 +381,13 @@ Fehler:
                 Exit Do
             End If
         Loop
+
+        If Not ChilkatRest.LastMethodSuccess Then
+            RetCode = "Fehler beim Löschen einer Zubehörzuweisung (APISUCCESS): " & vbNewLine
+            RetCode = RetCode & "Request: (DELETE) " & URI & vbNewLine
+            RetCode = RetCode & ChilkatRest.LastErrorText
+            GoTo Fehler
+        End If
 
         ' An empty body means the delete went through.
         If success <> "" Then
