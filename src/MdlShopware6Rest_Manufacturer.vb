@@ -276,6 +276,12 @@ Shopware6_Manufacturer_Update_Error:
             If Not ChilkatRest_CheckLastErrors(ChilkatRest.LastErrorText, i) Then Exit Do
             i += 1
         Loop While i < 3
+        If Not ChilkatRest.LastMethodSuccess Then
+            strSQL = "Fehler beim Löschen eines Herstellers (APISUCCESS): " & ControlChars.NewLine
+            strSQL &= "Request: (DELETE) " & SWURL & "/api" & SWApiVersion & "/product-manufacturer/" & SWManufacturerID.ToLower & ControlChars.NewLine
+            strSQL &= ChilkatRest.LastErrorText
+            GoTo Shopware6_Manufacturer_Delete_Error
+        End If
         ' An empty response, or one saying the resource was not found, counts as success. Deleting
         ' a manufacturer that is already gone therefore returns "".
         If sbResponseBody1 <> "" Then
