@@ -161,7 +161,7 @@ FEHLER:
         Dim Shopadresse As String = FBHashGetProgrammParameter("SHOPADRESSE", FBProgramParameterType.STRING).ToString
         base_uri = ExtractAbsolutePathfromURL(Shopadresse)
 
-        ' The link ends in "?" so the query text can be appended inside the loop.
+        ' The loop rebuilds the link with its query text on every pass.
         Dim postlink As String = base_uri & "/api" & SWApiVersion & "/_action/media/" & mediaid & "/upload?"
 
         If System.IO.File.Exists(Dateiname) = False Then
@@ -183,7 +183,7 @@ FEHLER:
             ' Drops the leading dot, so ".jpeg" becomes "jpeg".
             dateiendung = Mid(dateiendung, 2)
         End If
-        If Shopware6Extensions.Contains(dateiendung) = False Then
+        If Array.IndexOf(Shopware6Extensions.Split(","c), dateiendung.ToLower) < 0 Then
             fehler = "Media_Upload -- Die gefundene Dateiendung: " & dateiendung & " der Datei: " & Dateiname & " ist keine zugelassene Dateiendung für den Shopware Shop. Die Datei wird übersprungen."
             punr = "!"
             GoTo FEHLER
@@ -208,9 +208,9 @@ FEHLER:
             Select Case dateiendung.ToUpper
                 Case "GIF", "JPG", "JPEG", "BMP", "WMF", "PNG"
                     Try
-                        Dim stream2 As System.IO.FileStream = System.IO.File.Open(Dateiname, IO.FileMode.Open)
-                        ChilkatRest_IMGStream = System.Drawing.Image.FromStream(stream2)
-                        stream2.Close()
+                        Using stream2 As System.IO.FileStream = System.IO.File.Open(Dateiname, IO.FileMode.Open)
+                            ChilkatRest_IMGStream = System.Drawing.Image.FromStream(stream2)
+                        End Using
                     Catch ex As Exception
                         Protokoll.WriteEntry("Media_Upload: Dateiendung ist: " & dateiendung & " - Fehler beim Versuch die Datei als Stream einzulesen und im Vorschaufenster anzuzeigen. " & ex.Message, 999)
                         ChilkatRest_IMGStream = Nothing
@@ -219,7 +219,7 @@ FEHLER:
                     ChilkatRest_IMGStream = Nothing
                     Protokoll.WriteEntry("Media_Upload: Dateiendung ist: " & dateiendung & " - keine Anzeige möglich", 10)
             End Select
-            postlink = postlink & "extension=" & dateiendung.ToUpper & "&fileName=" & neuerdateiname
+            postlink = base_uri & "/api" & SWApiVersion & "/_action/media/" & mediaid & "/upload?" & "extension=" & dateiendung.ToUpper & "&fileName=" & neuerdateiname
             Protokoll.WriteEntry("-- Shopware6_Media_Upload: " & postlink, 10)
 
             i = 0
@@ -463,6 +463,12 @@ FEHLER:
 
         ' An empty body counts as success, and so does a not-found reply. A second delete of the
         ' same id therefore also returns "".
+        If Not ChilkatRest.LastMethodSuccess Then
+            fehler = "-- Fehler beim Löschen eines Mediums: (keine Antwort)" & vbNewLine
+            fehler = fehler & "Request: (DELETE) " & base_uri & "/api" & SWApiVersion & "/media/" & SWMediaID.ToLower & vbNewLine
+            fehler = fehler & ChilkatRest.LastErrorText
+            GoTo FEHLER
+        End If
         If responseText <> "" Then
             If responseText.ToLower.Contains("not found") Or responseText.ToUpper.Contains("RESOURCE_NOT_FOUND") Then
                 GoTo OKAY
@@ -513,6 +519,7 @@ FEHLER:
             End If
 
             ' Keys are added in the sorted order of the SortedDictionary.
+            JSONRoot.Clear()
             For Each kvp As KeyValuePair(Of String, Object) In Feldliste
                 JSONRoot.AddStringAt(-1, kvp.Key.ToString, kvp.Value.ToString)
             Next
@@ -636,7 +643,7 @@ OKAY:
                 GoTo FEHLER
             End If
 
-            postlink = postlink & "fileName=" & neuerdateiname & "?extension=" & dateiendung.ToLower
+            postlink = base_uri & "/api" & SWApiVersion & "/_action/document/" & documentID & "/upload?" & "fileName=" & neuerdateiname & "&extension=" & dateiendung.ToLower
             Protokoll.WriteEntry("-- Shopware6_Document_Insert: " & postlink, 10)
 
             i = 0

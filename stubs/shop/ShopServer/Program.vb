@@ -255,8 +255,8 @@ Namespace ShopServer
 
         Private Sub DokumentUpload(K As HttpListenerContext, Id As String, Datei As Byte())
             If Not Vorhanden("document", Id) Then Antwort(K, 404, NichtGefunden("document", Id)) : Return
-            Dim Endung As String = If(K.Request.QueryString("extension"), "pdf").Split("?"c)(0)
-            Dim Name As String = If(K.Request.QueryString("fileName"), Id).Split("?"c)(0)
+            Dim Endung As String = If(K.Request.QueryString.GetValues("extension")?(0), "pdf")
+            Dim Name As String = If(K.Request.QueryString.GetValues("fileName")?(0), Id)
             Dim MedienId As String = Guid.NewGuid.ToString("N")
             Dim Relativ As String = Path.Combine("media", MedienId, Name & "." & Endung)
             Directory.CreateDirectory(Path.Combine(Dateiordner, "media", MedienId))
