@@ -32,22 +32,27 @@ Module MdlShopware6Rest_Order
             weblink = URLDomain & "/api" & SWApiVersion & "/order/" & orderid
             Protokoll.WriteEntry("Shopware6_Order_GetVersionID: " & weblink, 10)
 
-            'sleep, solange andere den Zugriff sperren:
-            Dim i As Integer = 0
-            Do While REST_EXECUTE And i < 500
-                System.Threading.Thread.Sleep(i)
-                i += 1
-            Loop
-            'jetzt sperren:
-            REST_EXECUTE = True
-            ChilkatRest.AddHeader("Content-Type", "application/json")
-            ChilkatRest.AddHeader("accept", "application/vnd.api+json")
-            ' Unlike the tax calls, this request sends the main language, which stays set on
-            ' ChilkatRest for later calls.
-            ChilkatRest.AddHeader("sw-language-id", HauptspracheID.ToLower)
-            rf = ChilkatRest.FullRequestNoBodySb("GET", weblink, RESPONSEDATEN)
-            'REST wieder freigeben:
-            REST_EXECUTE = False
+            SyncLock REST_EXECUTE_Lock
+                'sleep, solange andere den Zugriff sperren:
+                Dim i As Integer = 0
+                Do While REST_EXECUTE And i < 500
+                    System.Threading.Thread.Sleep(i)
+                    i += 1
+                Loop
+                If REST_EXECUTE Then
+                    Protokoll.WriteErrorEntry("Shopware6_Order_GetVersionID: REST-Zugriff ist weiterhin gesperrt, die Anfrage wird trotzdem ausgeführt.")
+                End If
+                'jetzt sperren:
+                REST_EXECUTE = True
+                ChilkatRest.AddHeader("Content-Type", "application/json")
+                ChilkatRest.AddHeader("accept", "application/vnd.api+json")
+                ' Unlike the tax calls, this request sends the main language, which stays set on
+                ' ChilkatRest for later calls.
+                ChilkatRest.AddHeader("sw-language-id", HauptspracheID.ToLower)
+                rf = ChilkatRest.FullRequestNoBodySb("GET", weblink, RESPONSEDATEN)
+                'REST wieder freigeben:
+                REST_EXECUTE = False
+            End SyncLock
 
             If RESPONSEDATEN.ToString.ToLower.Contains("access token is invalid") Then
                 intRetries += 1
@@ -336,20 +341,25 @@ FEHLERAUSGABE:
             payload.EmitSb(strRequestBody)
             shoporderURL = URLDomain & "/api" & SWApiVersion & "/order/" & orderID
             Protokoll.WriteEntry("Shopware6_Order_UpdateTrackingCode: " & shoporderURL & vbNewLine & strRequestBody.ToString, 10)
-            'sleep, solange andere den Zugriff sperren:
-            Dim i As Integer = 0
-            Do While REST_EXECUTE And i < 500
-                System.Threading.Thread.Sleep(i)
-                i += 1
-            Loop
-            'jetzt sperren:
-            REST_EXECUTE = True
-            ChilkatRest.AddHeader("Content-Type", "application/json")
-            ChilkatRest.AddHeader("accept", "application/vnd.api+json")
-            ChilkatRest.AddHeader("sw-language-id", HauptspracheID.ToLower)
-            success = ChilkatRest.FullRequestSb("PATCH", shoporderURL, strRequestBody, strResponseBody)
-            'REST wieder freigeben:
-            REST_EXECUTE = False
+            SyncLock REST_EXECUTE_Lock
+                'sleep, solange andere den Zugriff sperren:
+                Dim i As Integer = 0
+                Do While REST_EXECUTE And i < 500
+                    System.Threading.Thread.Sleep(i)
+                    i += 1
+                Loop
+                If REST_EXECUTE Then
+                    Protokoll.WriteErrorEntry("Shopware6_Order_UpdateTrackingCode: REST-Zugriff ist weiterhin gesperrt, die Anfrage wird trotzdem ausgeführt.")
+                End If
+                'jetzt sperren:
+                REST_EXECUTE = True
+                ChilkatRest.AddHeader("Content-Type", "application/json")
+                ChilkatRest.AddHeader("accept", "application/vnd.api+json")
+                ChilkatRest.AddHeader("sw-language-id", HauptspracheID.ToLower)
+                success = ChilkatRest.FullRequestSb("PATCH", shoporderURL, strRequestBody, strResponseBody)
+                'REST wieder freigeben:
+                REST_EXECUTE = False
+            End SyncLock
 
 
             If strResponseBody.ToString.ToLower.Contains("access token is invalid") Or
