@@ -129,14 +129,24 @@ lRequery:
                 If Requery_Count < 3 Then
                     GoTo lRequery
                 End If
+                ReturnString = "Fehler beim Löschen einer Preisregel bei einem vorhandenen Produkt (REST-Fehler): " & vbNewLine
+                ReturnString = ReturnString & "Request: (DELETE) " & ShopwareAdresse & vbNewLine
+                ReturnString = ReturnString & ChilkatRest.LastErrorText
+                GoTo lERROR
+            End If
+            If Not ChilkatRest.LastMethodSuccess Then
+                ReturnString = "Fehler beim Löschen einer Preisregel bei einem vorhandenen Produkt (keine Antwort): " & vbNewLine
+                ReturnString = ReturnString & "Request: (DELETE) " & ShopwareAdresse & vbNewLine
+                ReturnString = ReturnString & ChilkatRest.LastErrorText
+                GoTo lERROR
             End If
 
             ' A DELETE that succeeds returns an empty body. A "not found" answer counts as already
-            ' deleted and ends the function with success. Any other body is an error.
+            ' deleted and the next row is processed. Any other body is an error.
             If Antwort <> "" Then
 
                 If Antwort.ToLower.Contains("not found") Or Antwort.ToUpper.Contains("RESOURCE_NOT_FOUND") Then
-                    GoTo lNext
+                    Continue For
                 Else
                     ReturnString = "Fehler beim Löschen einer Preisregel bei einem vorhandenen Produkt (RESPONSE erhalten): " & vbNewLine
                     ReturnString = ReturnString & "Request: (DELETE) " & ShopwareAdresse & vbNewLine
@@ -202,7 +212,10 @@ lRequery:
             SW6ProductPriceRuleID = Preisregel.ruleId.ToLower
             'Löschen vor eintragen Pro Regel einmal
             If Löschregel_Liste.Contains(SW6ProductPriceRuleID) = False Then
-                Shopware6_ProductPriceRule_Delete(SWProductID.ToLower, SW6ProductPriceRuleID, False)
+                If Shopware6_ProductPriceRule_Delete(SWProductID.ToLower, SW6ProductPriceRuleID, False) = "!" Then
+                    ReturnString = "(Shopware6_ProductPriceRule_Update): Fehler beim Löschen der vorhandenen Preise der Regel " & SW6ProductPriceRuleID
+                    GoTo lERROR
+                End If
                 Löschregel_Liste.Add(SW6ProductPriceRuleID)
             End If
         Next
@@ -369,18 +382,18 @@ lERROR:
 
             Dim SW6ProductPriceRuleID As String = Preisregel.ruleId.ToLower
             'Preisstaffel anlegen
-            If Preisregel.net <> 0 Then
+            If Preisregel.uvpnetto <> 0 Then
                 ' Percentage below the list price, rounded to two places. Example: list price 120,
-                ' price 100 gives round(120*100/100, 2) = 120, then (120 - 100) * -1 = -20. A zero
-                ' price gives 0 so there is no division by zero.
-                uvpnetto = Math.Round(Preisregel.uvpnetto * 100 / Preisregel.net, 2)
+                ' price 100 gives round(100*100/120, 2) = 83.33, then (83.33 - 100) * -1 = 16.67. A zero
+                ' list price gives 0 so there is no division by zero.
+                uvpnetto = Math.Round(Preisregel.net * 100 / Preisregel.uvpnetto, 2)
                 'Preisaufschlag
                 uvpnetto = (uvpnetto - 100) * (-1)
             Else
                 uvpnetto = 0
             End If
-            If Preisregel.gross <> 0 Then
-                uvpbrutto = Math.Round(Preisregel.uvpbrutto * 100 / Preisregel.gross, 2)
+            If Preisregel.uvpbrutto <> 0 Then
+                uvpbrutto = Math.Round(Preisregel.gross * 100 / Preisregel.uvpbrutto, 2)
                 'Preisaufschlag
                 uvpbrutto = (uvpbrutto - 100) * (-1)
             Else
