@@ -662,7 +662,7 @@ Fehler:
                         ''wenn die Eigenschaft noch nicht im Shop vorliegt, dann fügt sie die funktion Shopware6_Property_AusprägungInsert hinzu
                         PropertyGroupsIDhauptsprache = Shopware6_Property_AusprägungInsert(Eigenschaft)
 
-                        If PropertyGroupsIDhauptsprache <> "" Then
+                        If PropertyGroupsIDhauptsprache <> "" AndAlso PropertyGroupsIDhauptsprache <> "!" Then
                             Eigenschaft_Sprache_ID_Hash.Add(Eigenschaft.ToUpper & "@@@@" & HauptspracheID, PropertyGroupsIDhauptsprache)
                         Else
                             Protokoll.WriteErrorEntry("Es gab einen Fehler die Eigenschaft: " & Eigenschaft & " im Shop in der Standardsprache anzulegen.")
@@ -704,6 +704,7 @@ Fehler:
                         Else
                             ' The first argument only appears in log texts.
                             PropertyGroupOptionsIDhauptsprache = Shopware6_Property_VarianteInsert("", PropertyGroupsIDhauptsprache, Eigenschaftwert).Trim
+                            If PropertyGroupOptionsIDhauptsprache = "!" Then PropertyGroupOptionsIDhauptsprache = ""
                             If PropertyGroupOptionsIDhauptsprache <> "" Then
                                 Eigenschaft_Eigenschaftwert_Sprache_GroupOptionID_Hash.Add(Eigenschaft & "@@@@" & Eigenschaftwert & "@@@@" & HauptspracheID, PropertyGroupOptionsIDhauptsprache)
                             End If
@@ -922,12 +923,12 @@ Fehler:
 
         ' An empty response counts as success. So does "not found", because an assignment that is
         ' already gone is the wanted end state.
-        If ResultString = "" OrElse (ResultString.ToLower.Contains("not found") Or ResultString.ToUpper.Contains("RESOURCE_NOT_FOUND")) Then
+        If ChilkatRest.LastMethodSuccess AndAlso (ResultString = "" OrElse (ResultString.ToLower.Contains("not found") Or ResultString.ToUpper.Contains("RESOURCE_NOT_FOUND"))) Then
             GoTo Finish
         Else
             LogText = "Fehler beim Löschen einer Eigenschaftzuordnung (RESPONSE erhalten): " & vbNewLine
             LogText = LogText & "Request: " & "(DELETE) " & APICommand & vbNewLine
-            LogText = LogText & "Response: " & ResultString.ToString & vbNewLine
+            LogText = LogText & "Response: " & ResultString & vbNewLine
             LogText = LogText & ChilkatRest.LastErrorText
             GoTo Fehler
         End If
