@@ -128,6 +128,7 @@ ErrorHandling:
         Dim intRunner As Integer
 
         Dim strRestAnswer As String
+        Dim success As Boolean
 
         'URL: http(s)://localhost:8000/api/salutation/{id} [DELETE] - der Absolute Pfad wird aus der Shopadresse geholt
         Dim strPOST As String = mdlFBDatenbank.FBHashGetProgrammParameter("SHOPADRESSE", FBProgramParameterType.STRING).ToString
@@ -161,6 +162,7 @@ ErrorHandling:
             ' The return value is the response body. An empty string means the shop reported
             ' nothing.
             strRestAnswer = ChilkatRest.FullRequestNoBody("DELETE", strPOST)
+            success = ChilkatRest.LastMethodSuccess
             REST_EXECUTE = False 'lockt andere Anfragen - wieder freigeben
 
             'Hier die Fehlermeldung jetzt auswerten: (macht alle erforderlichen Aktionen schon intern)
@@ -171,10 +173,10 @@ ErrorHandling:
         Loop
 
         ' A "not found" answer counts as success, because the salutation is gone either way.
-        If strRestAnswer <> vbNullString AndAlso Not (strRestAnswer.ToLower.Contains("not found") Or strRestAnswer.ToUpper.Contains("RESOURCE_NOT_FOUND")) Then
+        If success = False OrElse (strRestAnswer <> vbNullString AndAlso Not (strRestAnswer.ToLower.Contains("not found") Or strRestAnswer.ToUpper.Contains("RESOURCE_NOT_FOUND"))) Then
             strReturn = "Fehler beim Löschen einer Anrede (RESPONSE erhalten): " & vbNewLine
             strReturn &= "Request: (DELETE) " & SWRestAbsolutePath & "/api" & SWApiVersion & "/salutation/" & SWSalutationID.ToLower & vbNewLine
-            strReturn &= "Response: " & strRestAnswer.ToString & vbNewLine
+            strReturn &= "Response: " & strRestAnswer & vbNewLine
             strReturn &= ChilkatRest.LastErrorText
         Else
             'Ein Leerstring = kein Fehler
