@@ -114,7 +114,7 @@ Module MdlShopware6Rest_Status
                 'Verwendete Transaktion wird jeweils immer als schreibbares Feld abgelegt in der Order-Tabelle = primary_order_transaction_id
                 If Das_Shopware_Feld_Ist_Vorhanden.Contains("order.primary_order_transaction_id") Then
                     Try
-                        strOrderTransactionID = MySQLGetStringVALUE("Select hex(primary_order_transaction_id) from `order` where order.id=unhex('" & SQLHex(OrderID) & "');").ToLower
+                        strOrderTransactionID = MySQLGetStringVALUE("Select hex(primary_order_transaction_id) from `order` where `order`.id=unhex('" & SQLHex(OrderID) & "');").ToLower
                     Catch ex As Exception
                         strOrderTransactionID = ""
                     End Try
@@ -276,12 +276,14 @@ Module MdlShopware6Rest_Status
             intRunner = 0
             ' Same wait as elsewhere: up to 500 rounds of 0…499 ms, about 125 s, after which the
             ' request is sent regardless.
-            Do While REST_EXECUTE = True And intRunner < 500
-                System.Threading.Thread.Sleep(intRunner)
-                intRunner += 1
-            Loop
-            'lockt andere Anfragen - bis unten gesetzt wird
-            REST_EXECUTE = True
+            SyncLock REST_EXECUTE_Lock
+                Do While REST_EXECUTE = True And intRunner < 500
+                    System.Threading.Thread.Sleep(intRunner)
+                    intRunner += 1
+                Loop
+                'lockt andere Anfragen - bis unten gesetzt wird
+                REST_EXECUTE = True
+            End SyncLock
             'Initialisiert den Request - Pflichtfeld - erlaubt automatisch alle anderen Parameter in der REST API
             ChilkatRest.AddHeader("Content-Type", "application/json")
             ChilkatRest.AddHeader("Accept", "application/vnd.api+json")
