@@ -168,6 +168,13 @@ FEHLERAUSGABE:
         Loop
 
 
+        If Not ChilkatRest.LastMethodSuccess Then
+            strFehlertext = "Fehler beim Löschen einer Steuer (keine Antwort): " & vbNewLine
+            strFehlertext &= "Request: " & "(DELETE) " & URLDomain & "/api" & SWApiVersion & "/tax/" & SWTaxID.ToLower & vbNewLine
+            strFehlertext &= ChilkatRest.LastErrorText
+            GoTo FEHLERAUSGABE
+        End If
+
         If strResponseBody <> "" Then
             ' A not-found reply means the entry is already gone, so deleting the same id twice is
             ' not an error.
