@@ -62,7 +62,7 @@ Module MdlShopware6Rest_Zusatzfeld
     End Function
 
     ''' <summary>
-    ''' True only when the set, the field and the category relation all exist. Stops at the first
+    ''' True only when the set, the field and the entity relation all exist. Stops at the first
     ''' missing one.
     ''' </summary>
     Public Function Shopware6_Zusatzfeld_Vorhanden(Setname As String, Feldname As String, Optional Entityname As String = "category") As Boolean
@@ -78,7 +78,7 @@ Module MdlShopware6Rest_Zusatzfeld
         If Shopware6_Zusatzfeld_GETID(Feldname, SetID) = "" Then Return False
 
         'existiert die Zuordnung
-        If Shopware6_ZusatzfeldRelation_GETID(SetID, "category") = "" Then Return False
+        If Shopware6_ZusatzfeldRelation_GETID(SetID, Entityname) = "" Then Return False
 
         'wenn alles da ist
         Return True
@@ -124,7 +124,7 @@ Module MdlShopware6Rest_Zusatzfeld
             jsonData.UpdateInt("position", 999)
             ' The dotted path creates the nested objects, giving config, then label, then an en-GB
             ' member.
-            jsonData.UpdateString("config.label.en-GB", SETNAME)
+            jsonData.UpdateString("config.label.en-GB", Labelname)
 
             'Content schreiben
             RequestJSON.Clear()
@@ -293,7 +293,7 @@ Fehlerausstieg:
     End Function
 
     ''' <summary>
-    ''' Links an existing set to the category entity with a PATCH on the set. Returns the id
+    ''' Links an existing set to the given entity with a PATCH on the set. Returns the id
     ''' generated for the new relation, or "!".
     ''' </summary>
     Public Function Shopware6_ZusatzfeldRelation_Insert(custom_field_set_ID As String, Entityname As String) As String
@@ -322,7 +322,7 @@ Fehlerausstieg:
             ' The body repeats the set id and lists the new relation under relations.
             jsonData.UpdateString("id", custom_field_set_ID.ToLower)
             jsonData.UpdateString("relations[0].id", NewINSERTID.ToLower)
-            jsonData.UpdateString("relations[0].entityName", "category")
+            jsonData.UpdateString("relations[0].entityName", Entityname)
 
             'Content schreiben
             RequestJSON.Clear()
@@ -381,7 +381,7 @@ Fehlerausstieg:
     End Function
 
     ''' <summary>
-    ''' Makes sure the set, the field and the category relation exist, creating each missing part in
+    ''' Makes sure the set, the field and the entity relation exist, creating each missing part in
     ''' this order. Returns "" on success, or a German message naming the step that failed.
     ''' </summary>
     Public Function Shopware6_Zusatzfeld_Anlegen(Setname As String, Feldname As String, Optional Entityname As String = "category") As String
@@ -405,8 +405,8 @@ Fehlerausstieg:
         End If
 
         'existiert die Zuordnung
-        If Shopware6_ZusatzfeldRelation_GETID(SetID, "category") = "" Then
-            If Shopware6_ZusatzfeldRelation_Insert(SetID, "category") = "!" Then Return "Es gab einen Fehler die Zugehörigkeit des Zusatzfeldes zur Tabelle anzulegen - prüfen Sie das Protokoll!"
+        If Shopware6_ZusatzfeldRelation_GETID(SetID, Entityname) = "" Then
+            If Shopware6_ZusatzfeldRelation_Insert(SetID, Entityname) = "!" Then Return "Es gab einen Fehler die Zugehörigkeit des Zusatzfeldes zur Tabelle anzulegen - prüfen Sie das Protokoll!"
         End If
 
         Return ""
