@@ -150,6 +150,7 @@ Friend Module MdlSync6
                         ' Cancelling rolls back only the chunk in progress; earlier chunks remain
                         ' in the intermediate table.
                         BPTRans = FB_Tabellen.BeginTransaction()
+                        Try
                         SQLBlocksize = 0
                         sSQLBlock.Clear()
                         sSQLBlock.AppendLine("EXECUTE BLOCK AS BEGIN")
@@ -227,6 +228,10 @@ Friend Module MdlSync6
                             End Using
                         End If
                         BPTRans.Commit()
+                        Catch
+                            BPTRans.Rollback()
+                            Throw
+                        End Try
 
                         chunkCounter = chunkCounter + 1
                     Loop
@@ -302,6 +307,7 @@ Friend Module MdlSync6
                             Exit Do
                         End If
                         BPTRans = FB_Tabellen.BeginTransaction()
+                        Try
                         SQLBlocksize = 0
                         sSQLBlock.Clear()
                         sSQLBlock.AppendLine("EXECUTE BLOCK AS BEGIN")
@@ -367,6 +373,10 @@ Friend Module MdlSync6
                             End Using
                         End If
                         BPTRans.Commit()
+                        Catch
+                            BPTRans.Rollback()
+                            Throw
+                        End Try
 
                         chunkCounter = chunkCounter + 1
                     Loop
@@ -544,6 +554,9 @@ Friend Module MdlSync6
                                     End If
 
 
+                                Else
+                                    Protokoll.WriteEntry("Für die Adresse: " & AdrNr & " gibt es keinen Ansprechpartner - der abweichende Preis zum Artikel: " & Artnr & " wird nicht übernommen.", BPNiveau.VerboseDebug)
+                                    IndividuellePreisAnzahl = IndividuellePreisAnzahl + 1
                                 End If
 
                             End With
@@ -572,7 +585,7 @@ Friend Module MdlSync6
                 End If
 
                 Protokoll.WriteEntry("Gesamtzeit zum Posten in FB Datenbank von: " & BPArrayNr.ToString & " Büro+ Individualpreise: " & BPPACK.ElapsedMilliseconds & " ms", BPNiveau.Minimal)
-                BPIstAnzahl = FBGetRecordcount("SYNC_N_INDIVPREISE", "", Nothing) + IndividuellePreisAnzahl   'diese setzt sich zusammen aus den wirklichen Individualpreisen und den Sonderpreisen von 0,- Euro, die ja auch abweichende Preise sind, allerdings keine Individualpreise.
+                BPIstAnzahl = FBGetRecordcount("SYNC_N_INDIVPREISE", "", Nothing) + IndividuellePreisAnzahl   'diese setzt sich zusammen aus den wirklichen Individualpreisen und den nicht übernommenen abweichenden Preisen (0,- Euro oder Adresse ohne Ansprechpartner), die ja auch abweichende Preise sind, allerdings keine Individualpreise.
                 If BPSollAnzahl <> BPIstAnzahl Then
                     Meldung = "Unterschied zwischen büro+ abweichende Preise-Tabelle und der gerade eingelesenen 'Abweichende Preise Tabelle' gefunden. --> Protokoll." & vbNewLine
                     Meldung &= "Datensatzanzahl büro+ vor Einlesen: " & BPSollAnzahl & vbNewLine
@@ -645,7 +658,7 @@ Ende:
             .LblFortschritt.Text = ""
             .lblFortschrittZeit.Text = ""
         End With
-        If e.Cancelled Then
+        If e.Cancelled Or e.Error IsNot Nothing Then
             AbbruchSync = True
         End If
     End Sub
@@ -756,7 +769,7 @@ Ende:
                     SWSTelleNow = 0
                     ' Pages are read with LIMIT offset, count. Example: chunkCounter 2 reads LIMIT
                     ' 20000, 10000.
-                    SQLtext = "SELECT hex(id) AS swid, product_number, created_at, updated_at FROM product LIMIT " & chunkCounter * MaxResult & ", " & MaxResult.ToString & ";"
+                    SQLtext = "SELECT hex(id) AS swid, product_number, created_at, updated_at FROM product ORDER BY id, version_id LIMIT " & chunkCounter * MaxResult & ", " & MaxResult.ToString & ";"
                     Protokoll.WriteEntry("***********************     lese Shopware Artikel in Zwischentabelle: Durchlauf: " & chunkCounter.ToString & "     ***********************", BPNiveau.Minimal)
                     Protokoll.WriteEntry("Es werden ab dem " & (chunkCounter * MaxResult).ToString & ". Datensatz nun " & MaxResult.ToString &
                                          " Datensätze von insgesamt: " & SWSollAnzahl.ToString & " eingelesen.", BPNiveau.Minimal)
@@ -767,6 +780,7 @@ Ende:
                     End If
                     SW6Pack.Restart()
                     SW6TRans = FB_Tabellen.BeginTransaction()
+                    Try
                     sqlc = New StringBuilder
                     SWArrayNr = 0
                     sqlc.AppendLine("EXECUTE BLOCK AS BEGIN")
@@ -826,6 +840,10 @@ Ende:
                     End If
 
                     SW6TRans.Commit()
+                    Catch
+                        SW6TRans.Rollback()
+                        Throw
+                    End Try
                     Try
                         MySQLDataset.Tables("product").Dispose()
                     Catch ex As Exception
@@ -849,7 +867,7 @@ Ende:
                 Do
                     '###### Die Datensätze aus Shopware in die Zwischentabelle schreiben #######
                     SWSTelleNow = 0
-                    SQLtext = "SELECT hex(id) AS swid, created_at, updated_at FROM category LIMIT " & chunkCounter * MaxResult & ", " & MaxResult.ToString & ";"
+                    SQLtext = "SELECT hex(id) AS swid, created_at, updated_at FROM category ORDER BY id, version_id LIMIT " & chunkCounter * MaxResult & ", " & MaxResult.ToString & ";"
                     Protokoll.WriteEntry("***********************     lese Shopware Artikelkategorien in Zwischentabelle: Durchlauf: " & chunkCounter.ToString & "     ***********************", BPNiveau.Minimal)
                     Protokoll.WriteEntry("Es werden ab dem " & (chunkCounter * MaxResult).ToString & ". Datensatz nun " & MaxResult.ToString &
                                          " Datensätze von insgesamt: " & SWSollAnzahl.ToString & " eingelesen.", BPNiveau.Minimal)
@@ -861,6 +879,7 @@ Ende:
                     End If
                     SW6Pack.Restart()
                     SW6TRans = FB_Tabellen.BeginTransaction()
+                    Try
                     sqlc = New StringBuilder
                     SWArrayNr = 0
                     sqlc.AppendLine("EXECUTE BLOCK AS BEGIN")
@@ -908,6 +927,10 @@ Ende:
                     End If
 
                     SW6TRans.Commit()
+                    Catch
+                        SW6TRans.Rollback()
+                        Throw
+                    End Try
                     Try
                         MySQLDataset.Tables("CATEGORY").Dispose()
                     Catch ex As Exception
@@ -1111,13 +1134,13 @@ Ende:
             .LblFortschritt.Text = ""
             .lblFortschrittZeit.Text = ""
         End With
-        If e.Cancelled Then
+        If e.Cancelled Or e.Error IsNot Nothing Then
             AbbruchSync = True
         End If
     End Sub
     ''' <summary>
     ''' Same pattern as Sync_Tabelle_N_einlesen, for the shop side; returns False when the worker
-    ''' was cancelled.
+    ''' was cancelled or failed.
     ''' </summary>
     Public Function Sync_Tabelle_S_einlesen(ByVal Tabellenname As String) As Boolean
         '' Start the asynchronous operation.
