@@ -470,7 +470,7 @@ Partial Public Class FrmAbgleich
                                                                     If Rabatt_pr = 0 Then
                                                                         MySQLString += "NULL,"
                                                                     Else
-                                                                        MySQLString += (Math.Round(Rabatt_pr, 2) / Mehrwertsteuersatz).ToString(CultureInfo.InvariantCulture) & ","
+                                                                        MySQLString += Math.Round(Rabatt_pr, 2).ToString(CultureInfo.InvariantCulture) & ","
                                                                     End If
 
                                                                     MySQLString += "'" & LtzAendBPArtikelDaten.ToString("yyyy-MM-dd HH:mm:ss") & "'"
@@ -517,7 +517,7 @@ Partial Public Class FrmAbgleich
                                                     If Rabatt_pr = 0 Then
                                                         MySQLString += "NULL,"
                                                     Else
-                                                        MySQLString += (Math.Round(Rabatt_pr, 2) / Mehrwertsteuersatz).ToString(CultureInfo.InvariantCulture) & ","
+                                                        MySQLString += Math.Round(Rabatt_pr, 2).ToString(CultureInfo.InvariantCulture) & ","
                                                     End If
 
                                                     MySQLString += "'" & LtzAendBPArtikelDaten.ToString("yyyy-MM-dd HH:mm:ss") & "'"
@@ -565,7 +565,7 @@ Partial Public Class FrmAbgleich
                                                                     If Rabatt_pr = 0 Then
                                                                         MySQLString += "NULL,"
                                                                     Else
-                                                                        MySQLString += (Math.Round(Rabatt_pr, 2) / Mehrwertsteuersatz).ToString(CultureInfo.InvariantCulture) & ","
+                                                                        MySQLString += Math.Round(Rabatt_pr, 2).ToString(CultureInfo.InvariantCulture) & ","
                                                                     End If
 
                                                                     MySQLString += "'" & LtzAendBPArtikelDaten.ToString("yyyy-MM-dd HH:mm:ss") & "'"
@@ -601,6 +601,7 @@ Partial Public Class FrmAbgleich
                                             End If
 
                                             SQLString = "Delete from sync_s_indivpreise where custid='" & CustomerID & "' and ARTNR='" & ArtikelNummer.Replace("'", "''") & "';"
+                                            FBExecuteSQLNonQuery(SQLString, Nothing, "")
 
                                             ' The same test applies to the comparison insert:
                                             ' CustomerID appears only in the SELECT parts that

@@ -288,14 +288,20 @@ Public Class ArtikelabgleichTests
         Assert.True(MySQLExecuteSQLNonQuery("insert into CS_SC6 (csid,swtable,swid,bpid,bptable,reference,swversionid,created_at) " &
                                             "values ('c1','customer','d0000000000000000000000000000002',1,'ANSPRECHPARTNER','BPADRNR:10001','',now());", False))
         CSProgrammLizenz.ModulKundenspezifischePreise = True
+        ' 10001's price for A-200 also gets a 5 % discount
+        BPAbwArtikelDaten.First()
+        BPAbwArtikelDaten.Edit()
+        BPAbwArtikelDaten.Fields("Rab0.Sz").Value = 5
+        BPAbwArtikelDaten.Post()
 
         Assert.Equal(BGW_Status.FERTIG, Phase(Kategorien:=False, Preise:=True))
 
-        ' the view keeps the module (the shop has vio_customer_price); 10001's gross 22 for A-200 from 1 piece, net at the article's 19 %
+        ' the view keeps the module (the shop has vio_customer_price); 10001's gross 22 for A-200 from 1 piece, net at the article's 19 %,
+        ' the discount rate as it is
         Assert.True(CSProgrammLizenz.ModulKundenspezifischePreise)
-        Assert.Equal("D0000000000000000000000000000002|A-200|1||18.49",
+        Assert.Equal("D0000000000000000000000000000002|A-200|1||18.49|5.00",
                      MySQLGetStringVALUE("select group_concat(concat(hex(v.customer_id),'|',p.product_number,'|',v.quantity_start,'|',coalesce(v.quantity_end,''),'|'," &
-                                         "round(json_extract(v.price,'$'),2))) from vio_customer_price v join product p on p.id=v.product_id;"))
+                                         "round(json_extract(v.price,'$'),2),'|',round(v.discount,2))) from vio_customer_price v join product p on p.id=v.product_id;"))
     End Sub
 
 End Class
