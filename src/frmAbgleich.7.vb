@@ -717,7 +717,7 @@ Partial Public Class FrmAbgleich
                                 ' or UpdateBool removes the member at Idx and appends it at the
                                 ' end; only indices above Idx shift, so the members still to be
                                 ' visited keep their positions.
-                                If CustomFields_Alle_Integer_Felder.Count > 0 And customFields.Size > 0 Then
+                                If (CustomFields_Alle_Integer_Felder.Count > 0 Or CustomFields_Alle_Boolean_Felder.Count > 0) And customFields.Size > 0 Then
                                     For Idx = customFields.Size - 1 To 0 Step -1
                                         FeldName = customFields.NameAt(Idx)
                                         If CustomFields_Alle_Integer_Felder.Contains(FeldName.ToLower) Then
@@ -915,6 +915,10 @@ Partial Public Class FrmAbgleich
                         BPID = -1
                     End Try
 
+                    If BPArtikelkategorien.IsRanged Then
+                        BPArtikelkategorien.CancelRange()
+                    End If
+
                     BPArtikelkategorien.Indices("id").Select()
                     BPArtikelkategorien.SetKey()
                     BPArtikelkategorien.Fields("id").Value = BPID
@@ -926,13 +930,13 @@ Partial Public Class FrmAbgleich
                         LogEintrag &= "Diese Kategorie wird nicht gelöscht. - Führen Sie einen DBSync durch."
                         Protokoll.WriteErrorEntry(LogEintrag)
                         BGWProgress.Art = mdlAllgemein.BGWProgressArt.FEHLER
-                        BGWProgress.Meldung = "Kat-Löschen Kategorie Nummer: " & KatNr.ToString & " nicht löschbar -> Protokoll! (DBSync machen!)"
+                        BGWProgress.Meldung = "Kat-Löschen Kategorie Nummer: " & BPArtikelkategorien.Fields("Nr").Value.ToString & " nicht löschbar -> Protokoll! (DBSync machen!)"
                         BW.ReportProgress(0, BGWProgress)
                     ElseIf Shopware6_Category_Delete(SWID) = "!" Then
-                        LogEintrag = "Kategorie: " & KatNr.ToString & ": (CategoryDelete) Beim Löschen der Kategorie mit der ID: " & SWID & " ist ein Fehler aufgetreten. Die nächste Kategorie wird bearbeitet!"
+                        LogEintrag = "(CategoryDelete) Beim Löschen der Kategorie mit der ID: " & SWID & " ist ein Fehler aufgetreten. Die nächste Kategorie wird bearbeitet!"
                         Protokoll.WriteErrorEntry(LogEintrag)
                         BGWProgress.Art = mdlAllgemein.BGWProgressArt.FEHLER
-                        BGWProgress.Meldung = "Kat-Löschen Kategorie Nummer: " & KatNr.ToString & " ! Löschfehler -> Protokoll!"
+                        BGWProgress.Meldung = "Kat-Löschen Kategorie ID: " & SWID & " ! Löschfehler -> Protokoll!"
                         BW.ReportProgress(0, BGWProgress)
                     Else
                         ' The staging row is removed only after the shop delete succeeded. A
@@ -945,7 +949,7 @@ Partial Public Class FrmAbgleich
                 LeseZeiger += 1
                 BGWProgress.Art = mdlAllgemein.BGWProgressArt.FORTSCHRITTSANZEIGE
                 BGWProgress.Counter = LeseZeiger
-                BGWProgress.Rekordanzahl = RecordANZAHL
+                BGWProgress.Rekordanzahl = FBDataset.Tables("sync_s_categories").Rows.Count
                 BGWProgress.Labeltext = "Artikelkategorien löschen: "
                 BW.ReportProgress(0, BGWProgress)
 
