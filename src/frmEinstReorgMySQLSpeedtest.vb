@@ -130,10 +130,12 @@ Public Class FrmEinstReorgMySQLSpeedtest
             ' values 1..N fit into varchar(20).
             SQL = "insert into CSSPEEDTEST (Bezeichnung) values ('" & Counter.ToString & "');"
             Try
-                ' Errors for a single row are ignored, and failed statements still count toward
-                ' the measured time.
-                MySQLExecuteSQLNonQuery(SQL, False)
+                ' A failed row ends the test with an error, because its timing would not be valid.
+                If Not MySQLExecuteSQLNonQuery(SQL, False) Then GoTo Fertig
             Catch ex As Exception
+                Meldung = "Es gab einen Fehler beim Füllen der Tabelle CSSPEEDTEST. " & ex.Message
+                Protokoll.WriteEntryProcedure(Meldung, 999)
+                GoTo Fertig
             End Try
             ' With 250 rows, progress is reported only at 100 and 200. The full bar comes from the
             ' report after the loop.
@@ -177,8 +179,11 @@ Public Class FrmEinstReorgMySQLSpeedtest
             ' same values.
             SQL = "delete from CSSPEEDTEST where Bezeichnung='" & Counter.ToString & "';"
             Try
-                MySQLExecuteSQLNonQuery(SQL, False)
+                If Not MySQLExecuteSQLNonQuery(SQL, False) Then GoTo Fertig
             Catch ex As Exception
+                Meldung = "Es gab einen Fehler beim Leeren der Tabelle CSSPEEDTEST. " & ex.Message
+                Protokoll.WriteEntryProcedure(Meldung, 999)
+                GoTo Fertig
             End Try
             If Counter Mod 100 = 0 Then
                 Fortschritt.Art = BGWProgressArt.FORTSCHRITTSANZEIGE
