@@ -43,12 +43,12 @@ Public Class FrmStatistik
             sInfoStr2 = "Artikel gesamt: FEHLER" & vbNewLine
         End Try
 
-        ' The inner query counts order lines per article number; the outer MAX reduces this to one
-        ' row.
-        SQLString = "SELECT  Max(`Anz`) AS `Verkaufsanzahl`, `articleordernumber` FROM "
+        ' The inner query counts order lines per article number; the outer query keeps the one
+        ' row with the highest count.
+        SQLString = "SELECT  `Anz` AS `Verkaufsanzahl`, `articleordernumber` FROM "
         SQLString &= " (SELECT count(*) AS `Anz`,`s_order_details`.`articleordernumber` FROM "
         SQLString &= " `s_order_details` where s_order_details.ordernumber<>'0' GROUP BY `s_order_details`.`articleordernumber` ORDER BY `anz` DESC"
-        SQLString &= " ) as `a`"
+        SQLString &= " ) as `a` ORDER BY `Anz` DESC LIMIT 1"
 
 
         Try
