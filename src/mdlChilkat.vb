@@ -277,7 +277,7 @@ Module mdlChilkat
             ChilKatFTP_RenameFile = False
         Else
             Try
-                ChilkatFTP.RenameRemoteFile(AlterNameMitoutPath, NeuerNameMitoutPath)
+                ChilKatFTP_RenameFile = ChilkatFTP.RenameRemoteFile(AlterNameMitoutPath, NeuerNameMitoutPath)
             Catch ex As Exception
                 If Not IsNothing((Protokoll)) Then
                     Protokoll.WriteErrorEntry(ChilkatFTP.LastErrorText)
@@ -289,7 +289,9 @@ Module mdlChilkat
             End Try
 
 
-            ChilKatFTP_RenameFile = True
+            If ChilKatFTP_RenameFile = False And Not IsNothing((Protokoll)) Then
+                Protokoll.WriteErrorEntry(ChilkatFTP.LastErrorText)
+            End If
         End If
 
         ChilkatFTP_EXECUTE = False
@@ -528,9 +530,11 @@ Module mdlChilkat
 
         If FTPStatusAnzeigen = True And (Sourcefile.ToLower.EndsWith(".jpg") Or Sourcefile.ToLower.EndsWith(".png") Or Sourcefile.ToLower.EndsWith(".gif")) Then
             Try
-                Dim FStream As FileStream = System.IO.File.Open(Sourcefile, FileMode.Open)
-                ChilkatFTP_FTPIMGStream = System.Drawing.Image.FromStream(FStream)
-                FStream.Close()
+                Using FStream As FileStream = System.IO.File.Open(Sourcefile, FileMode.Open)
+                    Using img As Image = System.Drawing.Image.FromStream(FStream)
+                        ChilkatFTP_FTPIMGStream = New System.Drawing.Bitmap(img)
+                    End Using
+                End Using
             Catch ex As Exception
                 ChilkatFTP_FTPIMGStream = Nothing
             End Try
@@ -990,6 +994,7 @@ Module mdlChilkat
 
             dirResponsegmt = CType(dirRequestgmt.GetResponse, FtpWebResponse)
             LastModified = dirResponsegmt.LastModified
+            dirResponsegmt.Close()
         Catch ex As Exception
 
             Meldung = "---Die Uhrzeit der FTP Datei: " & FTPLink & " konnte nicht erkannt werden. " & ex.Message
@@ -1202,7 +1207,7 @@ Module mdlChilkat
 
                         If ChilkatFTP.GetIsDirectory(laufindex) Then
 
-                            If Rekursiv Then
+                            If Rekursiv And ChilkatFTP.GetFilename(laufindex) <> "." And ChilkatFTP.GetFilename(laufindex) <> ".." Then
                                 'Datei ist ein Ordner
                                 ChilkatFTP_GetFileAndDirList.AddRange(ChilkatFTP_GetFileAndDirList(Pfadname & "/" & ChilkatFTP.GetFilename(laufindex), True))
                             End If
