@@ -246,7 +246,7 @@ Partial Module MdlSCSWFlex6
             End Try
         End If
 
-        If FBExistsIndex("SYNC_S_INDIVPREISE", "SSIP_CUSTID") = False Then
+        If FBExistsIndex("SYNC_S_INDIVPREISE", "SSIP_ADRNR") = False Then
             Dim SQL As String = "CREATE INDEX SSIP_ADRNR ON SYNC_S_INDIVPREISE (CUSTID);"
             Try
                 FBExecuteSQLNonQuery(SQL)
