@@ -66,7 +66,8 @@ Module MdlShopware6Rest_OrderLineItem
             ' is emitted into it.
             myrequest.Clear()
             If Not mycJso.EmitSb(myrequest) Then
-                Protokoll.WriteErrorEntry("Fehler beim Erzeugen des JSON Strings: " & ChilkatRest.LastErrorText)
+                rest = "Fehler beim Erzeugen des JSON Strings: " & mycJso.LastErrorText
+                GoTo Fehlerprotokoll
             End If
             Protokoll.WriteEntry("OrderLineItem_Insert: " & myrequest.ToString, 10)
 
@@ -92,7 +93,7 @@ Module MdlShopware6Rest_OrderLineItem
                                                 myResponse)
             REST_EXECUTE = False
 
-            If success Or Not success Then
+            If success AndAlso ChilkatRest.ResponseStatusCode < 300 Then
                 myrequest.Clear()
                 success = ChilkatRest.FullRequestSb("POST",
                                                     shopwebaddress & "/api/v2/_action/order/4affcc14cbb347a1affbceef31249dc6/recalculate",
@@ -140,11 +141,13 @@ Module MdlShopware6Rest_OrderLineItem
                 myrequest.Clear()
                 ' The PATCH body is empty, and its result does not change the return value.
                 success = ChilkatRest.FullRequestSb("PATCH", shopwebaddress & "/api/v3/order/4affcc14cbb347a1affbceef31249dc6", myrequest, myResponse)
+                ChilkatRest.RemoveHeader("sw-version-id")
                 Return ""
             End If
         End If
 ' Shared exit for every failure: logs the collected text and returns "!".
 Fehlerprotokoll:
+        ChilkatRest.RemoveHeader("sw-version-id")
         Protokoll.WriteErrorEntry("OrderLineItem_Insert:" & rest)
         Return "!"
     End Function
@@ -240,7 +243,7 @@ Fehlerprotokoll:
             Else
                 mycJso.Clear()
                 Try
-                    mycJso.LoadSb(myResponse)
+                    If Not mycJso.LoadSb(myResponse) Then Throw New Exception("JSON konnte nicht geladen werden.")
 
                 Catch ex As Exception
                     response = "(Shopware6_OrderLineItem_GetSortOrder) Es gab einen Fehler beim Versuch die Rückgabedaten: " & myResponse.ToString & " in ein JSON Object zu übernehmen." & vbCrLf
