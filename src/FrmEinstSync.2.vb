@@ -25,8 +25,8 @@ Partial Public Class FrmEinstSync
             ' The layout is read here but written only if a preview number is entered below.
             Dim Layout As String = LightGrid_SaveColumnLayoutOrder(DGVFelder)
 
-            ' If the preview number is empty or only whitespace, neither the layout nor the field
-            ' assignments are saved.
+            ' If the preview number is empty or only whitespace, the layout is not saved. The field
+            ' assignments are always saved.
             If ComboVorschauDemoNr.Text.Trim <> "" Then
                 ' Each sync type has its own layout key and preview-number key. A type not listed
                 ' here stores neither but still saves its field assignments.
@@ -57,12 +57,10 @@ Partial Public Class FrmEinstSync
                         FBSetProgrammParameter("SWVORSCHAUDEMOORDERPOSNR", FBProgramParameterType.STRING, ComboVorschauDemoNr.Text, "APPPARAMETER", Nothing)
                 End Select
 
-
-                ' The field assignments are saved only after the layout and preview number have
-                ' been written.
-                FeldzuweisungSpeichern()
-
             End If
+
+            ' The field assignments are saved after the layout and preview number.
+            FeldzuweisungSpeichern()
         End If
 
 
