@@ -800,6 +800,12 @@ Fehler:
         Loop
         ' An empty body means the delete succeeded. A not-found answer also counts as success,
         ' because the product is already gone.
+        If Not ChilkatRest.LastMethodSuccess Then
+            strMeldung = "Fehler beim Löschen eines Artikels (keine Antwort): " & vbNewLine
+            strMeldung += "Request: (DELETE) " & Shop1_clean & "/api" & SWApiVersion & "/product/" & SWProductID.ToLower & vbNewLine
+            strMeldung += ChilkatRest.LastErrorText
+            GoTo Fehler
+        End If
         If Shopware6Resp <> "" Then
             If Shopware6Resp.ToLower.Contains("not found") Or Shopware6Resp.ToUpper.Contains("RESOURCE_NOT_FOUND") Then
                 'Na, dann ist er ja schon gelöscht!
@@ -861,10 +867,10 @@ Fehler:
                         GoTo Wie1
                     End If
                 End If
-                If Shopware6Resp <> "" Then
+                If Shopware6Resp <> "" OrElse Not ChilkatRest.LastMethodSuccess Then
                     strMeldung = "Fehler beim Löschen einer Kategoriezuordnung zu einem Artikel (RESPONSE erhalten): " & vbNewLine
                     strMeldung += "Request: (DELETE) " & Shop1_clean & "/api" & SWApiVersion & "/product/" & SWProductID.ToLower & "/categories/" & ji.ToLower & vbNewLine
-                    strMeldung += "Response: " & Shopware6Resp.ToString & vbNewLine
+                    strMeldung += "Response: " & Shopware6Resp & vbNewLine
                     strMeldung += ChilkatRest.LastErrorText
                     GoTo Fehler
                 End If
@@ -931,10 +937,10 @@ Fehler:
                                 GoTo Wie1
                             End If
                         End If
-                        If Shopware6Resp <> "" Then
+                        If Shopware6Resp <> "" OrElse Not ChilkatRest.LastMethodSuccess Then
                             strMeldung = "Fehler beim Löschen eines SalesChannels zu einem Artikel (RESPONSE erhalten): " & vbNewLine
                             strMeldung += "Request: (DELETE) " & Shop1_clean & "/api" & SWApiVersion & "/product/" & SWProductID.ToLower & "/visibilities/" & Visibility_ID.ToLower & vbNewLine
-                            strMeldung += "Response: " & Shopware6Resp.ToString & vbNewLine
+                            strMeldung += "Response: " & Shopware6Resp & vbNewLine
                             strMeldung += ChilkatRest.LastErrorText
                             GoTo Fehler
                         End If
