@@ -246,7 +246,7 @@ Partial Public Class FrmEinstSync
                 SQLBefehl &= " Left OUTER JOIN `product` ON (`order_line_item`.`product_id` = `product`.`id`)"
                 ' The WHERE on order_number keeps only lines whose order row joined, so this left
                 ' join filters like an inner join.
-                SQLBefehl &= " Left OUTER JOIN `order` ON (`order_line_item`.`order_id` = `order`.`id` and order.version_id = unhex('" & MySqlHelper.EscapeString(VersionID) & "') )"
+                SQLBefehl &= " Left OUTER JOIN `order` ON (`order_line_item`.`order_id` = `order`.`id` and `order`.version_id = unhex('" & MySqlHelper.EscapeString(VersionID) & "') )"
                 SQLBefehl &= " where `order`.`order_number`='" & MySqlHelper.EscapeString(ID_Order_Vorgang) & "'  and `order_line_item`.order_version_id = unhex('" & MySqlHelper.EscapeString(VersionID) & "');"
 
             Case Else
