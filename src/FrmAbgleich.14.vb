@@ -116,7 +116,7 @@ Partial Public Class FrmAbgleich
                 ' does not get past the WHERE, because state_id <> unhex(...) is not true when
                 ' state_id is NULL.
                 If Das_Shopware_Feld_Ist_Vorhanden.Contains("order.primary_order_transaction_id") Then
-                    sqlstring &= " RIGHT OUTER JOIN `order` ON (`order_transaction`.`id` = `order`.`primary_order_transaction_id`)"
+                    sqlstring &= " RIGHT OUTER JOIN `order` ON (`order_transaction`.`id` = `order`.`primary_order_transaction_id` AND `order`.`primary_order_transaction_version_id` = `order_transaction`.`version_id`)"
                 Else
                     sqlstring &= " RIGHT OUTER JOIN `order` ON (`order_transaction`.`order_id` = `order`.`id`)"
                 End If
