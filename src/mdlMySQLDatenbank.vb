@@ -15,6 +15,7 @@ Public Module mdlMySQLDatenbank
     Public MySQLDataset As New DataSet
     Public MySQLZeilenReader As MySqlDataReader
     Public MYSQL_EXECUTE As Boolean = False
+    Private ReadOnly MYSQL_EXECUTE_Lock As New Object
     Public MySQL_Incompatible_SQL_MODE As Boolean = False
     ''' <summary>"JA", sobald MySQLConnectToDatabase die Verbindung geöffnet hat.</summary>
     Public MySQLVerbindungSteht As String = ""
@@ -115,11 +116,13 @@ Public Module mdlMySQLDatenbank
             Mysql_CheckTableState()
         End If
         Dim Warten As Integer = 0
-        Do While MYSQL_EXECUTE And Warten < 500
-            Thread.Sleep(250)
-            Warten += 1
-        Loop
-        MYSQL_EXECUTE = True
+        SyncLock MYSQL_EXECUTE_Lock
+            Do While MYSQL_EXECUTE And Warten < 500
+                Thread.Sleep(250)
+                Warten += 1
+            Loop
+            MYSQL_EXECUTE = True
+        End SyncLock
         Return New MySqlCommand(SQL, MySQLVerbindung)
     End Function
 
