@@ -828,7 +828,7 @@ Public Module mdlBPNext
     Public Function BPSonderArtNr_Anlegen60(OrderID As String, BelegNr As String, VersionID As String) As String
         Dim Meldungen As String = ""
         If MySQLGetStringValue_With_Parameter("select csid from CS_SC6 where swtable='sonderartnr_order' and swid=@swid;", New Hashtable From {{"@swid", OrderID.ToLower}}) <> "" Then Return ""
-        ' the formulas read this order's own values, named as MdlSCSWFlex6.7 names them when it creates the document
+        ' the formulas read this order's own values, named as BPVorgang_Anlegen60 names them when it creates the document
         If MySQLFillDataset("sonderartnr_order", 30, "", "select * from `order` where id=unhex(@id) and version_id=unhex(@version);", "", New Hashtable From {{"@id", OrderID}, {"@version", VersionID}}) Then
             For Each Zeile As DataRow In MySQLDataset.Tables("sonderartnr_order").Rows
                 For Each Spalte As DataColumn In Zeile.Table.Columns
