@@ -121,7 +121,7 @@ Anzeige:
     Function Shopware6_Category_Delete(ByVal SWCategoryID As String) As String
         Dim intcount As Integer = 0
         Dim intCount_2 As Integer
-        Dim allContacts As String
+        Dim Antwort As String
         Dim strErrMsg As String
         Dim shopadresse As String = FBHashGetProgrammParameter("SHOPADRESSE", FBProgramParameterType.STRING).ToString
         shopadresse = ExtractAbsolutePathfromURL(shopadresse)
@@ -148,7 +148,7 @@ NeuVersuch:
 
         ChilkatRest.RemoveHeader("sw-language-id")
         ' The DELETE response text is returned as a string. An empty string means success.
-        allContacts = ChilkatRest.FullRequestNoBody("DELETE", strUrl)
+        Antwort = ChilkatRest.FullRequestNoBody("DELETE", strUrl)
         REST_EXECUTE = False
 
         If ChilkatRest_CheckLastErrors(ChilkatRest.LastErrorText, intcount) = True Then
@@ -163,13 +163,13 @@ NeuVersuch:
             strErrMsg &= ChilkatRest.LastErrorText
             GoTo Anzeige
         End If
-        If allContacts <> "" Then
-            If allContacts.ToLower.Contains("not found") Or allContacts.ToUpper.Contains("RESOURCE_NOT_FOUND") Then
+        If Antwort <> "" Then
+            If Antwort.ToLower.Contains("not found") Or Antwort.ToUpper.Contains("RESOURCE_NOT_FOUND") Then
                 Return ""
             Else
                 strErrMsg = "Fehler beim Löschen einer Shopwarekategorie (RESPONSE erhalten): " & vbNewLine
                 strErrMsg &= "Request: " & "(DELETE) " & shopadresse & "/api" & SWApiVersion & "/category/" & SWCategoryID.ToLower & vbNewLine
-                strErrMsg &= "Response: " & allContacts.ToString & vbNewLine
+                strErrMsg &= "Response: " & Antwort.ToString & vbNewLine
                 strErrMsg &= ChilkatRest.LastErrorText
                 ' This looks up the category name only to make the error message readable. Lookup
                 ' failures are swallowed, and an empty name is simply left out.
@@ -184,7 +184,7 @@ NeuVersuch:
                 End If
                 ' A foreign key failure is reported with a hint that the category may still be
                 ' assigned to a sales channel.
-                If allContacts.ToLower.Contains("a foreign key constraint fails") Then
+                If Antwort.ToLower.Contains("a foreign key constraint fails") Then
                     strErrMsg &= vbNewLine & "!-!-!-!-!-!-!-!-!-!-!-!-!-!-!-!-!-!-!-!-" & vbNewLine & "Diese Kategorie ist möglicherweise noch Bestandteil eines Verkaufskanals. Löschen Sie die Zuweisung im Verkaufskanal - erst dann kann die Kategorie gelöscht werden."
                 End If
             End If

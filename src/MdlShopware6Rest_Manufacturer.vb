@@ -241,10 +241,10 @@ Shopware6_Manufacturer_Update_Error:
     Public Function Shopware6_Manufacturer_Delete(ByVal SWManufacturerID As String) As String
 
         Dim sbResponseBody1 As String
-        Dim strSQL As String
+        Dim Fehlertext As String
         Dim i As Integer = 0
         Dim intZaehler As Integer
-        Dim JSONFeldListe As String
+        Dim URL As String
         Dim SWURL As String
 
         SWURL = FBHashGetProgrammParameter("SHOPADRESSE", mdlFBDatenbank.FBProgramParameterType.STRING).ToString
@@ -252,12 +252,12 @@ Shopware6_Manufacturer_Update_Error:
 
         Do
             If Not Shopware6_APIGetAccessToken(i) Then
-                strSQL = "(Shopware6_Manufacturer_Delete): Ein Fehler ist aufgetreten beim Versuch einen API Zugriffstoken zu bekommen."
+                Fehlertext = "(Shopware6_Manufacturer_Delete): Ein Fehler ist aufgetreten beim Versuch einen API Zugriffstoken zu bekommen."
                 GoTo Shopware6_Manufacturer_Delete_Error
             End If
 
-            JSONFeldListe = SWURL & "/api" & SWApiVersion & "/product-manufacturer/" & SWManufacturerID.ToLower
-            Protokoll.WriteEntry("Shopware6_Manufacturer_delete: " & JSONFeldListe, 10)
+            URL = SWURL & "/api" & SWApiVersion & "/product-manufacturer/" & SWManufacturerID.ToLower
+            Protokoll.WriteEntry("Shopware6_Manufacturer_delete: " & URL, 10)
 
             intZaehler = 0
             Do While REST_EXECUTE And intZaehler < 500
@@ -270,16 +270,16 @@ Shopware6_Manufacturer_Update_Error:
             ChilkatRest.AddHeader("Accept", "application/vnd.api+json")
 
             ChilkatRest.RemoveHeader("sw-language-id")
-            sbResponseBody1 = ChilkatRest.FullRequestNoBody("DELETE", JSONFeldListe)
+            sbResponseBody1 = ChilkatRest.FullRequestNoBody("DELETE", URL)
             REST_EXECUTE = False
 
             If Not ChilkatRest_CheckLastErrors(ChilkatRest.LastErrorText, i) Then Exit Do
             i += 1
         Loop While i < 3
         If Not ChilkatRest.LastMethodSuccess Then
-            strSQL = "Fehler beim Löschen eines Herstellers (APISUCCESS): " & ControlChars.NewLine
-            strSQL &= "Request: (DELETE) " & SWURL & "/api" & SWApiVersion & "/product-manufacturer/" & SWManufacturerID.ToLower & ControlChars.NewLine
-            strSQL &= ChilkatRest.LastErrorText
+            Fehlertext = "Fehler beim Löschen eines Herstellers (APISUCCESS): " & ControlChars.NewLine
+            Fehlertext &= "Request: (DELETE) " & SWURL & "/api" & SWApiVersion & "/product-manufacturer/" & SWManufacturerID.ToLower & ControlChars.NewLine
+            Fehlertext &= ChilkatRest.LastErrorText
             GoTo Shopware6_Manufacturer_Delete_Error
         End If
         ' An empty response, or one saying the resource was not found, counts as success. Deleting
@@ -287,10 +287,10 @@ Shopware6_Manufacturer_Update_Error:
         If sbResponseBody1 <> "" Then
             If Not (sbResponseBody1.ToLower.Contains("not found") Or
                             sbResponseBody1.ToUpper.Contains("RESOURCE_NOT_FOUND")) Then
-                strSQL = "Fehler beim Löschen eines Herstellers (RESPONSE erhalten): " & ControlChars.NewLine
-                strSQL &= "Request: (DELETE) " & SWURL & "/api" & SWApiVersion & "/product-manufacturer/" & SWManufacturerID.ToLower & ControlChars.NewLine
-                strSQL &= "Response: " & sbResponseBody1.ToString & ControlChars.NewLine
-                strSQL &= ChilkatRest.LastErrorText
+                Fehlertext = "Fehler beim Löschen eines Herstellers (RESPONSE erhalten): " & ControlChars.NewLine
+                Fehlertext &= "Request: (DELETE) " & SWURL & "/api" & SWApiVersion & "/product-manufacturer/" & SWManufacturerID.ToLower & ControlChars.NewLine
+                Fehlertext &= "Response: " & sbResponseBody1.ToString & ControlChars.NewLine
+                Fehlertext &= ChilkatRest.LastErrorText
             Else
                 Shopware6_Manufacturer_Delete = ""
 
@@ -303,7 +303,7 @@ Shopware6_Manufacturer_Update_Error:
         End If
 
 Shopware6_Manufacturer_Delete_Error:
-        Protokoll.WriteErrorEntry("Shopware6_Manufacturer_Delete:" & strSQL)
+        Protokoll.WriteErrorEntry("Shopware6_Manufacturer_Delete:" & Fehlertext)
 
         Shopware6_Manufacturer_Delete = "!"
     End Function
