@@ -41,7 +41,7 @@ Partial Public Class FrmAbgleich
         Dim TimeEndCheck As String = FBGetProgrammParameter("STATUS_BEZAHL_UHRZEITBIS", FBProgramParameterType.STRING, "APPPARAMETER", Nothing).ToString
 
         ' An empty parameter counts as 0, so leaving both parameters empty switches the payment
-        ' check off at 47.
+        ' check off in the two-zeros check below.
         If TimeStartCheck = "" Then
             TimeStartCheck = "0"
         End If
@@ -91,20 +91,21 @@ Partial Public Class FrmAbgleich
                 End If
             End If
 
-            ' Sorted by prio because the first rule that matches wins, see 180.
+            ' Sorted by prio because the first rule that matches wins, see the rule loop below.
             query = "Select * from Vorgangstatus where Vorgangstatus.Bereich='" & "BEZAHL' order by vorgangstatus.prio;"
 
             FBFillDataset("Vorgangstatus", 28, "", query, "", Nothing, Nothing)
 
-            ' The name lookup ignores case, so this finds the table filled as "Vorgangstatus" at
-            ' 77.
+            ' The name lookup ignores case, so this finds the table filled as "Vorgangstatus"
+            ' just above.
             If Not (IsNothing(FBDataset.Tables("VORGANGSTATUS"))) Then
 
                 sqlstring = "SELECT "
                 sqlstring &= " hex(`order`.`id`) AS `orderid`,"
                 sqlstring &= " `order`.`order_number` AS `Auftragnummer`,"
                 ' The time comes back as day.month.year text and is parsed by CDate under the
-                ' current culture. If CDate cannot parse it, 170 substitutes 1 January 1900.
+                ' current culture. If CDate cannot parse it, the Catch in the order loop
+                ' substitutes 1 January 1900.
                 sqlstring &= " date_format(`order`.`order_date_time`, '%d.%m.%Y %H:%i:%S') AS `Bestellzeit`"
                 sqlstring &= " FROM"
                 sqlstring &= " `order_transaction`"
@@ -122,9 +123,9 @@ Partial Public Class FrmAbgleich
                 End If
 
                 sqlstring &= " WHERE ("
-                ' A Nothing from 31 compares equal to "" in VB, so both cases leave out the
-                ' version filter. Every version row of an order may then match, and the group by
-                ' at 118 keeps one row per order.
+                ' A Nothing from GetLastOrderVersionID compares equal to "" in VB, so both cases
+                ' leave out the version filter. Every version row of an order may then match, and
+                ' the group by below keeps one row per order.
                 If LastShopwareOrderVersion <> "" Then
                     sqlstring &= " `order`.`version_id` = unhex('" & LastShopwareOrderVersion & "') AND "
                     sqlstring &= " `order_transaction`.`order_version_id` = unhex('" & LastShopwareOrderVersion & "') AND "
@@ -140,9 +141,10 @@ Partial Public Class FrmAbgleich
                     End If
                 Next
 
-                ' Going on requires the string to end with the two-space separator appended at
-                ' 102; the version terms end in " AND " with one space and do not count. 117 cuts
-                ' five characters, leaving one space before the closing bracket.
+                ' Going on requires the string to end with the two-space separator appended in the
+                ' final-state loop above; the version terms end in " AND " with one space and do not
+                ' count. The Strings.Left below cuts five characters, leaving one space before the
+                ' closing bracket.
                 If Not (sqlstring.EndsWith(" AND  ")) Then
                     Meldung = "Problem: Es gibt keinen Bezahlstatus, der den Haken' Ist finaler Status' hat - das darf nicht sein, weil das System sonst ewig versuchen würde den Status zu ändern." & Chr(13) & Chr(10)
                     Meldung &= "Bitte korrigieren !"
@@ -174,9 +176,9 @@ Partial Public Class FrmAbgleich
 
                 Protokoll.WriteEntry(sqlstring, 10)
 
-                ' If the fill left no "ORDER" table, the count is 0 and the pass ends at 153.
-                ' DataSet table names are matched without regard to case here, so "ORDER" and
-                ' "order" name the same table.
+                ' If the fill left no "ORDER" table, the count is 0 and the pass ends at the
+                ' AnzahlZuPruefen = 0 check below. DataSet table names are matched without regard to
+                ' case here, so "ORDER" and "order" name the same table.
                 Try
                     AnzahlZuPruefen = MySQLDataset.Tables("ORDER").Rows.Count
                 Catch ex As Exception
@@ -234,7 +236,7 @@ Partial Public Class FrmAbgleich
                     Protokoll.WriteEntry(Meldung, 999)
 
                     ' Rules are tried in prio order. The first rule whose six checks all pass sets
-                    ' its status, and the Exit For at 274 ends the search, so a lower-priority
+                    ' its status, and the Exit For below ends the search, so a lower-priority
                     ' rule is never applied to this order in the same run. If no rule passes, the
                     ' order keeps its state. It is selected again on the next run as long as that
                     ' state is not final.
@@ -243,7 +245,7 @@ Partial Public Class FrmAbgleich
                         Meldung = "---   " & vorgangstatusZeile("Vorgangstatus").ToString & " ?"
                         Protokoll.WriteEntry(Meldung, 999)
 
-                        ' A STATUSNEVER rule is skipped only here. The query filter at 100 does
+                        ' A STATUSNEVER rule is skipped only here. The query filter above does
                         ' not read this flag, so a rule that is both final and never checked still
                         ' keeps orders already in its state out of the selection.
                         If IntegerNotDBNull(vorgangstatusZeile("STATUSNEVER"), 0) = 1 Then
@@ -313,14 +315,14 @@ Partial Public Class FrmAbgleich
 
                             Try
                                 ' The technical name is lower-cased and trimmed before matching.
-                                ' An unknown name is only logged, yet 274 still ends the rule
-                                ' loop, so such a rule stops every lower-priority rule for this
-                                ' order. A failed status call caught at 272 ends the loop the same
-                                ' way.
+                                ' An unknown name is only logged, yet the Exit For below still
+                                ' ends the rule loop, so such a rule stops every lower-priority rule
+                                ' for this order. A failed status call caught by the Catch below
+                                ' ends the loop the same way.
                                 Select Case vorgangstatusZeile("Technical_Name").ToString.ToLower.Trim
                                     Case "cancelled"
                                         ' STATUSID is passed here lower-cased but not
-                                        ' hex-filtered, unlike the form used in the query at 101.
+                                        ' hex-filtered, unlike the form used in the query above.
                                         Shopware6_Set_Status(orderID, Shopstatus.BEZAHL_abgebrochen, vorgangstatusZeile("STATUSID").ToString.ToLower, False)
                                     Case "authorized"
                                         Shopware6_Set_Status(orderID, Shopstatus.BEZAHL_autorisiert, vorgangstatusZeile("STATUSID").ToString.ToLower, False)
@@ -369,7 +371,7 @@ gefilterteEinstellungNichtUebertragen:
 
                     ' Checked once per order, after its progress report, so cancellation takes
                     ' effect between orders. With e.Cancel set, the worker reports a cancelled run
-                    ' and 869 is never reached.
+                    ' and e.Result = 100 at StatusEnde is never reached.
                     If worker.CancellationPending Then
                         e.Cancel = True
                         Exit Sub
@@ -453,16 +455,18 @@ Lieferstatus:
                 For Each vorgangstatusZeile In FBDataset.Tables("Vorgangstatus").Rows
                     If IntegerNotDBNull(vorgangstatusZeile("STATUSFINAL"), 0) = 1 Then
                         sqlstring &= "(`order_delivery`.`state_id`<>unhex('" & Regex.Replace(StringNOTDBNull(vorgangstatusZeile("STATUSID"), "").ToString, "[^0-9A-Fa-f]", "") & "'))"
-                        ' This separator has two trailing spaces, six characters in all, and 378
-                        ' tests for exactly that form. 388 still cuts only five characters, which
-                        ' leaves one space before the closing bracket. Example: "...unhex('AB'))
-                        ' AND  " becomes "...unhex('AB')) ) ".
+                        ' This separator has two trailing spaces, six characters in all, and the
+                        ' EndsWith check below tests for exactly that form. The Strings.Left
+                        ' after it still cuts only five characters, which leaves one space before
+                        ' the closing bracket. Example: "...unhex('AB')) AND  " becomes
+                        ' "...unhex('AB')) ) ".
                         sqlstring &= " AND  "
                     End If
                 Next
 
-                ' The version terms at 367 and 368 end in " AND " with a single trailing space, so
-                ' on their own they do not satisfy this test. Only a separator from 374 does.
+                ' The version terms above end in " AND " with a single trailing space, so on
+                ' their own they do not satisfy this test. Only a separator from the final-state
+                ' loop does.
                 If Not (sqlstring.EndsWith(" AND  ")) Then
                     Meldung = "Problem: Es gibt keinen Lieferstatus, der den Haken' Ist finaler Status' hat - das darf nicht sein, weil das System sonst ewig versuchen würde den Status zu ändern." & Chr(13) & Chr(10)
                     Meldung &= "Bitte korrigieren !"
@@ -547,7 +551,7 @@ Lieferstatus:
                         OutListe.Clear()
 
                         ' In this pass the shipping archive check runs first, because it fills
-                        ' OutListe with the tracking codes. The codes are then sent at 483, before
+                        ' OutListe with the tracking codes. The codes are then sent below, before
                         ' the remaining checks run. So codes can reach the shop even when a later
                         ' check fails and no delivery status is set. They are also sent again for
                         ' every further rule of the same order whose archive check passes.
@@ -776,8 +780,8 @@ Bestellstatus:
                 ' the order's own state_id.
                 sqlstring = "select hex(id) as orderid, order_number as Auftragnummer, date_format(order_date_time,""%d.%m.%Y %H:%i:%S"") as Bestellzeit from `order` where "
                 If LastShopwareOrderVersion <> "" Then
-                    ' The bracket opened after this term at 678 is closed at 697, once the last
-                    ' separator from 683 has been cut off.
+                    ' The bracket opened after this term is closed by the Strings.Left cut below,
+                    ' once the last separator from the final-state loop has been cut off.
                     sqlstring &= " `order`.`version_id` = unhex('" & LastShopwareOrderVersion & "') AND  "
                 End If
                 sqlstring &= "("

@@ -25,7 +25,7 @@ Partial Public Class FrmAbgleich
         ' Used here only in the log message.
         Dim DtStartLetzterErfolg As Date = CDate(FBGetProgrammParameter("SYNCZEIT_VPODOWN_LTZERFOLG", FBProgramParameterType.DATE, "APPPARAMETER", Nothing))
         ' Days during which a line whose pickup condition fails keeps being rechecked. A value of
-        ' 0 or a missing value becomes 1 at 83.
+        ' 0 or a missing value becomes 1 in the workdays = 0 check below.
         Dim workdays As Integer = IntegerNotDBNull(FBGetProgrammParameter("VorgangEinlesenTagePrüfen", FBProgramParameterType.DOUBLE, "APPPARAMETER", Nothing), 0)
 
         Dim Rows As DataRow
@@ -100,14 +100,14 @@ Partial Public Class FrmAbgleich
         SQLSortstatement.Clear()
         SQLSortstatement.Append("SELECT")
         ' Ids are binary in the shop. LOWER(HEX()) gives the lowercase hex text that is stored in
-        ' CS_SC6.swid and fed back through unhex() at 329.
+        ' CS_SC6.swid and fed back through unhex() in the per-line query below.
         SQLSortstatement.Append(" LOWER(HEX(oli.`id`)) AS orderlineitemid,")
         SQLSortstatement.Append(" LOWER(HEX(oli.`order_id`)) AS orderlineitemorderid,")
         SQLSortstatement.Append(" LOWER(HEX(oli.`parent_id`)) AS orderlineitemparentid,")
         SQLSortstatement.Append(" oli.`position` AS orderlineitemposition,")
         SQLSortstatement.Append(" o.`order_number` AS ordernumber,")
-        ' This text is parsed by CDate at 224 under the current culture, which must accept the
-        ' dd.mm.yyyy HH:mm:ss form.
+        ' This text is parsed by CDate in the position loop below under the current culture,
+        ' which must accept the dd.mm.yyyy HH:mm:ss form.
         SQLSortstatement.Append(" DATE_FORMAT(o.`order_date_time`, '%d.%m.%Y %H:%i:%S') AS Bestellzeit")
 
         ' Schritt 2: Tabellen und Verknüpfungen kombinieren
@@ -181,8 +181,8 @@ Partial Public Class FrmAbgleich
 
 
             ' When no assignment exists, the fallback text is returned and evaluated as the
-            ' formula at 366. An evaluation failure skips the line without a CS_SC6 row, so it is
-            ' retried on the next run.
+            ' pickup formula below. An evaluation failure skips the line without a CS_SC6 row, so it
+            ' is retried on the next run.
             LLSCFName = FBGetOneStringValue("Select Feldzuweisung from Feldzuweisungen where Feldzuweisungen.feldname='sc6_abholung' and Feldzuweisungen.Zieltabelle='VORGANGPOSITION';", "FEHLERFEHLERFEHLER", Nothing)
 
             SWLetzteBPBelegNummer = ""
@@ -697,8 +697,8 @@ Partial Public Class FrmAbgleich
 
                 'VPOPreis auslesen:
                 Try
-                    ' EPRST is applied through the amount group at 708, not through the field
-                    ' list. A missing key throws and is caught here.
+                    ' EPRST is applied through the amount group further down, not through the
+                    ' field list. A missing key throws and is caught here.
                     VPOPreis = DoubleNOTDBNull(BPAnlegeWert_Feldliste.Item("EPRST"), 0)
 
                     'Den Preis rauschmeissen, kommt über die position wieder rein.
@@ -872,8 +872,8 @@ Partial Public Class FrmAbgleich
 
                 End Try
 
-                ' Marks the current order as having a document for the special-article step at 253
-                ' or 821.
+                ' Marks the current order as having a document for the special-article step, either
+                ' where a new order begins or after the loop.
                 SWLetzteBPBelegNummer = BPBelegNr
                 '---------------------------------------------------------------
                 newguid = Guid.NewGuid.ToString("N")
@@ -885,7 +885,7 @@ Partial Public Class FrmAbgleich
                 SQLSortstatement.Append("'" & SWOrderPosID & "',")
                 SQLSortstatement.Append("'VORGANGPOSITION',")
                 ' bpid holds the position's ID in büro+ and reference holds the document number.
-                ' This row keeps the line out of the selection at 107 from now on.
+                ' This row keeps the line out of the NOT EXISTS selection of new lines from now on.
                 SQLSortstatement.Append(zeile.ToString & ",")
                 SQLSortstatement.Append("'BELEGNR:" & BPBelegNr & "',")
                 SQLSortstatement.Append("'" & SWVersionID & "',")
@@ -897,7 +897,7 @@ Partial Public Class FrmAbgleich
                 MySQLExecuteSQLNonQuery(SqlStatement, False)
 
 ' Every path, whether successful or skipped, ends here. The counter can stay below Anzahl when
-' rows were dropped at 208.
+' rows were dropped while sorting them into the position tree.
 NächstePosition:
                 AnzahlZeilen += 1
                 Progress.Art = BGWProgressArt.FORTSCHRITTSANZEIGE
@@ -908,8 +908,8 @@ NächstePosition:
 
             Next
 
-            ' The last order has no following order to trigger the check at 253, so it is handled
-            ' here after the loop.
+            ' The last order has no following order to trigger the special-article check where a
+            ' new order begins, so it is handled here after the loop.
             If Not SWOrderID = "" And SWLetzteBPBelegNummer <> "" Then 'Bei der letzten bestellung, die eingelesen wird, kann der 1. Artikel ein Gutscheinartikel sein. 
                 Protokoll.WriteEntry("Sonderartikelnummer (2. Routine) wird angelegt für Beleg: " & SWLetzteBPBelegNummer, Protokoll_Protokollierstufe.Erweitert)
                 SonderArtMeldung = BPSonderArtNr_Anlegen60(SWLetzteOrderID, SWLetzteBPBelegNummer, IDVersionen.Item(SWLetzteOrderID).ToString)

@@ -5,7 +5,7 @@ Imports System.Data.Common
 Public Class FrmEinstSyncAllgemein
     Private Sub CmdCryptoGenerieren_Click(sender As Object, e As EventArgs) Handles CmdCryptoGenerieren.Click
         ' The first warning is only shown when a Crypto-ID already exists; the second confirmation
-        ' at 411 is always shown, even for a first-time ID.
+        ' below is always shown, even for a first-time ID.
         If TxtIDCrypto.Text.Trim <> "" Then
             Meldung = "ACHTUNG !" & vbNewLine
             Meldung = Meldung & "Wenn Sie die CryptoID neu generieren, dann verlieren alle Datensätze, die durch ShopConnectFlex6 im Shopware 6 Shop angelegt wurden ihren Bezug." & vbNewLine
@@ -122,8 +122,8 @@ Public Class FrmEinstSyncAllgemein
             ' Selecting it overwrites the stored ID with EUR's ID through SelectedIndexChanged.
             If blnGefunden = False Then
                 For n = 0 To ComboHauptWaehrungID.Items.Count - 1
-                    ' Matches the " - iso_code" suffix of the "id - iso_code" entries built at
-                    ' 571.
+                    ' Matches the " - iso_code" suffix of the "id - iso_code" entries built in
+                    ' FrmEinstSyncAllgemein_Shown.
                     If ComboHauptWaehrungID.Items.Item(n).ToString.ToUpper.Contains(" - EUR") Then
                         ComboHauptWaehrungID.SelectedIndex = n
                         blnGefunden = True
@@ -180,9 +180,9 @@ Public Class FrmEinstSyncAllgemein
         TxtHauptspracheID.Size = New Size(0, 0)
         Dim SQL As String
         SQL = "Select "
-        ' Hex() returns uppercase digits, and ToLower at 555 makes them lowercase. Stored IDs are
-        ' taken from the combo text, so both sides of the comparison in Comboseleintragen are
-        ' lowercase.
+        ' Hex() returns uppercase digits, and ToLower in the fill loop below makes them lowercase.
+        ' Stored IDs are taken from the combo text, so both sides of the comparison in
+        ' Comboseleintragen are lowercase.
         SQL = SQL & " Hex(`language`.`id`) As id, `language`.`name`, `locale`.`code` FROM"
         SQL = SQL & " `language`"
         SQL = SQL & " INNER Join `locale` ON (`language`.`locale_id` = `locale`.`id`)"
@@ -326,7 +326,7 @@ Public Class FrmEinstSyncAllgemein
                 Exit Sub
             End If
             ' On the green path an existing row is updated and a new one is only inserted when
-            ' none exists. The pink path at 693 always inserts.
+            ' none exists. The pink path in the Else branch below always inserts.
             If MySQLGetLongVALUE("SELECT COUNT(*) FROM system_config WHERE system_config.configuration_key='core.update.previousVersion';") = 0 Then
                 ' 32 hex digits give the 16 bytes that unhex() turns into the binary id.
                 strID = Replace(Guid.NewGuid().ToString, "-", "")

@@ -77,8 +77,9 @@ Partial Module MdlSCSWFlex6
 
                     Try
                         ' The reference is stored as "BPBELEGNR:" plus the document number
-                        ' (see 811). That prefix is 10 characters, so Mid from 11 returns the
-                        ' number, e.g. "BPBELEGNR:4711" gives "4711".
+                        ' (see the CS_SC6 insert at the end of this function). That prefix is
+                        ' 10 characters, so Mid from 11 returns the number, e.g. "BPBELEGNR:4711"
+                        ' gives "4711".
                         BPNeueVorgangBelegnr = Mid(LastOrder_Datarow("reference").ToString, 11)
                     Catch ex As Exception
                         BPNeueVorgangBelegnr = "FEHLER:" + LastOrder_Datarow("reference").ToString
@@ -137,8 +138,8 @@ Partial Module MdlSCSWFlex6
 
                         'dann den Merker löschen - und es wird doch ein neuer Vorgang angelegt.
                         Sql_String_Search_OrderID = "delete from CS_SC6 where CS_SC6.swid='" + SWOrderID_Sql + "' and CS_SC6.swtable='order';"
-                        ' Removes the stale link so the lookup at 65 no longer points to the
-                        ' missing document. A new document is then created.
+                        ' Removes the stale link so the CS_SC6 lookup above no longer points to
+                        ' the missing document. A new document is then created.
                         MySQLExecuteSQLNonQuery(Sql_String_Search_OrderID, False)
 
                     End If
@@ -156,7 +157,8 @@ Partial Module MdlSCSWFlex6
         If CSProgrammLizenz.ModulB2BVorgang Then
             Sql_String_Search_OrderID = "Select custom_fields FROM `order`"
             ' Shop ids arrive as hex strings and are stored as binary, hence unhex. The values
-            ' were escaped at 48 because they are embedded as string literals.
+            ' were escaped at the top of the function because they are embedded as string
+            ' literals.
             Sql_String_Search_OrderID += " where `order`.id = unhex('" + SWOrderID_Sql.ToLower + "')"
             Sql_String_Search_OrderID += " AND `order`.version_id=unhex('" + SWOrderVersionID_Sql.ToLower + "')"
 
@@ -189,7 +191,7 @@ Partial Module MdlSCSWFlex6
                 Protokoll.WriteEntry(Sql_String_Search_OrderID, 10)
 
                 ' A nonzero auth_id with no debtor contact is replaced by the default, so the
-                ' join at 263 has a chance to match.
+                ' b2b_debtor_contact join below has a chance to match.
                 If AuthIDlongtest = 0 Then
                     Protokoll.WriteEntry("Bei dieser Bestellung wurde die auth_id: " + B2B_AuthID.ToString + " gefunden - die gibt es aber gar nicht. Es wird die Standard-Auth-ID verwendet.", 999)
                     B2B_AuthID = B2B_AuthID_DefaultValue
@@ -233,7 +235,7 @@ Partial Module MdlSCSWFlex6
                 Sql_String_Search_OrderID += " lower(hex(`order_billingaddress`.`" + Mid(Feldname, 5) + "`)) as orderbillingaddress_" + Mid(Feldname, 5) + ","
             Else
                 ' COUNTRYSTATE_SHORTCODE is not a column of order_address. The short code is
-                ' always taken from the joined country_state at 209, whether or not the list
+                ' always taken from the joined country_state below, whether or not the list
                 ' contains it.
                 If Feldname <> "COUNTRYSTATE_SHORTCODE" Then Sql_String_Search_OrderID += " `order_billingaddress`.`" + Feldname + "` as orderbillingaddress_" + Feldname + ","
             End If
@@ -290,7 +292,7 @@ Partial Module MdlSCSWFlex6
         Sql_String_Search_OrderID += " Left OUTER JOIN `country_state` as ordershippingcs ON (`order_shippingaddress`.`country_state_id` = `ordershippingcs`.`id`)"
 
         ' The primary transaction column is used only when the schema has it. Otherwise all
-        ' transactions of the order are joined and the sort at 273 picks the newest.
+        ' transactions of the order are joined and the sort below picks the newest.
         If Das_Shopware_Feld_Ist_Vorhanden.Contains("order.primary_order_transaction_id") Then
             Sql_String_Search_OrderID += " LEFT OUTER JOIN `order_transaction` ON (`order`.`primary_order_transaction_id` = `order_transaction`.`id` and order_transaction.order_version_id=unhex('" + SWOrderVersionID_Sql.ToLower + "') )"
         Else
@@ -307,14 +309,14 @@ Partial Module MdlSCSWFlex6
 
         If B2B_AuthID > 0 Then
             ' This WHERE filter removes the whole row when no debtor contact has this auth_id.
-            ' The order is then reported as missing at 294. Only non-default ids are checked
-            ' against the contact table at 159.
+            ' The order is then reported as missing by the row-count check below. Only non-default
+            ' ids are checked against the contact table in the auth_id check above.
             Sql_String_Search_OrderID += " AND `b2b_debtor_contact`.`auth_id` = " + B2B_AuthID.ToString + " "
         End If
 
-        ' This sort uses the alias built at 226, which exists only when updated_at is in the
-        ' transaction field list. LIMIT 1 keeps the newest transaction when several delivery
-        ' or transaction rows join to the order.
+        ' This sort uses the alias built in the transaction field loop above, which exists only
+        ' when updated_at is in the transaction field list. LIMIT 1 keeps the newest transaction
+        ' when several delivery or transaction rows join to the order.
         Sql_String_Search_OrderID += " order BY ordertransaction_updatedat DESC LIMIT 1;"
 
         Protokoll.WriteEntryProcedure(Sql_String_Search_OrderID, 10)
@@ -396,7 +398,7 @@ Partial Module MdlSCSWFlex6
         Sql_String_Search_OrderID_erg = ""
 
         ' The customer link stores "BPADRNR:" plus the address number in reference and the
-        ' contact id in bpid (read at 428).
+        ' contact id in bpid (read in the contact check below).
         Sql_String_Search_OrderID = "Select reference from CS_SC6 where CS_SC6.swid='" + Order_SWCustomerid_Sql + "' and CS_SC6.swtable='customer';"
 
         Sql_String_Search_OrderID_erg = MySQLGetStringVALUE(Sql_String_Search_OrderID)
@@ -473,8 +475,8 @@ Partial Module MdlSCSWFlex6
 
                 Protokoll.WriteEntry("Das Adressabholdatum wird gestellt auf: " + Vorgangsdatum_verwenden.ToString, 10)
 
-                ' Unlike 581, this sets the parameter without comparing it to its current
-                ' value.
+                ' Unlike the branch for an address not found in büro+ below, this sets the
+                ' parameter without comparing it to its current value.
                 FBSetProgrammParameter("SYNCZEIT_ADRESSEDOWN_LTZERFOLG", FBProgramParameterType.DATE, Vorgangsdatum_verwenden, "APPPARAMETER", Nothing)
 
                 Sync_Fehler_Protokoll_Text = "Der Vorgang: " + SW_Bestellnummer + " wird bis zum nächsten Abgleich zurückgestellt. (Kunden-Lastlogin stimmte nicht)"
@@ -482,8 +484,8 @@ Partial Module MdlSCSWFlex6
                 GoTo EndeErrorofVorgangAnlegen
 
             Else
-                ' The prefix is put back so the checks at 426 and 517 treat the address as
-                ' found. It is stripped for good at 593.
+                ' The prefix is put back so the two BPADRNR: checks below treat the address
+                ' as found. It is stripped for good after those checks.
                 Sql_String_Search_OrderID_erg = "BPADRNR:" + Sql_String_Search_OrderID_erg
             End If
         End If
@@ -524,8 +526,8 @@ Partial Module MdlSCSWFlex6
                     Adresse_und_Kontakt_bereinigt = True
                 End If
 
-                ' Same reset as at 364: drop the customer link and cache entry, move the
-                ' address sync date back, and defer the order.
+                ' Same reset as for a missing address above: drop the customer link and cache
+                ' entry, move the address sync date back, and defer the order.
                 If Adresse_und_Kontakt_bereinigt Then
                     'Merker in der Tabelle CS_SC6 löschen - danach wird ein neuer Datensatz angelegt.
                     Sql_String_Search_OrderID = "delete from CS_SC6 where CS_SC6.swid='" + Order_SWCustomerid_Sql + "' and CS_SC6.swtable='customer';"
@@ -675,8 +677,8 @@ Partial Module MdlSCSWFlex6
         VorgHashtable.Clear()
 
 
-        ' Each field assignment is evaluated against the variables set at 304. Assignments
-        ' that fail are left out, so the ERP field keeps whatever Append gave it.
+        ' Each field assignment is evaluated against the variables set from the order row above.
+        ' Assignments that fail are left out, so the ERP field keeps whatever Append gave it.
         For Each FX_row As DataRow In FBDataset.Tables("FELDZUWEISUNGEN_VORGANG").Rows
             FBZw_Formel = CStr(FX_row.Item("Feldzuweisung"))
 
@@ -738,8 +740,8 @@ Partial Module MdlSCSWFlex6
         '******* Feldliste und Werte-Array für das Dataset aufbauen
 
         VorgangFelderList = BPGetAcquireStringFromHashtable("Vorgang", VorgHashtable)
-        ' The field list and the value array from 663 both come from VorgHashtable. The array
-        ' must stay in the same order as this list for WriteFieldListValues at 756.
+        ' The field list and the value array built below both come from VorgHashtable. The array
+        ' must stay in the same order as this list for the WriteFieldListValues call further down.
         VorgangAnzahlfelderint = BPVorgang.AcquireFieldList(VorgangFelderList)
 
         ' Count - 1 gives exactly one slot per entry. With an empty dictionary ReDim(-1)
@@ -869,7 +871,7 @@ Partial Module MdlSCSWFlex6
         End Try
 
         ' Up to 10 attempts to save the field values. After the 10th failure only these edits
-        ' are cancelled; the header posted at 712 stays and no link is written.
+        ' are cancelled; the header posted after Append stays and no link is written.
         i = 0
         Do
             Try
@@ -902,8 +904,8 @@ Partial Module MdlSCSWFlex6
         ' The "N" format gives 32 hex digits without hyphens.
         Vorgang_Order_csid = System.Guid.NewGuid().ToString("N")
 
-        ' The link written here is what 65 and 73 read on later runs. The reference prefix
-        ' must stay "BPBELEGNR:" for the Mid at 73 to work.
+        ' The link written here is what the CS_SC6 lookup and the Mid at the start of this function
+        ' read on later runs. The reference prefix must stay "BPBELEGNR:" for that Mid to work.
         Sql_String_Search_OrderID = "insert ignore into CS_SC6 (csid,swtable,swid,bpid,bptable,reference,swversionid,created_at) values ("
         Sql_String_Search_OrderID += "'" + Vorgang_Order_csid + "',"
         Sql_String_Search_OrderID += "'order',"
@@ -935,8 +937,8 @@ EndeVorgangAnlegen:
         Return Rueckgabewert
 
 EndeErrorofVorgangAnlegen:
-        ' Every error path returns text starting with "-1", and the success path at 827 never
-        ' does. Callers tell the two apart by this prefix alone.
+        ' Every error path returns text starting with "-1", and the success path at
+        ' EndeVorgangAnlegen never does. Callers tell the two apart by this prefix alone.
         If Not Rueckgabewert.StartsWith("-1") Then
             Rueckgabewert = "-1 " + Rueckgabewert
         End If
