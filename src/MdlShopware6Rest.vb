@@ -62,11 +62,13 @@ Module MdlShopware6Rest
             ' REST_EXECUTE is a plain flag, not a lock. This waits while another call has it set,
             ' sleeping 0, 1, 2 … 499 ms, about 125 seconds in all, and then sends anyway. The flag
             ' must be cleared after every request, or each later request waits the full time.
-            Do While REST_EXECUTE And SchleifenTimeOut < 500
-                System.Threading.Thread.Sleep(SchleifenTimeOut)
-                SchleifenTimeOut += 1
-            Loop
-            REST_EXECUTE = True
+            SyncLock REST_EXECUTE_Lock
+                Do While REST_EXECUTE And SchleifenTimeOut < 500
+                    System.Threading.Thread.Sleep(SchleifenTimeOut)
+                    SchleifenTimeOut += 1
+                Loop
+                REST_EXECUTE = True
+            End SyncLock
             Sendanfrage = ChilkatRest.FullRequestNoBody("DELETE", Domainname & "/api" & SWApiVersion & "/_action/cache")
             REST_EXECUTE = False
 
@@ -115,11 +117,13 @@ Fehler:
             End If
 
             SchleifenTimeOut = 0
-            Do While REST_EXECUTE And SchleifenTimeOut < 500
-                System.Threading.Thread.Sleep(SchleifenTimeOut)
-                SchleifenTimeOut += 1
-            Loop
-            REST_EXECUTE = True
+            SyncLock REST_EXECUTE_Lock
+                Do While REST_EXECUTE And SchleifenTimeOut < 500
+                    System.Threading.Thread.Sleep(SchleifenTimeOut)
+                    SchleifenTimeOut += 1
+                Loop
+                REST_EXECUTE = True
+            End SyncLock
             SW6Absolutpath = Domainname & "/api" & SWApiVersion & "/_info/entity-schema.json"
             Protokoll.WriteEntry("Shopware6_APIGetAllEntities: " & SW6Absolutpath, 10)
             Sendanfrage = ChilkatRest.FullRequestNoBody("GET", SW6Absolutpath)
@@ -196,13 +200,15 @@ Versuch_SW64:
         SW6Absolutpath = Domainname & "/api/_info/version"
         Protokoll.WriteEntry("Shopware6_GetSWVersionAPI: " & SW6Absolutpath, 10)
         SchleifenTimeOut = 0
-        Do While REST_EXECUTE And SchleifenTimeOut < 500
-            ' This first wait sleeps a fixed 5 ms per round, so it gives up after about 2.5
-            ' seconds, much earlier than the other waits.
-            System.Threading.Thread.Sleep(5)
-            SchleifenTimeOut += 1
-        Loop
-        REST_EXECUTE = True
+        SyncLock REST_EXECUTE_Lock
+            Do While REST_EXECUTE And SchleifenTimeOut < 500
+                ' This first wait sleeps a fixed 5 ms per round, so it gives up after about 2.5
+                ' seconds, much earlier than the other waits.
+                System.Threading.Thread.Sleep(5)
+                SchleifenTimeOut += 1
+            Loop
+            REST_EXECUTE = True
+        End SyncLock
         SWVerfrage = ChilkatRest.FullRequestNoBody("GET", SW6Absolutpath)
         REST_EXECUTE = False
 
@@ -250,11 +256,13 @@ Versuch_SW64:
         SW6Absolutpath = Domainname & "/api/v1/_info/version"
         Protokoll.WriteEntry("Shopware6_GetSWVersionAPI: Methode 2 (altes Shopware) " & SW6Absolutpath, 10)
         Schleifentickstart = 0
-        Do While REST_EXECUTE And Schleifentickstart < 500
-            System.Threading.Thread.Sleep(Schleifentickstart)
-            Schleifentickstart += 1
-        Loop
-        REST_EXECUTE = True
+        SyncLock REST_EXECUTE_Lock
+            Do While REST_EXECUTE And Schleifentickstart < 500
+                System.Threading.Thread.Sleep(Schleifentickstart)
+                Schleifentickstart += 1
+            Loop
+            REST_EXECUTE = True
+        End SyncLock
         SWVerfrage = ChilkatRest.FullRequestNoBody("GET", SW6Absolutpath)
         REST_EXECUTE = False
 
@@ -434,11 +442,13 @@ Neuversuch:
         End If
 1801000:
         SchleifenTimeOut = 0
-        Do While REST_EXECUTE And SchleifenTimeOut < 500
-            System.Threading.Thread.Sleep(SchleifenTimeOut)
-            SchleifenTimeOut += 1
-        Loop
-        REST_EXECUTE = True
+        SyncLock REST_EXECUTE_Lock
+            Do While REST_EXECUTE And SchleifenTimeOut < 500
+                System.Threading.Thread.Sleep(SchleifenTimeOut)
+                SchleifenTimeOut += 1
+            Loop
+            REST_EXECUTE = True
+        End SyncLock
         If IsNothing(ChilkatRest) Then
             Protokoll.WriteErrorEntry("Shopware6_APIGetAccessToken: Chilkatrest war Nothing !")
             ChilkatRest = New Chilkat.Rest
@@ -565,11 +575,13 @@ Accesstoken_erneut_versuchen:
         Dim APILink As String = SW6Absolutpath & "/api/oauth/token"
         Protokoll.WriteEntry("Shopware6_APIGetAccessToken: " & APILink & vbCrLf, 10)
         SchleifenTimeOut = 0
-        Do While REST_EXECUTE And SchleifenTimeOut < 500
-            System.Threading.Thread.Sleep(SchleifenTimeOut)
-            SchleifenTimeOut += 1
-        Loop
-        REST_EXECUTE = True
+        SyncLock REST_EXECUTE_Lock
+            Do While REST_EXECUTE And SchleifenTimeOut < 500
+                System.Threading.Thread.Sleep(SchleifenTimeOut)
+                SchleifenTimeOut += 1
+            Loop
+            REST_EXECUTE = True
+        End SyncLock
         SuccessConnect = ChilkatRest.FullRequestSb("POST", APILink, sbAnfrageBody, sbAntwortBody)
         REST_EXECUTE = False
 

@@ -40,11 +40,13 @@ NeuVersuch:
         ' Waits while another call holds the shared ChilkatRest object. Each pass sleeps 0, 1, 2 …
         ' 499 ms, so the wait totals at most about 125 seconds (0+1+…+499 = 124750 ms). After that
         ' the call proceeds even if the flag is still set.
-        Do While REST_EXECUTE = True And intCount_2 < 500
-            System.Threading.Thread.Sleep(intCount_2)
-            intCount_2 += 1
-        Loop
-        REST_EXECUTE = True
+        SyncLock REST_EXECUTE_Lock
+            Do While REST_EXECUTE = True And intCount_2 < 500
+                System.Threading.Thread.Sleep(intCount_2)
+                intCount_2 += 1
+            Loop
+            REST_EXECUTE = True
+        End SyncLock
         ChilkatRest.AddHeader("Content-Type", "application/json")
         ChilkatRest.AddHeader("Accept", "application/vnd.api+json")
         ' Headers stay on the shared ChilkatRest object between calls, and the update calls add
@@ -137,11 +139,13 @@ NeuVersuch:
         Protokoll.WriteEntry("Shopware6_Category_Delete: " & strUrl, 10)
 
         intCount_2 = 0
-        Do While REST_EXECUTE = True And intCount_2 < 500
-            System.Threading.Thread.Sleep(intCount_2)
-            intCount_2 += 1
-        Loop
-        REST_EXECUTE = True
+        SyncLock REST_EXECUTE_Lock
+            Do While REST_EXECUTE = True And intCount_2 < 500
+                System.Threading.Thread.Sleep(intCount_2)
+                intCount_2 += 1
+            Loop
+            REST_EXECUTE = True
+        End SyncLock
 
         ChilkatRest.AddHeader("Content-Type", "application/json")
         ChilkatRest.AddHeader("Accept", "application/vnd.api+json")
@@ -233,11 +237,13 @@ NeuVersuch:
         Dim strUrl As String = shopadresse & "/api" & SWApiVersion & "/category/" & SWCategoryID
         Protokoll.WriteEntry("Shopware6_Category_Update: " & strUrl & vbNewLine & requestDSb.ToString, 10)
         intCount_2 = 0
-        Do While REST_EXECUTE = True And intCount_2 < 500
-            System.Threading.Thread.Sleep(intCount_2)
-            intCount_2 += 1
-        Loop
-        REST_EXECUTE = True
+        SyncLock REST_EXECUTE_Lock
+            Do While REST_EXECUTE = True And intCount_2 < 500
+                System.Threading.Thread.Sleep(intCount_2)
+                intCount_2 += 1
+            Loop
+            REST_EXECUTE = True
+        End SyncLock
         ChilkatRest.AddHeader("Content-Type", "application/json")
         ChilkatRest.AddHeader("accept", "application/vnd.api+json")
         ' This header sets the language that the translated fields in the body are written for. It
@@ -337,11 +343,13 @@ NeuVersuch:
         strPostmessage = shopadresse & "/api" & SWApiVersion & "/category/" & SWCategoryID
         Protokoll.WriteEntry("Shopware6_Media2CategoryUpdate: " & strPostmessage & vbNewLine & requestDSb.ToString, 10)
         intCount_2 = 0
-        Do While REST_EXECUTE = True And intCount_2 < 500
-            System.Threading.Thread.Sleep(intCount_2)
-            intCount_2 += 1
-        Loop
-        REST_EXECUTE = True
+        SyncLock REST_EXECUTE_Lock
+            Do While REST_EXECUTE = True And intCount_2 < 500
+                System.Threading.Thread.Sleep(intCount_2)
+                intCount_2 += 1
+            Loop
+            REST_EXECUTE = True
+        End SyncLock
         ChilkatRest.AddHeader("Content-Type", "application/json")
         ChilkatRest.AddHeader("accept", "application/vnd.api+json")
         ChilkatRest.AddHeader("sw-language-id", ShopSpracheID.ToLower)

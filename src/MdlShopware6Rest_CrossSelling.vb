@@ -66,11 +66,13 @@ Module MdlShopware6Rest_CrossSelling
             ' Waits while another call has REST_EXECUTE set, sleeping 0, 1, 2 … 499 ms. That is at
             ' most 124,750 ms, about 125 s, in all. After that the request goes ahead even if the
             ' flag is still set.
-            While (REST_EXECUTE And wartezeit < 500)
-                Threading.Thread.Sleep(wartezeit)
-                wartezeit += 1
-            End While
-            REST_EXECUTE = True
+            SyncLock REST_EXECUTE_Lock
+                While (REST_EXECUTE And wartezeit < 500)
+                    Threading.Thread.Sleep(wartezeit)
+                    wartezeit += 1
+                End While
+                REST_EXECUTE = True
+            End SyncLock
             ChilkatRest.AddHeader("Content-Type", "application/json")
             ChilkatRest.AddHeader("Accept", "application/vnd.api+json")
 
@@ -198,11 +200,13 @@ Fehler:
             URI = SWShopURL & "/api" & SWApiVersion & "/product/" & SWProductID.ToLower
             Protokoll.WriteEntry("Shopware6_CrossSelling_Update: " & URI & vbNewLine & sbsend.ToString, 10)
             wartezeit = 0
-            While (REST_EXECUTE And wartezeit < 500)
-                Threading.Thread.Sleep(wartezeit)
-                wartezeit += 1
-            End While
-            REST_EXECUTE = True
+            SyncLock REST_EXECUTE_Lock
+                While (REST_EXECUTE And wartezeit < 500)
+                    Threading.Thread.Sleep(wartezeit)
+                    wartezeit += 1
+                End While
+                REST_EXECUTE = True
+            End SyncLock
             ChilkatRest.AddHeader("Content-Type", "application/json")
             ChilkatRest.AddHeader("Accept", "application/vnd.api+json")
 
@@ -354,12 +358,14 @@ Fehler:
             Protokoll.WriteEntry("Shopware6_CrossSelling_Delete: " & URI, 10)
             Dim Wartezeit As Integer = 0
 
-            While (REST_EXECUTE And Wartezeit < 500)
-                Threading.Thread.Sleep(Wartezeit)
-                Wartezeit += 1
-            End While
+            SyncLock REST_EXECUTE_Lock
+                While (REST_EXECUTE And Wartezeit < 500)
+                    Threading.Thread.Sleep(Wartezeit)
+                    Wartezeit += 1
+                End While
 
-            REST_EXECUTE = True
+                REST_EXECUTE = True
+            End SyncLock
 
             ChilkatRest.AddHeader("Content-Type", "application/json")
             ChilkatRest.AddHeader("Accept", "application/vnd.api+json")

@@ -47,11 +47,13 @@ Module MdlShopware6Rest_Customer
             Protokoll.WriteEntry("Shopware6_Customer_Update: " & URI & vbNewLine & sbsend.ToString, 10)
 
             wartezeit = 0
-            While (REST_EXECUTE And wartezeit < 500)
-                Threading.Thread.Sleep(wartezeit)
-                wartezeit += 1
-            End While
-            REST_EXECUTE = True
+            SyncLock REST_EXECUTE_Lock
+                While (REST_EXECUTE And wartezeit < 500)
+                    Threading.Thread.Sleep(wartezeit)
+                    wartezeit += 1
+                End While
+                REST_EXECUTE = True
+            End SyncLock
             ChilkatRest.AddHeader("Content-Type", "application/json")
             ChilkatRest.AddHeader("accept", "application/vnd.api+json")
             success = ChilkatRest.FullRequestSb("PATCH", URI, sbsend, sbResponseBody)

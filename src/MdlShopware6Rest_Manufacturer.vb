@@ -62,11 +62,13 @@ Module MdlShopware6Rest_Manufacturer
             ' sleeps intZaehler milliseconds, so 500 rounds add up to 0+1+...+499 = 124,750 ms,
             ' about two minutes. After that the flag is taken anyway.
             intZaehler = 0
-            Do While REST_EXECUTE And intZaehler < 500
-                Sleep(intZaehler)
-                intZaehler += 1
-            Loop
-            REST_EXECUTE = True
+            SyncLock REST_EXECUTE_Lock
+                Do While REST_EXECUTE And intZaehler < 500
+                    Sleep(intZaehler)
+                    intZaehler += 1
+                Loop
+                REST_EXECUTE = True
+            End SyncLock
 
             ChilkatRest.AddHeader("Content-Type", "application/json")
             ChilkatRest.AddHeader("Accept", "application/vnd.api+json")
@@ -177,11 +179,13 @@ Shopware6_Manufacturer_Insert_Error:
             Protokoll.WriteEntry("Shopware6_Manufacturer_Update: " & JSONFeldListe & ControlChars.NewLine & sbRequestBody.ToString, 10)
 
             intZaehler = 0
-            Do While REST_EXECUTE And intZaehler < 500
-                Sleep(intZaehler)
-                intZaehler += 1
-            Loop
-            REST_EXECUTE = True
+            SyncLock REST_EXECUTE_Lock
+                Do While REST_EXECUTE And intZaehler < 500
+                    Sleep(intZaehler)
+                    intZaehler += 1
+                Loop
+                REST_EXECUTE = True
+            End SyncLock
 
             ChilkatRest.AddHeader("Content-Type", "application/json")
             ChilkatRest.AddHeader("accept", "application/vnd.api+json")
@@ -260,11 +264,13 @@ Shopware6_Manufacturer_Update_Error:
             Protokoll.WriteEntry("Shopware6_Manufacturer_delete: " & URL, 10)
 
             intZaehler = 0
-            Do While REST_EXECUTE And intZaehler < 500
-                Sleep(intZaehler)
-                intZaehler += 1
-            Loop
-            REST_EXECUTE = True
+            SyncLock REST_EXECUTE_Lock
+                Do While REST_EXECUTE And intZaehler < 500
+                    Sleep(intZaehler)
+                    intZaehler += 1
+                Loop
+                REST_EXECUTE = True
+            End SyncLock
 
             ChilkatRest.AddHeader("Content-Type", "application/json")
             ChilkatRest.AddHeader("Accept", "application/vnd.api+json")
@@ -359,11 +365,13 @@ Shopware6_Manufacturer_Delete_Error:
             Protokoll.WriteEntry("Shopware6_Media2ProductManufacturer_Update: " & JSONFeldListe & ControlChars.NewLine & sbRequestBody.ToString, 10)
 
             intZaehler = 0
-            Do While REST_EXECUTE And intZaehler < 500
-                Sleep(intZaehler)
-                intZaehler += 1
-            Loop
-            REST_EXECUTE = True
+            SyncLock REST_EXECUTE_Lock
+                Do While REST_EXECUTE And intZaehler < 500
+                    Sleep(intZaehler)
+                    intZaehler += 1
+                Loop
+                REST_EXECUTE = True
+            End SyncLock
 
             ChilkatRest.AddHeader("Content-Type", "application/json")
             ChilkatRest.AddHeader("accept", "application/vnd.api+json")

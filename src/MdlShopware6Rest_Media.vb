@@ -48,13 +48,15 @@ Module MdlShopware6Rest_Media
             ' 499 ms, which is at most 124,750 ms (about 125 s) in total. After that the request
             ' goes ahead even if the flag is still set.
             i = 0
-            Do While REST_EXECUTE = True And i < 500
-                System.Threading.Thread.Sleep(i)
-                i = i + 1
-            Loop
-            ' The flag is set before the request and cleared right after it, so other callers of
-            ' the same wait loop hold off while ChilkatRest is in use.
-            REST_EXECUTE = True
+            SyncLock REST_EXECUTE_Lock
+                Do While REST_EXECUTE = True And i < 500
+                    System.Threading.Thread.Sleep(i)
+                    i = i + 1
+                Loop
+                ' The flag is set before the request and cleared right after it, so other callers of
+                ' the same wait loop hold off while ChilkatRest is in use.
+                REST_EXECUTE = True
+            End SyncLock
 
             ' ChilkatRest is shared and keeps its headers between requests. Content-Type is
             ' removed before it is set, so no value from an earlier request remains.
@@ -223,11 +225,13 @@ FEHLER:
             Protokoll.WriteEntry("-- Shopware6_Media_Upload: " & postlink, 10)
 
             i = 0
-            Do While REST_EXECUTE = True And i < 500
-                System.Threading.Thread.Sleep(i)
-                i = i + 1
-            Loop
-            REST_EXECUTE = True
+            SyncLock REST_EXECUTE_Lock
+                Do While REST_EXECUTE = True And i < 500
+                    System.Threading.Thread.Sleep(i)
+                    i = i + 1
+                Loop
+                REST_EXECUTE = True
+            End SyncLock
 
             ChilkatRest.PercentDoneOnSend = True
             ChilkatRest.DebugMode = False
@@ -446,11 +450,13 @@ FEHLER:
             Protokoll.WriteEntry("-- Shopware6_Media_Delete: " & postlink, 10)
 
             i = 0
-            Do While REST_EXECUTE = True And i < 500
-                System.Threading.Thread.Sleep(i)
-                i = i + 1
-            Loop
-            REST_EXECUTE = True
+            SyncLock REST_EXECUTE_Lock
+                Do While REST_EXECUTE = True And i < 500
+                    System.Threading.Thread.Sleep(i)
+                    i = i + 1
+                Loop
+                REST_EXECUTE = True
+            End SyncLock
 
             ChilkatRest.AddHeader("Accept", "application/vnd.api+json")
             responseText = ChilkatRest.FullRequestNoBody("DELETE", postlink)
@@ -530,11 +536,13 @@ FEHLER:
             Protokoll.WriteEntry("-- Shopware6_Media_Update: " & postlink & vbNewLine & RequestBody.ToString, 10)
 
             i = 0
-            Do While REST_EXECUTE = True And i < 500
-                System.Threading.Thread.Sleep(i)
-                i = i + 1
-            Loop
-            REST_EXECUTE = True
+            SyncLock REST_EXECUTE_Lock
+                Do While REST_EXECUTE = True And i < 500
+                    System.Threading.Thread.Sleep(i)
+                    i = i + 1
+                Loop
+                REST_EXECUTE = True
+            End SyncLock
             ChilkatRest.AddHeader("Content-Type", "application/json")
             ChilkatRest.AddHeader("Accept", "application/vnd.api+json")
             ' sw-language-id selects the language that translated fields are written to. The other
@@ -647,11 +655,13 @@ OKAY:
             Protokoll.WriteEntry("-- Shopware6_Document_Insert: " & postlink, 10)
 
             i = 0
-            Do While REST_EXECUTE = True And i < 500
-                System.Threading.Thread.Sleep(i)
-                i = i + 1
-            Loop
-            REST_EXECUTE = True
+            SyncLock REST_EXECUTE_Lock
+                Do While REST_EXECUTE = True And i < 500
+                    System.Threading.Thread.Sleep(i)
+                    i = i + 1
+                Loop
+                REST_EXECUTE = True
+            End SyncLock
             ChilkatRest.PercentDoneOnSend = True
             ChilkatRest.DebugMode = False
             ChilkatRest.RemoveHeader("sw-language-id")
@@ -905,11 +915,13 @@ FEHLER:
             Protokoll.WriteEntry("-- Shopware6_Document_BlankoInsert: " & postlink & vbNewLine & RequestBody.ToString, 10)
 
             i = 0
-            Do While REST_EXECUTE = True And i < 500
-                System.Threading.Thread.Sleep(i)
-                i = i + 1
-            Loop
-            REST_EXECUTE = True
+            SyncLock REST_EXECUTE_Lock
+                Do While REST_EXECUTE = True And i < 500
+                    System.Threading.Thread.Sleep(i)
+                    i = i + 1
+                Loop
+                REST_EXECUTE = True
+            End SyncLock
 
             ChilkatRest.RemoveHeader("Content-Type")
             ChilkatRest.AddHeader("Content-Type", "application/json")

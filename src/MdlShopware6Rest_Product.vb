@@ -94,13 +94,15 @@ Module MdlShopware6Rest_Product
             Counter = 0
             ' Waits while another request holds REST_EXECUTE, sleeping 0, 1, 2 ... ms. After 500
             ' rounds, about 125 s in total (the sum of 0 to 499 ms), it goes ahead anyway.
-            While REST_EXECUTE And Counter < 500
-                Thread.Sleep(Counter)
-                Counter += 1
-            End While
-            ' The flag is set before the request and cleared right after it, so other callers of
-            ' the shared ChilkatRest wait in the loop above.
-            REST_EXECUTE = True
+            SyncLock REST_EXECUTE_Lock
+                While REST_EXECUTE And Counter < 500
+                    Thread.Sleep(Counter)
+                    Counter += 1
+                End While
+                ' The flag is set before the request and cleared right after it, so other callers of
+                ' the shared ChilkatRest wait in the loop above.
+                REST_EXECUTE = True
+            End SyncLock
             ChilkatRest.AddHeader("Content-Type", "application/json")
             ChilkatRest.AddHeader("Accept", "application/vnd.api+json")
             ' ChilkatRest is shared and keeps added headers. Removing sw-language-id keeps a
@@ -226,11 +228,13 @@ Fehler:
             Url = Shop1_clean & "/api" & SWApiVersion & "/product/" & SWProductID
             Protokoll.WriteEntry("Shopware6_Product_update: " & Url & vbNewLine & resp_RequestBody.ToString, 10)
             Counter = 0
-            While REST_EXECUTE And Counter < 500
-                Thread.Sleep(Counter)
-                Counter += 1
-            End While
-            REST_EXECUTE = True
+            SyncLock REST_EXECUTE_Lock
+                While REST_EXECUTE And Counter < 500
+                    Thread.Sleep(Counter)
+                    Counter += 1
+                End While
+                REST_EXECUTE = True
+            End SyncLock
             ChilkatRest.AddHeader("Content-Type", "application/json")
             ChilkatRest.AddHeader("accept", "application/vnd.api+json")
             ' This header selects which translation the PATCH writes to.
@@ -777,11 +781,13 @@ Fehler:
             Url = Shop1_clean & "/api" & SWApiVersion & "/product/" & SWProductID.ToLower
             Protokoll.WriteEntry("Shopware6_Product_Delete: " & Url, 10)
             Counter = 0
-            While REST_EXECUTE And Counter < 500
-                Thread.Sleep(Counter)
-                Counter += 1
-            End While
-            REST_EXECUTE = True
+            SyncLock REST_EXECUTE_Lock
+                While REST_EXECUTE And Counter < 500
+                    Thread.Sleep(Counter)
+                    Counter += 1
+                End While
+                REST_EXECUTE = True
+            End SyncLock
             ChilkatRest.AddHeader("Content-Type", "application/json")
             ChilkatRest.AddHeader("Accept", "application/vnd.api+json")
             ChilkatRest.RemoveHeader("sw-language-id")
@@ -850,11 +856,13 @@ Fehler:
                 Url = Shop1_clean & "/api" & SWApiVersion & "/product/" & SWProductID.ToLower & "/categories/" & ji.ToLower
                 Protokoll.WriteEntry("Shopware6_Product2Category_Delete: " & Url, 10)
                 CounterDelayExecute = 0
-                While REST_EXECUTE And CounterDelayExecute < 500
-                    Thread.Sleep(CounterDelayExecute)
-                    CounterDelayExecute += 1
-                End While
-                REST_EXECUTE = True
+                SyncLock REST_EXECUTE_Lock
+                    While REST_EXECUTE And CounterDelayExecute < 500
+                        Thread.Sleep(CounterDelayExecute)
+                        CounterDelayExecute += 1
+                    End While
+                    REST_EXECUTE = True
+                End SyncLock
                 ChilkatRest.AddHeader("Content-Type", "application/json")
                 ChilkatRest.AddHeader("Accept", "application/vnd.api+json")
                 ChilkatRest.RemoveHeader("sw-language-id")
@@ -920,11 +928,13 @@ Fehler:
                         Url = Shop1_clean & "/api" & SWApiVersion & "/product/" & SWProductID.ToLower & "/visibilities/" & Visibility_ID.ToLower
                         Protokoll.WriteEntry("Shopware6_Product2Visibility_Delete: " & Url, 10)
                         CounterDelayExecute = 0
-                        While REST_EXECUTE And CounterDelayExecute < 500
-                            Thread.Sleep(CounterDelayExecute)
-                            CounterDelayExecute += 1
-                        End While
-                        REST_EXECUTE = True
+                        SyncLock REST_EXECUTE_Lock
+                            While REST_EXECUTE And CounterDelayExecute < 500
+                                Thread.Sleep(CounterDelayExecute)
+                                CounterDelayExecute += 1
+                            End While
+                            REST_EXECUTE = True
+                        End SyncLock
                         ChilkatRest.AddHeader("Content-Type", "application/json")
                         ChilkatRest.AddHeader("Accept", "application/vnd.api+json")
                         ChilkatRest.RemoveHeader("sw-language-id")
@@ -1018,11 +1028,13 @@ Fehler:
             Url = Shop1_clean & "/api" & SWApiVersion & "/product/" & SWProductID
             Protokoll.WriteEntry("Shopware6_Media2Product_Update: " & Url & vbNewLine & resp_RequestBody.ToString, 10)
             Counter2 = 0
-            While REST_EXECUTE And Counter2 < 500
-                Thread.Sleep(Counter2)
-                Counter2 += 1
-            End While
-            REST_EXECUTE = True
+            SyncLock REST_EXECUTE_Lock
+                While REST_EXECUTE And Counter2 < 500
+                    Thread.Sleep(Counter2)
+                    Counter2 += 1
+                End While
+                REST_EXECUTE = True
+            End SyncLock
             ChilkatRest.AddHeader("Content-Type", "application/json")
             ChilkatRest.AddHeader("accept", "application/vnd.api+json")
             ChilkatRest.AddHeader("sw-language-id", ShopSpracheID.ToLower)
@@ -1132,11 +1144,13 @@ Fehler:
             Url = Shop1_clean & "/api" & SWApiVersion & "/search/product"
             Protokoll.WriteEntry("Shopware6_Product_GetCustomFields: " & Url & vbNewLine & resp_RequestBody.ToString, 10)
             Counter = 0
-            While REST_EXECUTE And Counter < 500
-                Thread.Sleep(Counter)
-                Counter += 1
-            End While
-            REST_EXECUTE = True
+            SyncLock REST_EXECUTE_Lock
+                While REST_EXECUTE And Counter < 500
+                    Thread.Sleep(Counter)
+                    Counter += 1
+                End While
+                REST_EXECUTE = True
+            End SyncLock
             ChilkatRest.AddHeader("Content-Type", "application/json")
             ChilkatRest.AddHeader("accept", "application/vnd.api+json")
             ChilkatRest.AddHeader("sw-language-id", ShopspracheID.ToLower)
@@ -1231,11 +1245,13 @@ Fehler:
             Url = Shop1_clean & "/api" & SWApiVersion & "/product/" & ProductStockDeliveryTimeID.ProductID
             Protokoll.WriteEntry("Shopware6_Product_UpdateStockDeliverytime: " & Url & vbNewLine & resp_RequestBody.ToString, 10)
             Counter = 0
-            While REST_EXECUTE And Counter < 500
-                Thread.Sleep(Counter)
-                Counter += 1
-            End While
-            REST_EXECUTE = True
+            SyncLock REST_EXECUTE_Lock
+                While REST_EXECUTE And Counter < 500
+                    Thread.Sleep(Counter)
+                    Counter += 1
+                End While
+                REST_EXECUTE = True
+            End SyncLock
             ChilkatRest.AddHeader("Content-Type", "application/json")
             ChilkatRest.AddHeader("accept", "application/vnd.api+json")
 

@@ -105,13 +105,15 @@ lRequery:
             ShopwareAdresse = ShopwareAdresse_Absolute & "/api" & SWApiVersion & "/product/" & SWProductID.ToLower & "/prices/" & SW6ProductPriceRuleID.ToLower
             Protokoll.WriteEntry("Shopware6_ProductPriceRule_Delete: " & ShopwareAdresse, ProtokollAusgabeLevel.STANDARD)
 
-            For I = 0 To 499
-                If REST_EXECUTE = False Then
-                    Exit For
-                End If
-                Threading.Thread.Sleep(I)
-            Next
-            REST_EXECUTE = True
+            SyncLock REST_EXECUTE_Lock
+                For I = 0 To 499
+                    If REST_EXECUTE = False Then
+                        Exit For
+                    End If
+                    Threading.Thread.Sleep(I)
+                Next
+                REST_EXECUTE = True
+            End SyncLock
 
             ' The language header is removed so one left over from an earlier request is not sent
             ' with the DELETE.
@@ -269,13 +271,15 @@ lRequery:
         End If
 
 
-        For REST_WAIT = 0 To 499
-            If REST_EXECUTE = False Then
-                Exit For
-            End If
-            Threading.Thread.Sleep(REST_WAIT)
-        Next
-        REST_EXECUTE = True
+        SyncLock REST_EXECUTE_Lock
+            For REST_WAIT = 0 To 499
+                If REST_EXECUTE = False Then
+                    Exit For
+                End If
+                Threading.Thread.Sleep(REST_WAIT)
+            Next
+            REST_EXECUTE = True
+        End SyncLock
 
         ChilkatRest.AddHeader("Content-Type", "application/json")
         ChilkatRest.AddHeader("Accept", "application/vnd.api+json")

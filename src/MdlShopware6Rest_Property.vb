@@ -896,13 +896,15 @@ Fehler:
             ' This waits for another request on the shared ChilkatRest object. While REST_EXECUTE
             ' is set, it sleeps 0, 1, 2 … 499 ms, which is at most 124,750 ms in total. It then
             ' continues whether or not the flag was released.
-            For x = 0 To 499
-                If Not REST_EXECUTE Then Exit For
-                System.Threading.Thread.Sleep(x)
-            Next
-            ' The flag is set before the request and cleared after it, so that other callers of
-            ' the shared ChilkatRest object wait in the loop above.
-            REST_EXECUTE = True
+            SyncLock REST_EXECUTE_Lock
+                For x = 0 To 499
+                    If Not REST_EXECUTE Then Exit For
+                    System.Threading.Thread.Sleep(x)
+                Next
+                ' The flag is set before the request and cleared after it, so that other callers of
+                ' the shared ChilkatRest object wait in the loop above.
+                REST_EXECUTE = True
+            End SyncLock
             ChilkatRest.AddHeader("Content-Type", "application/json")
             ChilkatRest.AddHeader("Accept", "application/vnd.api+json")
             ' Headers added to ChilkatRest stay on for later requests. The language header left by
@@ -997,11 +999,13 @@ Fehler:
 
             APICommand = ShopAbsoluteAdresse & "/api" & SWApiVersion & "/property-group"
             Protokoll.WriteEntry("Shopware6_Property_AusprägungInsert:" & APICommand & vbNewLine & RequestString.ToString, 10)
-            For x = 0 To 499
-                If Not REST_EXECUTE Then Exit For
-                System.Threading.Thread.Sleep(x)
-            Next
-            REST_EXECUTE = True
+            SyncLock REST_EXECUTE_Lock
+                For x = 0 To 499
+                    If Not REST_EXECUTE Then Exit For
+                    System.Threading.Thread.Sleep(x)
+                Next
+                REST_EXECUTE = True
+            End SyncLock
             ChilkatRest.AddHeader("Accept", "application/vnd.api+json")
             ChilkatRest.AddHeader("Content-Type", "application/json")
             ChilkatRest.AddHeader("sw-language-id", HauptspracheID)
@@ -1098,11 +1102,13 @@ Fehler:
 
             APICommand = ShopAbsoluteAdresse & "/api" & SWApiVersion & "/property-group/" & HauptspracheAusprägungID.ToLower
             Protokoll.WriteEntry("Shopware6_Property_AusprägungInsertSprache:" & APICommand & vbNewLine & RequestString.ToString, 10)
-            For x = 0 To 499
-                If Not REST_EXECUTE Then Exit For
-                System.Threading.Thread.Sleep(x)
-            Next
-            REST_EXECUTE = True
+            SyncLock REST_EXECUTE_Lock
+                For x = 0 To 499
+                    If Not REST_EXECUTE Then Exit For
+                    System.Threading.Thread.Sleep(x)
+                Next
+                REST_EXECUTE = True
+            End SyncLock
             ChilkatRest.AddHeader("Accept", "application/vnd.api+json")
             ChilkatRest.AddHeader("Content-Type", "application/json")
             ChilkatRest.AddHeader("sw-language-id", SpracheID.ToLower)
@@ -1207,11 +1213,13 @@ Fehler:
             ' log texts.
             APICommand = ShopAbsoluteAdresse & "/api" & SWApiVersion & "/property-group" & "/" & AusprägungID.ToLower & "/options"
             Protokoll.WriteEntry("Shopware6_Property_VarianteInsert:" & APICommand & vbNewLine & RequestString.ToString, 10)
-            For x = 0 To 499
-                If Not REST_EXECUTE Then Exit For
-                System.Threading.Thread.Sleep(x)
-            Next
-            REST_EXECUTE = True
+            SyncLock REST_EXECUTE_Lock
+                For x = 0 To 499
+                    If Not REST_EXECUTE Then Exit For
+                    System.Threading.Thread.Sleep(x)
+                Next
+                REST_EXECUTE = True
+            End SyncLock
             ChilkatRest.AddHeader("Accept", "application/vnd.api+json")
             ChilkatRest.AddHeader("Content-Type", "application/json")
             ' The main language is set, so the posted name becomes the option's name in the main
@@ -1296,11 +1304,13 @@ Fehler:
             ' header decides which translation the name is written to.
             APICommand = ShopAbsoluteAdresse & "/api" & SWApiVersion & "/property-group/" & AusprägungHauptspracheID.ToLower & "/options/" & VarianteHauptspracheID.ToLower
             Protokoll.WriteEntry("Shopware6_Property_VarianteInsertSprache:" & APICommand & vbNewLine & RequestString.ToString, 10)
-            For x = 0 To 499
-                If Not REST_EXECUTE Then Exit For
-                System.Threading.Thread.Sleep(x)
-            Next
-            REST_EXECUTE = True
+            SyncLock REST_EXECUTE_Lock
+                For x = 0 To 499
+                    If Not REST_EXECUTE Then Exit For
+                    System.Threading.Thread.Sleep(x)
+                Next
+                REST_EXECUTE = True
+            End SyncLock
             ChilkatRest.AddHeader("Accept", "application/vnd.api+json")
             ChilkatRest.AddHeader("Content-Type", "application/json")
             ChilkatRest.AddHeader("sw-language-id", SpracheID)
@@ -1431,11 +1441,13 @@ Fehler:
 
             Protokoll.WriteEntry("Shopware6_Property_SetConfiguratorset:" & APICommand & RequestString.ToString, 10)
 
-            For x = 0 To 499
-                If Not REST_EXECUTE Then Exit For
-                System.Threading.Thread.Sleep(x)
-            Next
-            REST_EXECUTE = True
+            SyncLock REST_EXECUTE_Lock
+                For x = 0 To 499
+                    If Not REST_EXECUTE Then Exit For
+                    System.Threading.Thread.Sleep(x)
+                Next
+                REST_EXECUTE = True
+            End SyncLock
             ChilkatRest.AddHeader("Accept", "application/vnd.api+json")
             ChilkatRest.AddHeader("Content-Type", "application/json")
             ChilkatRest.AddHeader("sw-language-id", HauptspracheID)
@@ -1578,11 +1590,13 @@ Fehler:
             APICommand = ShopAbsoluteAdresse & "/api" & SWApiVersion & "/product/" & ArtikelID.ToLower
 
             Protokoll.WriteEntry("Shopware6_Property_Eigenschaftsetzen:" & APICommand & vbNewLine & RequestString.ToString, 10)
-            For x = 0 To 499
-                If Not REST_EXECUTE Then Exit For
-                System.Threading.Thread.Sleep(x)
-            Next
-            REST_EXECUTE = True
+            SyncLock REST_EXECUTE_Lock
+                For x = 0 To 499
+                    If Not REST_EXECUTE Then Exit For
+                    System.Threading.Thread.Sleep(x)
+                Next
+                REST_EXECUTE = True
+            End SyncLock
             ChilkatRest.AddHeader("Accept", "application/vnd.api+json")
             ChilkatRest.AddHeader("Content-Type", "application/json")
             ChilkatRest.AddHeader("sw-language-id", HauptspracheID)
@@ -1684,12 +1698,14 @@ Fehler:
             APICommand = ShopAbsoluteAdresse & "/api" & SWApiVersion & "/product/" & VarianteID.ToLower
 
             Protokoll.WriteEntry("Shopware6_Property_SetParent_And_Option_On_Variant:" & APICommand & vbNewLine & RequestString.ToString, 10)
-            For Wartezeit = 0 To 499
-                If Not REST_EXECUTE Then Exit For
-                System.Threading.Thread.Sleep(Wartezeit)
-            Next
+            SyncLock REST_EXECUTE_Lock
+                For Wartezeit = 0 To 499
+                    If Not REST_EXECUTE Then Exit For
+                    System.Threading.Thread.Sleep(Wartezeit)
+                Next
 
-            REST_EXECUTE = True
+                REST_EXECUTE = True
+            End SyncLock
             ChilkatRest.AddHeader("Accept", "application/vnd.api+json")
             ChilkatRest.AddHeader("Content-Type", "application/json")
             ChilkatRest.AddHeader("sw-language-id", HauptspracheID)

@@ -49,12 +49,14 @@ Module MdlShopware6Rest_Salutation
             intRunner = 0
             ' Waits while another request holds REST_EXECUTE, sleeping 0, 1, 2 ... 499 ms. After
             ' 500 rounds (about 125 s in total) the request is sent anyway.
-            Do While REST_EXECUTE = True And intRunner < 500
-                System.Threading.Thread.Sleep(intRunner)
-                intRunner += 1
-            Loop
-            'lockt andere Anfragen - bis unten gesetzt wird
-            REST_EXECUTE = True
+            SyncLock REST_EXECUTE_Lock
+                Do While REST_EXECUTE = True And intRunner < 500
+                    System.Threading.Thread.Sleep(intRunner)
+                    intRunner += 1
+                Loop
+                'lockt andere Anfragen - bis unten gesetzt wird
+                REST_EXECUTE = True
+            End SyncLock
             'Initialisiert den Request - Pflichtfeld - erlaubt automatisch alle anderen Parameter in der REST API
             ChilkatRest.AddHeader("Content-Type", "application/json")
             ChilkatRest.AddHeader("Accept", "application/vnd.api+json")
@@ -149,12 +151,14 @@ ErrorHandling:
 
             'Nun noch warten falls mehrere Aufrufe parallel getätigt wurden.
             intRunner = 0
-            Do While REST_EXECUTE = True And intRunner < 500
-                System.Threading.Thread.Sleep(intRunner)
-                intRunner += 1
-            Loop
-            'lockt andere Anfragen - bis unten gesetzt wird
-            REST_EXECUTE = True
+            SyncLock REST_EXECUTE_Lock
+                Do While REST_EXECUTE = True And intRunner < 500
+                    System.Threading.Thread.Sleep(intRunner)
+                    intRunner += 1
+                Loop
+                'lockt andere Anfragen - bis unten gesetzt wird
+                REST_EXECUTE = True
+            End SyncLock
             ChilkatRest.AddHeader("Content-Type", "application/json")
             ChilkatRest.AddHeader("Accept", "application/vnd.api+json")
             'Ohne SW-Language-ID

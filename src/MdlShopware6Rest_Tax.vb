@@ -41,12 +41,14 @@ Module MdlShopware6Rest_Tax
             Dim i As Integer = 0
             ' The wait grows by 1 ms each round, so the total wait is at most 0+1+...+499 ms,
             ' about 125 s. After that the request goes out even if the flag is still set.
-            Do While REST_EXECUTE And i < 500
-                System.Threading.Thread.Sleep(i)
-                i += 1
-            Loop
-            'jetzt sperren:
-            REST_EXECUTE = True
+            SyncLock REST_EXECUTE_Lock
+                Do While REST_EXECUTE And i < 500
+                    System.Threading.Thread.Sleep(i)
+                    i += 1
+                Loop
+                'jetzt sperren:
+                REST_EXECUTE = True
+            End SyncLock
             ChilkatRest.AddHeader("Content-Type", "application/json")
             ChilkatRest.AddHeader("Accept", "application/vnd.api+json")
             ' Headers added to ChilkatRest stay on it, and the order calls set sw-language-id. It
@@ -146,12 +148,14 @@ FEHLERAUSGABE:
 
             'sleep, solange andere den Zugriff sperren:
             Dim i As Integer = 0
-            Do While REST_EXECUTE And i < 500
-                System.Threading.Thread.Sleep(i)
-                i += 1
-            Loop
-            'jetzt sperren:
-            REST_EXECUTE = True
+            SyncLock REST_EXECUTE_Lock
+                Do While REST_EXECUTE And i < 500
+                    System.Threading.Thread.Sleep(i)
+                    i += 1
+                Loop
+                'jetzt sperren:
+                REST_EXECUTE = True
+            End SyncLock
             ChilkatRest.AddHeader("Content-Type", "application/json")
             ChilkatRest.AddHeader("Accept", "application/vnd.api+json")
             ChilkatRest.RemoveHeader("sw-language-id")

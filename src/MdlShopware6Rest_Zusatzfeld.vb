@@ -134,14 +134,16 @@ Module MdlShopware6Rest_Zusatzfeld
             Dim WS_POST As String = WS_Base & "/api" & SWApiVersion & "/custom-field-set"
             Protokoll.WriteEntry("Shopware6_ZusatzfeldSet_insert: " & WS_POST & vbNewLine & RequestJSON.ToString, 10)
 
-            For I = 0 To 499
-                If REST_EXECUTE = False Then Exit For
-                Threading.Thread.Sleep(I)
-            Next
+            SyncLock REST_EXECUTE_Lock
+                For I = 0 To 499
+                    If REST_EXECUTE = False Then Exit For
+                    Threading.Thread.Sleep(I)
+                Next
 
-            ' Marks the shared ChilkatRest object as busy for the waiting loops in the other
-            ' insert functions, and is cleared right after the request.
-            REST_EXECUTE = True
+                ' Marks the shared ChilkatRest object as busy for the waiting loops in the other
+                ' insert functions, and is cleared right after the request.
+                REST_EXECUTE = True
+            End SyncLock
             ChilkatRest.AddHeader("Content-Type", "application/json")
             ChilkatRest.AddHeader("Accept", "application/vnd.api+json")
             ChilkatRest.AddHeader("sw-language-id", HauptspracheID)
@@ -242,12 +244,14 @@ Fehlerausstieg:
             Dim WS_POST As String = WS_Base & "/api" & SWApiVersion & "/custom-field-set/" & custom_field_set_ID.ToLower & "/custom-fields"
             Protokoll.WriteEntry("Shopware6_Zusatzfeld_insert: " & WS_POST & vbNewLine & RequestJSON.ToString, 10)
 
-            For I = 0 To 499
-                If REST_EXECUTE = False Then Exit For
-                Threading.Thread.Sleep(I)
-            Next
+            SyncLock REST_EXECUTE_Lock
+                For I = 0 To 499
+                    If REST_EXECUTE = False Then Exit For
+                    Threading.Thread.Sleep(I)
+                Next
 
-            REST_EXECUTE = True
+                REST_EXECUTE = True
+            End SyncLock
             ChilkatRest.AddHeader("Content-Type", "application/json")
             ChilkatRest.AddHeader("Accept", "application/vnd.api+json")
             ChilkatRest.AddHeader("sw-language-id", HauptspracheID)
@@ -332,12 +336,14 @@ Fehlerausstieg:
             Dim WS_POST As String = WS_Base & "/api" & SWApiVersion & "/custom-field-set/" & custom_field_set_ID.ToLower
             Protokoll.WriteEntry("Shopware6_ZusatzfeldRelation_insert: " & WS_POST & vbNewLine & RequestJSON.ToString, 10)
 
-            For I = 0 To 499
-                If REST_EXECUTE = False Then Exit For
-                Threading.Thread.Sleep(I)
-            Next
+            SyncLock REST_EXECUTE_Lock
+                For I = 0 To 499
+                    If REST_EXECUTE = False Then Exit For
+                    Threading.Thread.Sleep(I)
+                Next
 
-            REST_EXECUTE = True
+                REST_EXECUTE = True
+            End SyncLock
             ChilkatRest.AddHeader("Content-Type", "application/json")
             ChilkatRest.AddHeader("Accept", "application/vnd.api+json")
             ChilkatRest.AddHeader("sw-language-id", HauptspracheID)

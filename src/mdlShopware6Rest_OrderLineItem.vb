@@ -72,21 +72,23 @@ Module MdlShopware6Rest_OrderLineItem
             Protokoll.WriteEntry("OrderLineItem_Insert: " & myrequest.ToString, 10)
 
             '---> Workaroundfehler aktivieren
-            For I = 0 To 499
-                If Not REST_EXECUTE Then Exit For
-                Thread.Sleep(I)
-            Next
+            SyncLock REST_EXECUTE_Lock
+                For I = 0 To 499
+                    If Not REST_EXECUTE Then Exit For
+                    Thread.Sleep(I)
+                Next
 
-            ChilkatRest.AddHeader("Content-Type", "application/json")
-            ChilkatRest.AddHeader("Accept", "application/vnd.api+json")
-            ' Headers stay on the shared ChilkatRest object between calls, so a language header
-            ' set elsewhere is removed here.
-            ChilkatRest.RemoveHeader("sw-language-id")
-            ChilkatRest.AddHeader("sw-version-id", "7160377491a64891bfe256bc2fe6a55f")
+                ChilkatRest.AddHeader("Content-Type", "application/json")
+                ChilkatRest.AddHeader("Accept", "application/vnd.api+json")
+                ' Headers stay on the shared ChilkatRest object between calls, so a language header
+                ' set elsewhere is removed here.
+                ChilkatRest.RemoveHeader("sw-language-id")
+                ChilkatRest.AddHeader("sw-version-id", "7160377491a64891bfe256bc2fe6a55f")
 
-            ' Setting the flag makes the other function's wait loop hold back until this request
-            ' returns.
-            REST_EXECUTE = True
+                ' Setting the flag makes the other function's wait loop hold back until this request
+                ' returns.
+                REST_EXECUTE = True
+            End SyncLock
             success = ChilkatRest.FullRequestSb("POST",
                                                 shopwebaddress & "/api/v2/_action/order/4affcc14cbb347a1affbceef31249dc6/lineItem",
                                                 myrequest,
@@ -189,11 +191,13 @@ Fehlerprotokoll:
             url = shopwebaddress & "/api" & SWApiVersion & "/order/" & orderid & "/line-items"
             Protokoll.WriteEntry("Shopware6_OrderLineItem_Get: " & url, 10)
             '---> Workaroundfehler aktivieren
-            For I = 0 To 499
-                If Not REST_EXECUTE Then Exit For
-                Thread.Sleep(I)
-            Next
-            REST_EXECUTE = True
+            SyncLock REST_EXECUTE_Lock
+                For I = 0 To 499
+                    If Not REST_EXECUTE Then Exit For
+                    Thread.Sleep(I)
+                Next
+                REST_EXECUTE = True
+            End SyncLock
             ChilkatRest.AddHeader("Content-Type", "application/json")
             ChilkatRest.AddHeader("accept", "application/vnd.api+json")
 
