@@ -313,6 +313,11 @@ Partial Public Class FrmAbgleich
                                                 Exit Select
                                             End If
 
+                                            ' Plain address fields are sent per address below, not as customer fields.
+                                            If Feldzuweisungsrow("ZIELTABELLE").ToString.ToUpper = "CUSTOMER_ADDRESS" Then
+                                                Exit Select
+                                            End If
+
                                             Try
                                                 ' In der Ansprechpartneradresse oder auch in der Ansprechpartnergruppe steht das NICHT zur Verfügung und kann als String formatiert werden.
                                                 If Not SortedList.ContainsKey(LL_FXWert.Feldname) Then
@@ -347,13 +352,13 @@ Partial Public Class FrmAbgleich
                         ' Walk the members from the last index down. DeleteAt(i) shifts only the
                         ' members after i, so the ones still to visit keep their index. The
                         ' deleted member is added back by UpdateInt as a JSON number, e.g. the
-                        ' text "5" becomes 5. Names are compared in lower case, so the set must
-                        ' hold lower-case names.
+                        ' text "5" becomes 5; a text that is not a number stays as it is. Names
+                        ' are compared in lower case, so the set must hold lower-case names.
                         If CustomFields_Alle_Integer_Felder.Count > 0 And CustomFields_JSON_Controller.Size > 0 Then
                             i = CustomFields_JSON_Controller.Size - 1
                             While i >= 0
                                 FeldName = CustomFields_JSON_Controller.NameAt(i)
-                                If CustomFields_Alle_Integer_Felder.Contains(FeldName.ToLower) Then
+                                If CustomFields_Alle_Integer_Felder.Contains(FeldName.ToLower) AndAlso IsNumeric(CustomFields_JSON_Controller.StringAt(i)) Then
                                     FeldValue = CustomFields_JSON_Controller.StringAt(i)
                                     CustomFields_JSON_Controller.DeleteAt(i)
                                     CustomFields_JSON_Controller.UpdateInt(FeldName, CInt(FeldValue))
@@ -565,6 +570,11 @@ Partial Public Class FrmAbgleich
                                                     Exit Select
                                                 End If
 
+                                                ' Plain customer fields were sent in the customer pass.
+                                                If Feldzuweisungsrow("ZIELTABELLE").ToString.ToUpper = "CUSTOMER" Then
+                                                    Exit Select
+                                                End If
+
                                                 Try
                                                     ' Plain fields keep their two-character type prefix
                                                     ' in front of the address path: "s_street" with j =
@@ -604,7 +614,7 @@ Partial Public Class FrmAbgleich
                                 i = CustomFields_JSON_Controller.Size - 1
                                 While i >= 0
                                     FeldName = CustomFields_JSON_Controller.NameAt(i)
-                                    If CustomFields_Alle_Integer_Felder.Contains(FeldName.ToLower) Then
+                                    If CustomFields_Alle_Integer_Felder.Contains(FeldName.ToLower) AndAlso IsNumeric(CustomFields_JSON_Controller.StringAt(i)) Then
                                         FeldValue = CustomFields_JSON_Controller.StringAt(i)
                                         CustomFields_JSON_Controller.DeleteAt(i)
                                         CustomFields_JSON_Controller.UpdateInt(FeldName, CInt(FeldValue))

@@ -720,12 +720,11 @@ Partial Public Class FrmAbgleich
                                 If (CustomFields_Alle_Integer_Felder.Count > 0 Or CustomFields_Alle_Boolean_Felder.Count > 0) And customFields.Size > 0 Then
                                     For Idx = customFields.Size - 1 To 0 Step -1
                                         FeldName = customFields.NameAt(Idx)
-                                        If CustomFields_Alle_Integer_Felder.Contains(FeldName.ToLower) Then
+                                        If CustomFields_Alle_Integer_Felder.Contains(FeldName.ToLower) AndAlso IsNumeric(customFields.StringAt(Idx)) Then
                                             TMPString = customFields.StringAt(Idx)
                                             customFields.DeleteAt(Idx)
-                                            ' CInt throws when the stored text is not a whole
-                                            ' number, and that exception is not caught in this
-                                            ' method.
+                                            ' A stored text that is not a number is left as it
+                                            ' is.
                                             customFields.UpdateInt(FeldName, CInt(TMPString))
                                         End If
                                         If CustomFields_Alle_Boolean_Felder.Contains(FeldName.ToLower) Then

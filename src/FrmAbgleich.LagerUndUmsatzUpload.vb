@@ -25,6 +25,7 @@ Partial Public Class FrmAbgleich
         Dim BelegNr As String
         ' Taken before any table is read so it can serve as the next run's starting point.
         Dim StartTime As DateTime = Now
+        Dim LagerImShopGesetzt As Boolean = True
         Dim AnzahlSelect, AnzahlRecords As Integer
         Dim ID As Integer = 0
         ' Rows fetched per ReadFieldListValuesChunk call.
@@ -527,9 +528,9 @@ Partial Public Class FrmAbgleich
             BGWResult.Art = BGWProgressArt.DGVSTATUSMELDUNG
             BGWResult.DGVStatusmeldung = Meldung
             BGW.ReportProgress(0, BGWResult)
-            ' A failed shop update is reported as FEHLER, and the run goes on to record the sync
-            ' times.
+            ' A failed shop update is reported as FEHLER, and the sync times are not recorded.
             If Not Shipping_Instock_setzen(HSetArtikel) Then
+                LagerImShopGesetzt = False
                 BGWResult.Art = BGWProgressArt.FEHLER
                 BGWResult.Meldung = "Fehler beim Setzen vom Lagerbestand im Shop --> Protokoll!"
                 BGW.ReportProgress(0, BGWResult)
@@ -545,12 +546,14 @@ Partial Public Class FrmAbgleich
         BGW.ReportProgress(0, BGWResult)
 
         ' All three timestamps get StartTime, not Now. Changes written while this run was reading
-        ' then fall into the next window. They are written whether or not Shipping_Instock_setzen
-        ' returned True. Every cancellation exit before this point leaves them unchanged, so the
-        ' next run scans the same window again.
-        FBSetProgrammParameter("SYNCZEIT_ARTIKUMSATZ_LTZERFOLG", FBProgramParameterType.DATE, StartTime, "APPPARAMETER", Nothing)
-        FBSetProgrammParameter("SYNCZEIT_ARTIKVORGANG_LTZERFOLG", FBProgramParameterType.DATE, StartTime, "APPPARAMETER", Nothing)
-        FBSetProgrammParameter("SYNCZEIT_ARTIKLAGER_LTZERFOLG", FBProgramParameterType.DATE, StartTime, "APPPARAMETER", Nothing)
+        ' then fall into the next window. They are written only when Shipping_Instock_setzen did
+        ' not fail. Every cancellation exit before this point leaves them unchanged, so the next
+        ' run scans the same window again.
+        If LagerImShopGesetzt Then
+            FBSetProgrammParameter("SYNCZEIT_ARTIKUMSATZ_LTZERFOLG", FBProgramParameterType.DATE, StartTime, "APPPARAMETER", Nothing)
+            FBSetProgrammParameter("SYNCZEIT_ARTIKVORGANG_LTZERFOLG", FBProgramParameterType.DATE, StartTime, "APPPARAMETER", Nothing)
+            FBSetProgrammParameter("SYNCZEIT_ARTIKLAGER_LTZERFOLG", FBProgramParameterType.DATE, StartTime, "APPPARAMETER", Nothing)
+        End If
 
         If BGW.CancellationPending = True Then
             e.Cancel = True

@@ -380,8 +380,8 @@ Partial Public Class FrmEinstSyncArtikPreise
                 StaffelText = "IF(ARTIKEL.Vk" & VkpGruppe & "__RabKz=False,ARTIKEL.VK" & VkpGruppe & "__PreisNt,"
                 StaffelText = StaffelText & "IF(VAL(ARTIKEL.Vk" & VkpGruppe & "__Rab0__Mge)=0,ARTIKEL.VK" & VkpGruppe & "__PreisNt,"
                 StaffelText = StaffelText & "IF(VAL(ARTIKEL.Vk" & VkpGruppe & "__Rab0__Mge)>1,ARTIKEL.VK" & VkpGruppe & "__PreisNt,"
-                StaffelText = StaffelText & "IF(ARTIKEL.VK" & VkpGruppe & "__IklStKz=true,NULLSAFE(ARTIKEL.VK" & VkpGruppe & "__Rab0__Pr),NULLSAFE(ARTIKEL.VK" & VkpGruppe & "__Rab0__Pr) / ((100+NULLSAFE(ARTIKEL_STSCHL_MANDANT_UST.Sz))/100)))))"
-                ' Net tier 0 takes Rab0__Pr unchanged when IklStKz is true, else divides by (100 +
+                StaffelText = StaffelText & "IF(ARTIKEL.VK" & VkpGruppe & "__IklStKz=false,NULLSAFE(ARTIKEL.VK" & VkpGruppe & "__Rab0__Pr),NULLSAFE(ARTIKEL.VK" & VkpGruppe & "__Rab0__Pr) / ((100+NULLSAFE(ARTIKEL_STSCHL_MANDANT_UST.Sz))/100)))))"
+                ' Net tier 0 takes Rab0__Pr unchanged when IklStKz is false, else divides by (100 +
                 ' Sz)/100. Example: 59.5 / 1.19 = 50. It falls back to PreisNt under the same
                 ' three conditions as the gross field.
                 TxtStaffelpreisnetto0.Text = StaffelText
@@ -593,11 +593,14 @@ Partial Public Class FrmEinstSyncArtikPreise
 
             End If
 
-            ' Runs only for more than eight groups and replaces tier 9 set by the block above. The
-            ' gross field gets the same VK0 stage 8 formula again; the net field gets the chosen
-            ' group's stages 8 and 9.
+            ' Runs only for more than eight groups and replaces tier 9 set by the block above. Both
+            ' fields get the chosen group's stages 8 and 9.
             If BPAnzahl_Freigeschalteter_Rabattgruppen > 8 Then
-                StaffelText = "If (ARTIKEL.Vk0__RabKz = False, 0, If(Val(ARTIKEL.Vk0__Rab0__Mge) > 1, If(ARTIKEL.VK0__IklStKz = True, NULLSAFE(ARTIKEL.VK0__Rab8__Pr), NULLSAFE(ARTIKEL.VK0__Rab8__Pr) * ((100 + NULLSAFE(ARTIKEL_STSCHL_MANDANT_UST.Sz)) / 100)), If(ARTIKEL.VK0__IklStKz = True, NULLSAFE(ARTIKEL.VK0__Rab8__Pr), NULLSAFE(ARTIKEL.VK0__Rab8__Pr) * ((100 + NULLSAFE(ARTIKEL_STSCHL_MANDANT_UST.Sz)) / 100)))) "
+                StaffelText = "IF(ARTIKEL.Vk" & VkpGruppe & "__RabKz=False,0,"
+                StaffelText = StaffelText & "IF(VAL(ARTIKEL.Vk" & VkpGruppe & "__Rab0__Mge)>1, "
+                StaffelText = StaffelText & "IF(ARTIKEL.VK" & VkpGruppe & "__IklStKz=true,NULLSAFE(ARTIKEL.VK" & VkpGruppe & "__Rab8__Pr),NULLSAFE(ARTIKEL.VK" & VkpGruppe & "__Rab8__Pr) * ((100+NULLSAFE(ARTIKEL_STSCHL_MANDANT_UST.Sz))/100)),"
+                StaffelText = StaffelText & "IF(ARTIKEL.VK" & VkpGruppe & "__IklStKz=true,NULLSAFE(ARTIKEL.VK" & VkpGruppe & "__Rab9__Pr),NULLSAFE(ARTIKEL.VK" & VkpGruppe & "__Rab9__Pr) * ((100+NULLSAFE(ARTIKEL_STSCHL_MANDANT_UST.Sz))/100))"
+                StaffelText = StaffelText & "))"
                 TxtStaffelpreisbrutto9.Text = StaffelText
 
                 StaffelText = "IF(ARTIKEL.Vk" & VkpGruppe & "__RabKz=False,0,"

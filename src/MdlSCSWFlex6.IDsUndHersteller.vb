@@ -461,10 +461,10 @@ ManufacturerTranslate:
                 ' member is appended at the end, beyond the indices still to be visited.
                 For Loopindex = ID_Sorter.Size - 1 To 0 Step -1
                     keyName = ID_Sorter.NameAt(Loopindex)
-                    If CustomFields_Alle_Integer_Felder.Contains(keyName.ToLower) Then
+                    If CustomFields_Alle_Integer_Felder.Contains(keyName.ToLower) AndAlso IsNumeric(ID_Sorter.StringAt(Loopindex)) Then
                         keyinhalt = ID_Sorter.StringAt(Loopindex)
                         ID_Sorter.DeleteAt(Loopindex)
-                        ' A non-numeric stored value in an integer field makes CInt throw.
+                        ' A non-numeric stored value in an integer field is left as it is.
                         ID_Sorter.UpdateInt(keyName, CInt(keyinhalt))
                     End If
                     If CustomFields_Alle_Boolean_Felder.Contains(keyName.ToLower) Then

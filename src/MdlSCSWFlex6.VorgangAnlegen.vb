@@ -419,7 +419,7 @@ Partial Module MdlSCSWFlex6
             BPAdressen.Fields.Item("AdrNr").AsString = Sql_String_Search_OrderID_erg
 
             ' The linked address no longer exists. The link and cached contact are dropped,
-            ' and the address sync date is moved to the customer's login date so the next
+            ' and the address sync date is moved back to the customer's login date so the next
             ' address sync fetches this customer again. The order is deferred.
             If BPAdressen.GotoKey = False Then
                 Protokoll.WriteErrorEntry("Laut interner Datenbank sollte es die Adressnummer: " + Sql_String_Search_OrderID_erg + " im büro+ geben - gibt es aber nicht. Eine neue Adresse wird beim nächsten Sync angelegt.")
@@ -475,9 +475,11 @@ Partial Module MdlSCSWFlex6
 
                 Protokoll.WriteEntry("Das Adressabholdatum wird gestellt auf: " + Vorgangsdatum_verwenden.ToString, 10)
 
-                ' Unlike the branch for an address not found in büro+ below, this sets the
-                ' parameter without comparing it to its current value.
-                FBSetProgrammParameter("SYNCZEIT_ADRESSEDOWN_LTZERFOLG", FBProgramParameterType.DATE, Vorgangsdatum_verwenden, "APPPARAMETER", Nothing)
+                ' As in the branch for an address not found in büro+ below, the date is only
+                ' ever moved back, never forward.
+                If CDate(FBGetProgrammParameter("SYNCZEIT_ADRESSEDOWN_LTZERFOLG", FBProgramParameterType.DATE, "APPPARAMETER", Nothing)) > Vorgangsdatum_verwenden Then
+                    FBSetProgrammParameter("SYNCZEIT_ADRESSEDOWN_LTZERFOLG", FBProgramParameterType.DATE, Vorgangsdatum_verwenden, "APPPARAMETER", Nothing)
+                End If
 
                 Sync_Fehler_Protokoll_Text = "Der Vorgang: " + SW_Bestellnummer + " wird bis zum nächsten Abgleich zurückgestellt. (Kunden-Lastlogin stimmte nicht)"
                 Rueckgabewert = "-1 " + Sync_Fehler_Protokoll_Text
@@ -576,7 +578,9 @@ Partial Module MdlSCSWFlex6
 
                     Protokoll.WriteEntry("Das Adressabholdatum wird gestellt auf: " + Vorgangsdatum_verwenden.ToString, 10)
 
-                    FBSetProgrammParameter("SYNCZEIT_ADRESSEDOWN_LTZERFOLG", FBProgramParameterType.DATE, Vorgangsdatum_verwenden, "APPPARAMETER", Nothing)
+                    If CDate(FBGetProgrammParameter("SYNCZEIT_ADRESSEDOWN_LTZERFOLG", FBProgramParameterType.DATE, "APPPARAMETER", Nothing)) > Vorgangsdatum_verwenden Then
+                        FBSetProgrammParameter("SYNCZEIT_ADRESSEDOWN_LTZERFOLG", FBProgramParameterType.DATE, Vorgangsdatum_verwenden, "APPPARAMETER", Nothing)
+                    End If
 
                     Sync_Fehler_Protokoll_Text = "Der Vorgang: " + SW_Bestellnummer + " wird bis zum nächsten Abgleich zurückgestellt. (Interne Zuweisung der Adressen stimmte nicht)"
                     Rueckgabewert = "-1 " + Sync_Fehler_Protokoll_Text

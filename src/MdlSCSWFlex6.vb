@@ -310,7 +310,7 @@ MySQLState:
 
         ' Auswahl "MYSQL", "SSH" or "API" selects one block, and "" selects all three. Any other
         ' value leaves Info empty, and that empty entry is still written. Passwords are written as
-        ' read from the parameters.
+        ' ******** when set, never in plain text.
         If Auswahl = "MYSQL" Or Auswahl = "" Then
             If Info <> "" Then
                 Info = Info & vbNewLine
@@ -319,7 +319,7 @@ MySQLState:
             Info = Info & "MYSQLDATABASE:" & StringNOTDBNull(FBGetProgrammParameter("MYSQLDATABASE", FBProgramParameterType.STRING, "APPPARAMETER", Nothing), "") & vbNewLine
             Info = Info & "MYSQLSERVERIP:" & StringNOTDBNull(FBGetProgrammParameter("MYSQLSERVERIP", FBProgramParameterType.STRING, "APPPARAMETER", Nothing), "") & vbNewLine
             Info = Info & "MYSQLUSERID:" & StringNOTDBNull(FBGetProgrammParameter("MYSQLUSERID", FBProgramParameterType.STRING, "APPPARAMETER", Nothing), "") & vbNewLine
-            Info = Info & "MYSQLPASSWORD:" & StringNOTDBNull(FBGetProgrammParameter("MYSQLPASSWORD", FBProgramParameterType.STRING, "APPPARAMETER", Nothing), "") & vbNewLine
+            Info = Info & "MYSQLPASSWORD:" & If(StringNOTDBNull(FBGetProgrammParameter("MYSQLPASSWORD", FBProgramParameterType.STRING, "APPPARAMETER", Nothing), "") = "", "", "********") & vbNewLine
             Info = Info & "MYSQLPORT:" & StringNOTDBNull(FBGetProgrammParameter("MYSQLPORT", FBProgramParameterType.STRING, "APPPARAMETER", Nothing), "") & vbNewLine
             Info = Info & "SHOPADRESSE:" & StringNOTDBNull(FBGetProgrammParameter("SHOPADRESSE", FBProgramParameterType.STRING, "APPPARAMETER", Nothing), "")
         End If
@@ -336,7 +336,7 @@ MySQLState:
             Else
                 Info = Info & "SSHTunnelHost:" & FBGetProgrammParameter("SSHTunnelHost", FBProgramParameterType.STRING, "APPPARAMETER", Nothing).ToString & vbNewLine
                 Info = Info & "SSHTunnelUserName:" & FBGetProgrammParameter("SSHTunnelUserName", FBProgramParameterType.STRING, "APPPARAMETER", Nothing).ToString & vbNewLine
-                Info = Info & "SSHTunnelPassword:" & FBGetProgrammParameter("SSHTunnelPassword", FBProgramParameterType.STRING, "APPPARAMETER", Nothing).ToString & vbNewLine
+                Info = Info & "SSHTunnelPassword:" & If(FBGetProgrammParameter("SSHTunnelPassword", FBProgramParameterType.STRING, "APPPARAMETER", Nothing).ToString = "", "", "********") & vbNewLine
                 ' CInt turns the stored port text into a number (for example "22" becomes 22) and
                 ' throws on non-numeric text.
                 Info = Info & "SSHTunnelPort:" & CInt(FBGetProgrammParameter("SSHTunnelPort", FBProgramParameterType.STRING, "APPPARAMETER", Nothing)).ToString & vbNewLine
@@ -358,10 +358,10 @@ MySQLState:
             End If
 
             Info = Info & "API Username:" & FBGetProgrammParameter("APIUsername", FBProgramParameterType.STRING, "APPPARAMETER", Nothing).ToString & vbNewLine
-            Info = Info & "API Password:" & FBGetProgrammParameter("APIPassword", FBProgramParameterType.STRING, "APPPARAMETER", Nothing).ToString & vbNewLine
+            Info = Info & "API Password:" & If(FBGetProgrammParameter("APIPassword", FBProgramParameterType.STRING, "APPPARAMETER", Nothing).ToString = "", "", "********") & vbNewLine
 
             ' htaccess lines appear only when the trimmed value is not empty. The password line
-            ' writes the untrimmed value.
+            ' writes ******** in place of the value.
             Dim htaccess As String = StringNOTDBNull(FBGetProgrammParameter("HTAccessUsername", FBProgramParameterType.STRING, "APPPARAMETER", Nothing), "").ToString.Trim
             If htaccess <> "" Then
                 Info = Info & vbNewLine & "htaccessUser:" & htaccess
@@ -369,7 +369,7 @@ MySQLState:
 
             htaccess = StringNOTDBNull(FBGetProgrammParameter("HTAccessPassword", FBProgramParameterType.STRING, "APPPARAMETER", Nothing), "").ToString.Trim
             If htaccess <> "" Then
-                Info = Info & vbNewLine & "htaccessPassword:" & StringNOTDBNull(FBGetProgrammParameter("HTAccessPassword", FBProgramParameterType.STRING, "APPPARAMETER", Nothing), "").ToString
+                Info = Info & vbNewLine & "htaccessPassword:********"
             End If
         End If
 

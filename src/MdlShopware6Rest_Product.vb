@@ -691,9 +691,9 @@ Fehler:
             Catch ex As Exception
                 Protokoll.WriteErrorEntry("Fehler 1211 beim MySQL_UpdateOrInsert_Hash" & ex.Message)
             End Try
-            ' This path returns "" without the MySQlRueckgabe check below.
+            ' This path skips the category links and goes to the MySQlRueckgabe check below.
             If Kategoriezuweisung_Deaktivieren = True Then
-                GoTo exit_Sub
+                GoTo Rueckgabe_pruefen
             End If
 
             ' Links are rebuilt by deleting all rows first and then inserting. If the insert
@@ -746,6 +746,7 @@ Fehler:
             End Try
         End If
 
+Rueckgabe_pruefen:
         If MySQlRueckgabe = 0 Then
             strMeldung = "Bei Versuch ein Produkt zu aktualisieren gab es einen Fehler --> Protokoll beachten"
             GoTo Fehler
@@ -1332,7 +1333,7 @@ Fehler:
             SQlCmd &= "deliveryTime=unhex('" & MySqlHelper.EscapeString(ProductStockDeliveryTimeID.DeliveryTimeID) & "'),"
         End If
         ' stock and available_stock get the same value. At zero stock, closeout products become
-        ' unavailable and all others stay available.
+        ' unavailable and all others stay available; positive stock makes every product available.
         If ProductStockDeliveryTimeID.Stock <> -99999999 Then
             ' For example, stock 5 with delivery time X gives "update product set
             ' delivery_time_id=unhex('X'),deliveryTime=unhex('X'),stock=5,available_stock=5 where
@@ -1344,6 +1345,8 @@ Fehler:
                 SQlCmd &= " WHEN is_closeout=1 THEN 0"
                 SQlCmd &= " ELSE 1"
                 SQlCmd &= " END,"
+            ElseIf ProductStockDeliveryTimeID.Stock > 0 Then
+                SQlCmd &= "available=1,"
             End If
         End If
         ' The statement runs only when at least one column was appended; the trailing comma is cut

@@ -387,7 +387,7 @@ Module mdlConnectProgramme
         If Vorgang_gefunden = True Then
             ' When VANichtVorhanden is set, a found archive document fails the condition, and its
             ' number is cleared so that it is not reported.
-            If BooleanNotDBnull(Ablaufrow("VANichtVorhanden"), False) Then
+            If BooleanNotDBnull(Ablaufrow(If(OderVorgang, "VANichtVorhandenOR", "VANichtVorhanden")), False) Then
                 Meldung = "Ein Vorgang im Archiv wurde gefunden - diese Vorgangart darf aber nicht vorkommen - Bedingung nicht erfüllt."
                 Protokoll.WriteEntryProcedure(Meldung, 10)
                 Vorgang_gefunden = False
@@ -399,7 +399,7 @@ Module mdlConnectProgramme
             Meldung = "Ein passender Vorgang wurde gefunden."
             Protokoll.WriteEntryProcedure(Meldung, 10)
 
-            BV_gebuchtKZ = StringNOTDBNull(Ablaufrow("VAGebuchtKZ"), "")
+            BV_gebuchtKZ = StringNOTDBNull(Ablaufrow(If(OderVorgang, "VAGebuchtKZOR", "VAGebuchtKZ")), "")
 
 
             If BV_gebuchtKZ = "ist gesetzt" Then
@@ -432,7 +432,7 @@ Module mdlConnectProgramme
 
             If prüfen_GebuchtKz Then
 
-                BV_Erledigt_KZ = StringNOTDBNull(Ablaufrow("VAErledigtKz"), "")
+                BV_Erledigt_KZ = StringNOTDBNull(Ablaufrow(If(OderVorgang, "VAErledigtKzOR", "VAErledigtKz")), "")
 
                 If BV_Erledigt_KZ = "ist gesetzt" Then
 

@@ -63,10 +63,10 @@ Public Class ArtikelabgleichTests
     End Sub
 
     ''' <summary>
-    ''' Opens the sync view, then runs the category, the article or the customer price phase's worker as CmdUpload_Click does (status LAEUFT, wait);
+    ''' Opens the sync view, then runs the category, the article, the customer price or the stock phase's worker as CmdUpload_Click does (status LAEUFT, wait);
     ''' with Medien then ticks "Media Warteschlange abarbeiten" and waits until the queue is empty. Gives the phase's end state.
     ''' </summary>
-    Private Shared Function Phase(Kategorien As Boolean, Optional Preise As Boolean = False, Optional Medien As Boolean = False) As BGW_Status
+    Private Shared Function Phase(Kategorien As Boolean, Optional Preise As Boolean = False, Optional Medien As Boolean = False, Optional Lager As Boolean = False) As BGW_Status
         Using Ansicht As New FrmAbgleich, Boxen As New Meldungen("OK")
             Dim Bereit As Boolean
             AddHandler Ansicht.Shown, Sub() Bereit = True
@@ -78,11 +78,13 @@ Public Class ArtikelabgleichTests
                 BGWUP_IndivPreise_Status = BGW_Status.LAEUFT
             ElseIf Kategorien Then
                 BGWUP_ArtikelKategorien_Status = BGW_Status.LAEUFT
+            ElseIf Lager Then
+                BGWUP_LagerundUmsatz_Status = BGW_Status.LAEUFT
             Else
                 BGWUP_Artikel_Status = BGW_Status.LAEUFT
             End If
-            Dim Zustand = Function() If(Preise, BGWUP_IndivPreise_Status, If(Kategorien, BGWUP_ArtikelKategorien_Status, BGWUP_Artikel_Status))
-            Dim Worker = If(Preise, Ansicht.BGWUP_IndivPreise, If(Kategorien, Ansicht.BGWUP_ArtikelKategorien, Ansicht.BGWUP_Artikel))
+            Dim Zustand = Function() If(Preise, BGWUP_IndivPreise_Status, If(Kategorien, BGWUP_ArtikelKategorien_Status, If(Lager, BGWUP_LagerundUmsatz_Status, BGWUP_Artikel_Status)))
+            Dim Worker = If(Preise, Ansicht.BGWUP_IndivPreise, If(Kategorien, Ansicht.BGWUP_ArtikelKategorien, If(Lager, Ansicht.BGWUP_LagerUndUmsatz, Ansicht.BGWUP_Artikel)))
             ' the view's progress handlers read the program's database too; over the Firebird server's one
             ' connection they run after the worker's own work (the embedded engine takes both at once)
             Dim Gearbeitet As Boolean
@@ -119,6 +121,14 @@ Public Class ArtikelabgleichTests
         Dim Tischkultur = GenerateIDfromBPID(BPTabellenname_Auswahl.ARTIKELKATEGORIEN, 2, "ab12cd34ef56ab78cd9", 1)
         Assert.Equal("Küche", MySQLGetStringVALUE("select name from category_translation where category_id=unhex('" & Kueche & "') and language_id=unhex('" & Deutsch & "');"))
         Assert.Equal("Tischkultur|1|" & Kueche.ToUpper, MySQLGetStringVALUE("select concat(t.name,'|',c.active,'|',hex(c.parent_id)) from category c join category_translation t on t.category_id=c.id where c.id=unhex('" & Tischkultur & "');"))
+
+        ' all categories resent (Zeiten), over an integer custom field of the shop that Küche holds empty: the text stays
+        FBSetProgrammParameter("RedoArtikelkategorien", FBProgramParameterType.BOOLEAN, True)
+        FBSetProgrammParameter("RedoArtikelkategorienDatum", FBProgramParameterType.DATE, "01.01.2000")
+        Assert.True(MySQLExecuteSQLNonQuery("insert into custom_field (id, name, type, created_at) values (unhex('a5000000000000000000000000000001'), 'Kategorienummer', 'int', now());", False))
+        Assert.True(MySQLExecuteSQLNonQuery("update category_translation set custom_fields='{""Kategorienummer"": """"}' where category_id=unhex('ab12cd34ef56ab78cd90020000000001');", False))
+        Assert.Equal(BGW_Status.FERTIG, Phase(Kategorien:=True))
+        Assert.Equal("""""", MySQLGetStringVALUE("select json_extract(custom_fields,'$.Kategorienummer') from category_translation where category_id=unhex('ab12cd34ef56ab78cd90020000000001') and language_id=unhex('" & Deutsch & "');"))
     End Sub
 
     <Fact>
@@ -251,6 +261,35 @@ Public Class ArtikelabgleichTests
 
         Assert.Equal("A-100:2,A-200:2,B'400:2", MySQLGetStringVALUE("select group_concat(concat(p.product_number,':',(select count(*) from product_translation t where t.product_id=p.id)) order by p.product_number) " &
                                                                     "from product p where p.product_number not like 'SW%';"))
+        ' with the category links switched off, a product update that finds no product is an error
+        FBSetProgrammParameter("ArtikelZuKategoriezuweisung_Deaktivieren", FBProgramParameterType.BOOLEAN, True)
+        FBHashProgrammParameter.Clear()
+        Assert.Equal("!", Shopware6_Product_Update_MySQL("ab12cd34ef56ab78cd90010000000099", Deutsch, New SortedDictionary(Of String, Object) From {{"b_active", "True"}}))
+    End Sub
+
+    <Fact>
+    Public Sub Lagerabgleich_setzt_den_Bestand_gibt_Abverkaufsartikel_wieder_frei_und_haelt_den_Zeitpunkt_bei_Fehlern()
+        Zuweisungen("ARTIKEL", "product", Nothing, "product_number", "ARTIKEL.ARTNR", "stock", "ARTIKEL_LAGER_1.Bstd", "active", "true", "tax_id", "'a2000000000000000000000000000019'")
+        Zuweisungen("ARTIKEL", "product_translation", New List(Of String) From {Deutsch, Englisch}, "name", "ARTIKEL.KuBez1")
+        Assert.Equal(BGW_Status.FERTIG, Phase(Kategorien:=False))
+        ' A-100 sold out as a closeout article; Enterprise page: Lieferzeit und Lagerbestand über MySQL; the stock movements since the end of January
+        Assert.True(MySQLExecuteSQLNonQuery("update product set stock=0, available_stock=0, available=0, is_closeout=1 where product_number='A-100';", False))
+        CSProgrammLizenz.EnterpriseEdition = True
+        FBSetProgrammParameter("EntUpdateArtDelTimeStockUseMySQL", FBProgramParameterType.BOOLEAN, True)
+        FBSetProgrammParameter("SYNCZEIT_ARTIKLAGER_LTZERFOLG", FBProgramParameterType.DATE, "31.01.2026")
+        FBHashProgrammParameter.Clear()
+
+        Assert.Equal(BGW_Status.FERTIG, Phase(Kategorien:=False, Lager:=True))
+        Assert.Equal("120|1", MySQLGetStringVALUE("select concat(stock,'|',available) from product where product_number='A-100';"))
+
+        ' the same window again over the API with a wrong API password: nothing is set, the last success stays
+        CSProgrammLizenz.EnterpriseEdition = False
+        FBSetProgrammParameter("SYNCZEIT_ARTIKLAGER_LTZERFOLG", FBProgramParameterType.DATE, "31.01.2026")
+        FBSetProgrammParameter("APIPASSWORD", FBProgramParameterType.PASSWORD, "falsch")
+        FBHashProgrammParameter.Clear()
+        Shopware6_ExpireToken = DateAdd(DateInterval.Hour, -2, Now)
+        Phase(Kategorien:=False, Lager:=True)
+        Assert.Equal(#1/31/2026#, CDate(FBGetProgrammParameter("SYNCZEIT_ARTIKLAGER_LTZERFOLG", FBProgramParameterType.DATE)))
     End Sub
 
     <Fact>

@@ -61,6 +61,9 @@ Public Class DatenbankzugriffTests
         Assert.Equal("SSH Tunnel ist nicht aufgebaut", Seite.LblSSHTunnelzustand.Text)
         Assert.Contains("Benutzername oder Kennwort falsch", Seite.TxtProtokollSSH.Text)
         Assert.False(Seite.Cmd2_MySQLTest.Enabled)
+        ' the access data the test writes to the log show the password only masked
+        Assert.Contains("SSHTunnelPassword:********", File.ReadAllText(Protokoll.Dateiname))
+        Assert.DoesNotContain("SSHTunnelPassword:falsch", File.ReadAllText(Protokoll.Dateiname))
 
         Seite.TxtSSHTunnelPassword.Text = "sc6tunnel"
         Seite.Cmd1_SSHTunnelConnectiontest.PerformClick()

@@ -110,7 +110,7 @@ Public Class ErpTests
             GetType(FrmEinstSyncArtikPreise).GetMethod("CmdVerkaufspreisgruppeAutofill_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Seite, {Nothing, Nothing})
             Antwort.Stop()
 
-            ' every formula the page wrote for the client's three discount tiers previews; gross tier 0 is the tier-0 price 18.53 plus 19 % of tax key 1
+            ' every formula the page wrote for the client's three discount tiers previews; gross tier 0 is the tier-0 price 18.53 plus 19 % of tax key 1, net tier 0 the net price 18.53 itself
             Dim Aktuell As FieldInfo = GetType(FrmEinstSyncArtikPreise).GetField("AktuellesControl", BindingFlags.NonPublic Or BindingFlags.Instance)
             Dim Felder = Enumerable.Range(0, 10).SelectMany(Function(i) {"TxtStaffelpreisbrutto" & i, "TxtStaffelpreisnetto" & i}).
                 Select(Function(n) Seite.Controls.Find(n, True)(0)).Where(Function(f) f.Text <> "").ToList()
@@ -124,6 +124,9 @@ Public Class ErpTests
             Aktuell.SetValue(Seite, Seite.TxtStaffelpreisbrutto0)
             Seite.SetVorschau()
             Assert.Equal(22.0507, CDbl(Seite.TxtVorschau.Text), 4)
+            Aktuell.SetValue(Seite, Seite.TxtStaffelpreisnetto0)
+            Seite.SetVorschau()
+            Assert.Equal(18.53, CDbl(Seite.TxtVorschau.Text), 4)
         End Using
     End Sub
 
