@@ -14,6 +14,8 @@ Public Module mdlFBDatenbank
     Public FBDataset As New DataSet
     ' Gemeinsames Belegt-Kennzeichen für die Verbindung; wird von den Aufrufern gesetzt und gelesen.
     Public FB_EXECUTE As Boolean
+    ' Die Verbindung verträgt keine gleichzeitigen Befehle; die Hintergrundjobs kommen hier nacheinander dran.
+    Private ReadOnly FBSperre As New Object
     Public FBEQWP As FBEQWPStruct
     ' Zwischenspeicher für FBHashGetProgrammParameter, Schlüssel ohne Beachtung der Schreibweise.
     Public FBHashProgrammParameter As New Hashtable(StringComparer.OrdinalIgnoreCase)
@@ -142,9 +144,11 @@ Public Module mdlFBDatenbank
     Public Function FBCheckFBConnection(Tabellenname As String, Optional FBTrans As FbTransaction = Nothing) As Boolean
         Try
             If IsNothing(FB_Tabellen) OrElse FB_Tabellen.State <> ConnectionState.Open Then Return False
-            Using cmd As New FbCommand("SELECT COUNT(*) FROM " & Tabellenname, FB_Tabellen, FBTrans)
-                cmd.ExecuteScalar()
-            End Using
+            SyncLock FBSperre
+                Using cmd As New FbCommand("SELECT COUNT(*) FROM " & Tabellenname, FB_Tabellen, FBTrans)
+                    cmd.ExecuteScalar()
+                End Using
+            End SyncLock
             Return True
         Catch ex As Exception
             Return False
@@ -227,10 +231,12 @@ Public Module mdlFBDatenbank
     Public Function FBGetProgrammParameter(Parametername As String, Optional Typ As FBProgramParameterType = FBProgramParameterType.STRING, Optional Tabellenname As String = "APPPARAMETER", Optional FBTrans As FbTransaction = Nothing) As Object
         Dim Wert As Object = Nothing
         Try
-            Using cmd As New FbCommand("SELECT " & If(Typ = FBProgramParameterType.DATE, "DATEVALUE", "STRINGVALUE") & " FROM " & Tabellenname & " WHERE PARANAME=@PARANAME", FB_Tabellen, FBTrans)
-                cmd.Parameters.AddWithValue("@PARANAME", Parametername.ToUpper)
-                Wert = cmd.ExecuteScalar()
-            End Using
+            SyncLock FBSperre
+                Using cmd As New FbCommand("SELECT " & If(Typ = FBProgramParameterType.DATE, "DATEVALUE", "STRINGVALUE") & " FROM " & Tabellenname & " WHERE PARANAME=@PARANAME", FB_Tabellen, FBTrans)
+                    cmd.Parameters.AddWithValue("@PARANAME", Parametername.ToUpper)
+                    Wert = cmd.ExecuteScalar()
+                End Using
+            End SyncLock
         Catch ex As Exception
             Protokoll.WriteErrorEntry("FBGetProgrammParameter " & Parametername & ": " & ex.Message)
         End Try
@@ -269,12 +275,14 @@ Public Module mdlFBDatenbank
                 Case Else
                     Text = If(IsNothing(Wert), "", Wert.ToString)
             End Select
-            Using cmd As New FbCommand("UPDATE OR INSERT INTO " & Tabellenname & " (PARANAME, STRINGVALUE, DATEVALUE) VALUES (@PARANAME, @STRINGVALUE, @DATEVALUE) MATCHING (PARANAME)", FB_Tabellen, FBTrans)
-                cmd.Parameters.AddWithValue("@PARANAME", Parametername.ToUpper)
-                cmd.Parameters.AddWithValue("@STRINGVALUE", Text)
-                cmd.Parameters.AddWithValue("@DATEVALUE", Datum)
-                cmd.ExecuteNonQuery()
-            End Using
+            SyncLock FBSperre
+                Using cmd As New FbCommand("UPDATE OR INSERT INTO " & Tabellenname & " (PARANAME, STRINGVALUE, DATEVALUE) VALUES (@PARANAME, @STRINGVALUE, @DATEVALUE) MATCHING (PARANAME)", FB_Tabellen, FBTrans)
+                    cmd.Parameters.AddWithValue("@PARANAME", Parametername.ToUpper)
+                    cmd.Parameters.AddWithValue("@STRINGVALUE", Text)
+                    cmd.Parameters.AddWithValue("@DATEVALUE", Datum)
+                    cmd.ExecuteNonQuery()
+                End Using
+            End SyncLock
         Catch ex As Exception
             Protokoll.WriteErrorEntry("FBSetProgrammParameter " & Parametername & ": " & ex.Message)
         End Try
@@ -295,12 +303,14 @@ Public Module mdlFBDatenbank
 #Region "Struktur"
 
     Private Function FBVorhanden(SQL As String, FBTrans As FbTransaction, ParamArray Namen As String()) As Boolean
-        Using cmd As New FbCommand(SQL, FB_Tabellen, FBTrans)
-            For i As Integer = 0 To Namen.Length - 1
-                cmd.Parameters.AddWithValue("@N" & (i + 1).ToString, Namen(i).ToUpper)
-            Next
-            Return CInt(cmd.ExecuteScalar()) > 0
-        End Using
+        SyncLock FBSperre
+            Using cmd As New FbCommand(SQL, FB_Tabellen, FBTrans)
+                For i As Integer = 0 To Namen.Length - 1
+                    cmd.Parameters.AddWithValue("@N" & (i + 1).ToString, Namen(i).ToUpper)
+                Next
+                Return CInt(cmd.ExecuteScalar()) > 0
+            End Using
+        End SyncLock
     End Function
 
     Public Function FBExistsTable(Tabellenname As String, Optional FBTrans As FbTransaction = Nothing) As Boolean
@@ -392,9 +402,11 @@ Public Module mdlFBDatenbank
     ''' </summary>
     Public Function FBExecuteSQLNonQuery(SQL As String, Optional FBTrans As FbTransaction = Nothing, Optional ByRef Fehlermeldung As String = "") As Boolean
         Try
-            Using cmd As New FbCommand(SQL, FB_Tabellen, FBTrans)
-                cmd.ExecuteNonQuery()
-            End Using
+            SyncLock FBSperre
+                Using cmd As New FbCommand(SQL, FB_Tabellen, FBTrans)
+                    cmd.ExecuteNonQuery()
+                End Using
+            End SyncLock
             Fehlermeldung = ""
             Return True
         Catch ex As Exception
@@ -408,7 +420,9 @@ Public Module mdlFBDatenbank
         Dim Ergebnis As New FBEQWPStruct With {.Result = True, .Message = ""}
         Try
             If IsNothing(Befehl.Connection) Then Befehl.Connection = FB_Tabellen
-            Befehl.ExecuteNonQuery()
+            SyncLock FBSperre
+                Befehl.ExecuteNonQuery()
+            End SyncLock
         Catch ex As Exception
             Ergebnis.Result = False
             Ergebnis.Message = ex.Message & vbCrLf & Befehl.CommandText
@@ -449,9 +463,11 @@ Public Module mdlFBDatenbank
     ''' </summary>
     Private Function FBGetErsterWert(SQL As String, FBTrans As FbTransaction) As Object
         Try
-            Using cmd As New FbCommand(SQL, FB_Tabellen, FBTrans)
-                Return cmd.ExecuteScalar()
-            End Using
+            SyncLock FBSperre
+                Using cmd As New FbCommand(SQL, FB_Tabellen, FBTrans)
+                    Return cmd.ExecuteScalar()
+                End Using
+            End SyncLock
         Catch ex As Exception
             Protokoll.WriteErrorEntry("FB-Abfrage: " & ex.Message & vbCrLf & SQL)
             Return Nothing
@@ -505,11 +521,13 @@ Public Module mdlFBDatenbank
     Public Function FBFillDataset(Tabellenname As String, AdapterNr As Integer, Optional Bedingung As String = "", Optional SQL As String = "", Optional Sortierung As String = "", Optional FBTrans As FbTransaction = Nothing, Optional Anzeige As Object = Nothing) As Boolean
         If SQL = "" Then SQL = "SELECT * FROM " & Tabellenname & " " & Bedingung & " " & Sortierung
         Try
-            If FBDataset.Tables.Contains(Tabellenname) Then FBDataset.Tables.Remove(Tabellenname)
-            Using Adapter As New FbDataAdapter(New FbCommand(SQL, FB_Tabellen, FBTrans))
-                Adapter.MissingSchemaAction = MissingSchemaAction.AddWithKey
-                Adapter.Fill(FBDataset, Tabellenname)
-            End Using
+            SyncLock FBSperre
+                If FBDataset.Tables.Contains(Tabellenname) Then FBDataset.Tables.Remove(Tabellenname)
+                Using Adapter As New FbDataAdapter(New FbCommand(SQL, FB_Tabellen, FBTrans))
+                    Adapter.MissingSchemaAction = MissingSchemaAction.AddWithKey
+                    Adapter.Fill(FBDataset, Tabellenname)
+                End Using
+            End SyncLock
             Return True
         Catch ex As Exception
             Protokoll.WriteErrorEntry("FBFillDataset " & Tabellenname & ": " & ex.Message & vbCrLf & SQL)
